@@ -1,0 +1,4 @@
+Partial Public Class VB6MSFlexGrid
+
+    Private WithEvents _dataGridView As System.Windows.Forms.DataGridView
+End Class

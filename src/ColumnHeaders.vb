@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports MSComctlLib
+Imports VBLibrary.MSComctlLib
 Imports System.Drawing
 
 ' *********************************************************************************

@@ -1,5 +1,5 @@
 Imports System.Collections
-Imports VBRUN
+Imports VBLibrary.VBRUN
 
 ''' <summary>
 ''' The VB6 event named Format is exposed as FormatEvent6 because the Format property already

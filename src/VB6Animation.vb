@@ -1,8 +1,8 @@
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Imports VBLibrary.Events
-Imports VBRUN
-Imports MSComCtl2
+Imports VBLibrary.VBRUN
+Imports VBLibrary.MSComCtl2
 
 <DefaultEvent("Click")>
 <VB6Object("MSComCtl2.Animation", IgnoreMembers:="Appearance|BorderStyle|FullWidth|FullHeight|Negotiate|Orig.+")>
@@ -216,7 +216,7 @@ Partial Public Class VB6Animation
         End Set
     End Property
 
-    <Category("Appearance"), DefaultValue(BackStyleConstants.Transparent), Localizable(True)>
+    <Category("Appearance"), DefaultValue(BackStyleConstants.cc2BackstyleTransparent), Localizable(True)>
     Public Property BackStyle() As BackStyleConstants
         Get
             Return _backStyle
@@ -267,7 +267,7 @@ Partial Public Class VB6Animation
             cp.ClassName = "SysAnimate32"
 
             If Center Then cp.Style = cp.Style Or 1
-            If BackStyle = BackStyleConstants.Transparent Then cp.Style = cp.Style Or 2
+            If BackStyle = BackStyleConstants.cc2BackstyleTransparent Then cp.Style = cp.Style Or 2
             If AutoPlay Then cp.Style = cp.Style Or 4
             cp.Style = cp.Style Or 8
 
@@ -371,20 +371,20 @@ Partial Public Class VB6Animation
     End Property
 
     <Category("Behavior")>
-    <DefaultValue(OLEDropConstants.vbOLEDropNone)>
+    <DefaultValue(VBRUN.OLEDropConstants.vbOLEDropNone)>
     <Localizable(True)>
-    Public Property OLEDropMode() As OLEDropConstants
+    Public Property OLEDropMode() As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get
-        Set(ByVal Value As OLEDropConstants)
+        Set(ByVal Value As VBRUN.OLEDropConstants)
             _oleDropMode = Value
             ' Any mode other than vbOLEDropNone turns on AllowDrop. Without it, no drag events
             ' reach the overrides above.
-            Me.AllowDrop = (Value <> OLEDropConstants.vbOLEDropNone)
+            Me.AllowDrop = (Value <> VBRUN.OLEDropConstants.vbOLEDropNone)
         End Set
     End Property
-    Private _oleDropMode As OLEDropConstants
+    Private _oleDropMode As VBRUN.OLEDropConstants
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public ReadOnly Property Parent() As Object

@@ -81,13 +81,13 @@ Public Class VB6AnnotationAttribute
         End Set
     End Property
 
-    Private _ResDataOffset As [Integer]
+    Private _ResDataOffset As Integer
     ' -1
-    Public Property ResDataOffset() As [Integer]
+    Public Property ResDataOffset() As Integer
         Get
             Return Me._ResDataOffset
         End Get
-        Set(ByVal Value As [Integer])
+        Set(ByVal Value As Integer)
             Me._ResDataOffset = Value
         End Set
     End Property
@@ -103,13 +103,13 @@ Public Class VB6AnnotationAttribute
         End Set
     End Property
 
-    Private _ResLengthOffset As [Integer]
+    Private _ResLengthOffset As Integer
     ' -1
-    Public Property ResLengthOffset() As [Integer]
+    Public Property ResLengthOffset() As Integer
         Get
             Return Me._ResLengthOffset
         End Get
-        Set(ByVal Value As [Integer])
+        Set(ByVal Value As Integer)
             Me._ResLengthOffset = Value
         End Set
     End Property

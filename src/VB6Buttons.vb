@@ -52,7 +52,7 @@ Public Class VB6Buttons
         If image IsNot Nothing Then m.Image = image
         m.Style = style
 
-        If ParentControl.TextAlignment = VB6TextAlignmentOptions.tbrTextAlignBottom Then
+        If ParentControl.TextAlignment = MSComctlLib.ToolbarTextAlignConstants.tbrTextAlignBottom Then
             item.TextImageRelation = TextImageRelation.ImageAboveText
             item.TextAlign = ContentAlignment.BottomCenter
         Else

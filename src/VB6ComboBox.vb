@@ -181,7 +181,7 @@ Public Class VB6ComboBox
     Private Sub IVB6DragDropSource_OLEStart(ByRef data As VB6DataObject, ByRef effects As Integer) Implements IVB6DragDropSource.OLEStart
         ' With no selected text, nothing is offered and effects keeps the value passed in.
         If Me.SelectedText.Length > 0 Then
-            data.SetData(Me.SelectedText, VB6ClipBoardConstants.vbCFText)
+            data.SetData(Me.SelectedText, VBRUN.ClipBoardConstants.vbCFText)
             effects = DragDropEffects.Copy Or DragDropEffects.Move
         End If
     End Sub
@@ -553,7 +553,7 @@ Public Class VB6ComboBox
 
     <Category("Data")>
     <TypeConverter(GetType(DataSourceConverter))>
-    <Editor(GetType(DataSourceEditor), GetType(Design.UITypeEditor))>
+    <Editor(GetType(DataSourceEditor), GetType(System.Drawing.Design.UITypeEditor))>
     <DefaultValue(GetType(Object), Nothing)>
     Public Overloads Property DataSource As Object Implements IVB6BoundControl.DataSource
         Get

@@ -64,7 +64,7 @@ Public Class VB6CommonDialog
 
     Private Sub EnforceNewDirectory(ByVal dirName As String)
         ' InitializeFileDialog must have run first, because _saveCurrDir is only captured there.
-        If (Flags And MSComDlg.FileDialogFlagsConstants.cdlOFNNoChangeDir) <> 0 Then
+        If (Flags And MSComDlg.FileOpenConstants.cdlOFNNoChangeDir) <> 0 Then
             'restore the original current folder
             System.IO.Directory.SetCurrentDirectory(_saveCurrDir)
         Else
@@ -108,17 +108,17 @@ Public Class VB6CommonDialog
             End Try
         End If
 
-        dlg.ShowHelp = ((Flags And MSComDlg.FileDialogFlagsConstants.cdlOFNShowHelp) <> 0)
+        dlg.ShowHelp = ((Flags And MSComDlg.FileOpenConstants.cdlOFNHelpButton) <> 0)
         ' These flags have inverted senses. The .NET option stays on unless the "No" flag is set.
-        dlg.DereferenceLinks = ((Flags And MSComDlg.FileDialogFlagsConstants.cdlOFNNoDereferenceLinks) = 0)
-        dlg.ValidateNames = ((Flags And MSComDlg.FileDialogFlagsConstants.cdlOFNNoValidate) = 0)
+        dlg.DereferenceLinks = ((Flags And MSComDlg.FileOpenConstants.cdlOFNNoDereferenceLinks) = 0)
+        dlg.ValidateNames = ((Flags And MSComDlg.FileOpenConstants.cdlOFNNoValidate) = 0)
         ' With cdlOFNNoChangeDir, the dialog also restores the folder itself.
-        dlg.RestoreDirectory = ((Flags And MSComDlg.FileDialogFlagsConstants.cdlOFNNoChangeDir) <> 0)
-        dlg.CheckPathExists = ((Flags And MSComDlg.FileDialogFlagsConstants.cdlOFNPathMustExist) <> 0)
+        dlg.RestoreDirectory = ((Flags And MSComDlg.FileOpenConstants.cdlOFNNoChangeDir) <> 0)
+        dlg.CheckPathExists = ((Flags And MSComDlg.FileOpenConstants.cdlOFNPathMustExist) <> 0)
 
         'reset flags that are set by the dialog
         Flags = Flags _
-            And Not MSComDlg.FileDialogFlagsConstants.cdlOFNExtensionDifferent
+            And Not MSComDlg.FileOpenConstants.cdlOFNExtensionDifferent
 
         ' save the current directory to be used by EnforceNewDirectory
         _saveCurrDir = System.IO.Directory.GetCurrentDirectory()
@@ -143,11 +143,11 @@ Public Class VB6CommonDialog
         If DefaultExt.Length > 0 AndAlso _
             (System.IO.Path.GetExtension(FileName).TrimStart("."c).ToLower() <> DefaultExt.TrimStart("."c).ToLower()) _
             Then
-            Flags = Flags Or MSComDlg.FileDialogFlagsConstants.cdlOFNExtensionDifferent
+            Flags = Flags Or MSComDlg.FileOpenConstants.cdlOFNExtensionDifferent
         End If
 
         ' handle the cdlOFNNoReadOnlyReturn flag
-        If (Flags And MSComDlg.FileDialogFlagsConstants.cdlOFNNoReadOnlyReturn) <> 0 AndAlso _
+        If (Flags And MSComDlg.FileOpenConstants.cdlOFNNoReadOnlyReturn) <> 0 AndAlso _
             FileName.Length > 0 AndAlso System.IO.File.Exists(FileName) _
             Then
             Dim currFileAttributes As System.IO.FileAttributes = System.IO.File.GetAttributes(FileName)
@@ -185,11 +185,11 @@ Public Class VB6CommonDialog
             dlg = New ColorDialog
         End If
 
-        dlg.ShowHelp = ((Flags And MSComDlg.ColorDialogFlagsConstants.cdlCCHelpButton) <> 0)
-        dlg.AllowFullOpen = ((Flags And MSComDlg.ColorDialogFlagsConstants.cdlCCPreventFullOpen) = 0)
-        dlg.FullOpen = ((Flags And MSComDlg.ColorDialogFlagsConstants.cdlCCFullOpen) <> 0)
+        dlg.ShowHelp = ((Flags And MSComDlg.ColorConstants.cdlCCHelpButton) <> 0)
+        dlg.AllowFullOpen = ((Flags And MSComDlg.ColorConstants.cdlCCPreventFullOpen) = 0)
+        dlg.FullOpen = ((Flags And MSComDlg.ColorConstants.cdlCCFullOpen) <> 0)
         ' Without cdlCCRGBInit, the dialog starts from its own color instead of Color.
-        If (Flags And MSComDlg.ColorDialogFlagsConstants.cdlCCRGBInit) <> 0 Then
+        If (Flags And MSComDlg.ColorConstants.cdlCCRGBInit) <> 0 Then
             dlg.Color = Color
         End If
 
@@ -221,9 +221,9 @@ Public Class VB6CommonDialog
 
     Public Sub ShowFont()
         ' check for unsupported flags
-        If (Flags And (MSComDlg.FontDialogFlagsConstants.cdlCFNoFaceSel _
-            Or MSComDlg.FontDialogFlagsConstants.cdlCFNoSizeSel _
-            Or MSComDlg.FontDialogFlagsConstants.cdlCFNoStyleSel)) <> 0 _
+        If (Flags And (MSComDlg.FontsConstants.cdlCFNoFaceSel _
+            Or MSComDlg.FontsConstants.cdlCFNoSizeSel _
+            Or MSComDlg.FontsConstants.cdlCFNoStyleSel)) <> 0 _
             Then
             ' The check runs before any dialog is built, so these flags always fail. No property
             ' is changed.
@@ -243,17 +243,17 @@ Public Class VB6CommonDialog
         dlg.Font = New System.Drawing.Font(FontName, FontSize, style)
         dlg.Color = Color
 
-        dlg.AllowVectorFonts = ((Flags And MSComDlg.FontDialogFlagsConstants.cdlCFNoVectorFonts) = 0)
-        dlg.AllowSimulations = ((Flags And MSComDlg.FontDialogFlagsConstants.cdlCFNoSimulations) = 0)
-        dlg.FixedPitchOnly = ((Flags And MSComDlg.FontDialogFlagsConstants.cdlCFFixedPitchOnly) <> 0)
-        dlg.FontMustExist = ((Flags And MSComDlg.FontDialogFlagsConstants.cdlCFForceFontExist) <> 0)
-        dlg.ShowApply = ((Flags And MSComDlg.FontDialogFlagsConstants.cdlCFApply) <> 0)
+        dlg.AllowVectorFonts = ((Flags And MSComDlg.FontsConstants.cdlCFNoVectorFonts) = 0)
+        dlg.AllowSimulations = ((Flags And MSComDlg.FontsConstants.cdlCFNoSimulations) = 0)
+        dlg.FixedPitchOnly = ((Flags And MSComDlg.FontsConstants.cdlCFFixedPitchOnly) <> 0)
+        dlg.FontMustExist = ((Flags And MSComDlg.FontsConstants.cdlCFForceFontExist) <> 0)
+        dlg.ShowApply = ((Flags And MSComDlg.FontsConstants.cdlCFApply) <> 0)
         ' cdlCFEffects turns on both the color picker and the effects boxes.
-        dlg.ShowColor = ((Flags And MSComDlg.FontDialogFlagsConstants.cdlCFEffects) <> 0)
-        dlg.ShowEffects = ((Flags And MSComDlg.FontDialogFlagsConstants.cdlCFEffects) <> 0)
-        dlg.ShowHelp = ((Flags And MSComDlg.FontDialogFlagsConstants.cdlCFHelpButton) <> 0)
+        dlg.ShowColor = ((Flags And MSComDlg.FontsConstants.cdlCFEffects) <> 0)
+        dlg.ShowEffects = ((Flags And MSComDlg.FontsConstants.cdlCFEffects) <> 0)
+        dlg.ShowHelp = ((Flags And MSComDlg.FontsConstants.cdlCFHelpButton) <> 0)
         ' A zero Max or Min leaves the dialog's own limit in place.
-        If (Flags And MSComDlg.FontDialogFlagsConstants.cdlCFLimitSize) <> 0 Then
+        If (Flags And MSComDlg.FontsConstants.cdlCFLimitSize) <> 0 Then
             If Max <> 0 Then dlg.MaxSize = Max
             ' Only applied when cdlCFLimitSize is set.
             If Min <> 0 Then dlg.MinSize = Min
@@ -276,11 +276,11 @@ Public Class VB6CommonDialog
         ' Any HelpFile not ending in ".hlp", including an empty one, is treated as HTML Help.
         If UsesHtmlHelp() Then
             Select Case HelpCommand
-                Case MSComDlg.HelpCommandConstants.cdlHelpContext
+                Case MSComDlg.HelpConstants.cdlHelpContext
                     Help.ShowHelp(owner, HelpFile, HelpNavigator.TopicId, HelpContext)
-                Case MSComDlg.HelpCommandConstants.cdlHelpKey
+                Case MSComDlg.HelpConstants.cdlHelpKey
                     Help.ShowHelp(owner, HelpFile, HelpNavigator.Topic, HelpKey)
-                Case MSComDlg.HelpCommandConstants.cdlHelpCommandHelp
+                Case MSComDlg.HelpConstants.cdlHelpCommandHelp
                     ' The popup shows HelpKey as its text at a fixed screen point. HelpFile is not
                     ' used.
                     Help.ShowPopup(owner, HelpKey, New Point(100, 100))
@@ -292,7 +292,7 @@ Public Class VB6CommonDialog
             Select Case HelpCommand
                 ' In WinHelp, the key commands send HelpKey and every other command sends
                 ' HelpContext.
-                Case MSComDlg.HelpCommandConstants.cdlHelpKey, MSComDlg.HelpCommandConstants.cdlHelpPartialKey
+                Case MSComDlg.HelpConstants.cdlHelpKey, MSComDlg.HelpConstants.cdlHelpPartialKey
                     APIWrappers.WinHelpShow(owner.Handle, HelpCommand, HelpFile, HelpKey)
                 Case Else
                     APIWrappers.WinHelpShow(owner.Handle, HelpCommand, HelpFile, HelpContext)
@@ -309,11 +309,11 @@ Public Class VB6CommonDialog
         InitializeFileDialog(dlg)
 
         ' special properties used in Open and Save dialogs
-        dlg.Multiselect = ((Flags And MSComDlg.OpenFileDialogFlagsConstants.cdlOFNAllowMultiselect) <> 0)
-        dlg.CheckFileExists = ((Flags And MSComDlg.OpenFileDialogFlagsConstants.cdlOFNFileMustExist) <> 0)
+        dlg.Multiselect = ((Flags And MSComDlg.FileOpenConstants.cdlOFNAllowMultiselect) <> 0)
+        dlg.CheckFileExists = ((Flags And MSComDlg.FileOpenConstants.cdlOFNFileMustExist) <> 0)
         ' cdlOFNHideReadOnly is inverted: the checkbox shows unless the flag is set.
-        dlg.ShowReadOnly = ((Flags And MSComDlg.OpenFileDialogFlagsConstants.cdlOFNHideReadOnly) = 0)
-        dlg.ReadOnlyChecked = ((Flags And MSComDlg.OpenFileDialogFlagsConstants.cdlOFNReadOnly) <> 0)
+        dlg.ShowReadOnly = ((Flags And MSComDlg.FileOpenConstants.cdlOFNHideReadOnly) = 0)
+        dlg.ReadOnlyChecked = ((Flags And MSComDlg.FileOpenConstants.cdlOFNReadOnly) <> 0)
 
         If ShowCommonDialog(dlg) Then
             If Not dlg.Multiselect Then
@@ -322,9 +322,9 @@ Public Class VB6CommonDialog
 
                 ' copy back the readonly status
                 If dlg.ReadOnlyChecked Then
-                    Flags = Flags Or MSComDlg.OpenFileDialogFlagsConstants.cdlOFNReadOnly
+                    Flags = Flags Or MSComDlg.FileOpenConstants.cdlOFNReadOnly
                 Else
-                    Flags = Flags And Not MSComDlg.OpenFileDialogFlagsConstants.cdlOFNReadOnly
+                    Flags = Flags And Not MSComDlg.FileOpenConstants.cdlOFNReadOnly
                 End If
             Else
                 ' for multi-select dialogs...
@@ -332,7 +332,7 @@ Public Class VB6CommonDialog
                 ' In Explorer style, FileName becomes the full path of the first file, followed by
                 ' the other file names, each preceded by a null char. For example: "C:\d\a.txt" &
                 ' NullChar & "b.txt".
-                If (Flags And MSComDlg.OpenFileDialogFlagsConstants.cdlOFNExplorer) <> 0 Then
+                If (Flags And MSComDlg.FileOpenConstants.cdlOFNExplorer) <> 0 Then
                     ' with Explorer-style dialog
                     sb.Append(dlg.FileNames(0))
                     For index As Int32 = 1 To dlg.FileNames.Length - 1
@@ -450,8 +450,8 @@ Public Class VB6CommonDialog
         InitializeFileDialog(dlg)
 
         ' special properties used in Open and Save dialogs
-        dlg.CheckFileExists = ((Flags And MSComDlg.FileDialogFlagsConstants.cdlOFNCreatePrompt) <> 0)
-        dlg.OverwritePrompt = ((Flags And MSComDlg.SaveFileDialogFlagsConstants.cdlOFNOverwritePrompt) <> 0)
+        dlg.CheckFileExists = ((Flags And MSComDlg.FileOpenConstants.cdlOFNCreatePrompt) <> 0)
+        dlg.OverwritePrompt = ((Flags And MSComDlg.FileOpenConstants.cdlOFNOverwritePrompt) <> 0)
 
         If ShowCommonDialog(dlg) Then
             ' we have a result

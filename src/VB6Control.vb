@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Windows.Forms
 
 Imports VBLibrary.Events
-Imports VBRUN
+Imports VBLibrary.VBRUN
 
 ''' <summary>Classe base para todos os controles migrados do VB6.</summary>
 <ToolboxItem(False)>

@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 
-Friend Class VB6ControlArray
+Partial Friend Class VB6ControlArray
     Inherits Component
 
     <DebuggerNonUserCode()> _

@@ -1,4 +1,4 @@
-Imports VBRUN
+Imports VBLibrary.VBRUN
 Imports System.ComponentModel
 
 ''' <summary>

@@ -862,11 +862,11 @@ Public Class VB6Data
     End Property
     Private _mousePointer As VBRUN.MousePointerConstants
     <Browsable(False), DefaultValue(VBRUN.MousePointerConstants.vbDefault)>
-    Public Property MousePointer As Global.VBRUN.MousePointerConstants
+    Public Property MousePointer As Global.VBLibrary.VBRUN.MousePointerConstants
         Get
             Return _mousePointer
         End Get
-        Set(value As Global.VBRUN.MousePointerConstants)
+        Set(value As Global.VBLibrary.VBRUN.MousePointerConstants)
             ' The cursor is applied with the current icon before the pointer is stored.
             VB6Utils.SetMouseCursor(Me, value, _mouseIcon)
             _mousePointer = value

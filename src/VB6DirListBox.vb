@@ -3,7 +3,7 @@
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Text.RegularExpressions
-Imports VBRUN
+Imports VBLibrary.VBRUN
 Imports VBLibrary.Events
 
 #End Region

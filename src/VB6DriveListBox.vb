@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports System.Drawing.Design
-Imports VBRUN
+Imports VBLibrary.VBRUN
 Imports System.Drawing
 Imports System.Security.Permissions
 Imports System.IO

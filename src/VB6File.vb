@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.IO
-Imports Scripting
+Imports VBLibrary.Scripting
 
 <VB6Object("Scripting.File", DefaultMember:="Path")>
 Public Class VB6File

@@ -1146,7 +1146,7 @@ Public Class VB6FileListBox
 	''' Empty because ObjectIsInitializing already starts True. Calling BeginInit again after
 	''' EndInit does not suspend refreshing.
 	''' </summary>
-	Public Sub BeginInit() Implements ComponentModel.ISupportInitialize.BeginInit
+	Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
 	End Sub
 
 	''' <summary>
@@ -1154,7 +1154,7 @@ Public Class VB6FileListBox
 	''' skip disk access until the flag below is cleared, so this refresh is the first real
 	''' listing.
 	''' </summary>
-	Public Sub EndInit() Implements ComponentModel.ISupportInitialize.EndInit
+	Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
 		' Track the end of initialization of this UC
 		Me.ObjectIsInitializing = False
 

@@ -5,7 +5,7 @@ Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Forms
 
-Imports VBRUN
+Imports VBLibrary.VBRUN
 
 Imports VBLibrary.Events
 

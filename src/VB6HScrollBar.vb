@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports VBRUN
+Imports VBLibrary.VBRUN
 
 ''' <summary>
 ''' Wraps HScrollBar with Short Min, Max and Value. Min may be larger than Max: the base control

@@ -514,9 +514,8 @@ Partial Public Class VB6Helpers
 
     Public Shared Sub FileWrite(ByVal fileNumber As Int32,
                                 ByVal ParamArray args() As Object)
-      ' Goes straight to FileSystem.FileWrite, unlike its neighbours: strings are quoted and items
-      ' separated by commas, so FileInput can read them back.
-      FileSystem.FileWrite(fileNumber, args)
+      ' Strings are quoted and items separated by commas, so FileInput can read them back.
+      VB6FileMethods.FileWrite6(fileNumber, args)
     End Sub
 
 #End Region

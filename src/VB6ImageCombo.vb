@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports VBRUN
+Imports VBLibrary.VBRUN
 Imports VBLibrary.Events
 
 ''' <summary>

@@ -23,7 +23,7 @@ Public Class VB6Line
         ' Nothing is drawn in design mode, when the line is hidden, or when the style is
         ' transparent.
         If VB6Utils.IsDesignMode OrElse Not Me.Visible OrElse _
-            Me.BorderStyle = VBRUN.BorderStyleConstants.vbBSTransparent Then Exit Sub
+            Me.BorderStyle = VBRUN.BorderStyleConstants.vbTransparent Then Exit Sub
 
         Dim controlContainer As IVB6ControlContainer = VB6Utils.GetControlContainer(Me)
         ' When no container is found and the line sits on a TabPage, the page's parent VB6SSTab is

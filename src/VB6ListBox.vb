@@ -182,7 +182,7 @@ Public Class VB6ListBox
         End If
         ' A nonzero length converts to True.
         If txt.Length Then
-            data.SetData(txt.ToString, VB6CustomFormatConstants.vbCFText)
+            data.SetData(txt.ToString, VBRUN.ClipBoardConstants.vbCFText)
             effects = DragDropEffects.Copy Or DragDropEffects.Move
         End If
     End Sub
@@ -205,7 +205,7 @@ Public Class VB6ListBox
 
     Protected Overrides Sub OnDragEnter(ByVal e As DragEventArgs)
         MyBase.OnDragEnter(e)
-        ProcessDragOver(e, DragOverConstants.vbEnter)
+        ProcessDragOver(e, VBRUN.DragOverConstants.vbEnter)
     End Sub
 
     Protected Overrides Sub OnDragLeave(ByVal e As EventArgs)
@@ -213,12 +213,12 @@ Public Class VB6ListBox
         ' DragLeave carries no DragEventArgs, so one is built with CreateDragEventArgs to send the
         ' vbLeave state down the same OLEDragOver path.
         Dim args As DragEventArgs = CreateDragEventArgs()
-        ProcessDragOver(args, DragOverConstants.vbLeave)
+        ProcessDragOver(args, VBRUN.DragOverConstants.vbLeave)
     End Sub
 
     Protected Overrides Sub OnDragOver(ByVal e As DragEventArgs)
         MyBase.OnDragOver(e)
-        ProcessDragOver(e, DragOverConstants.vbOver)
+        ProcessDragOver(e, VBRUN.DragOverConstants.vbOver)
     End Sub
 
     Protected Overrides Sub OnHelpRequested(ByVal e As System.Windows.Forms.HelpEventArgs)

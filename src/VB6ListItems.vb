@@ -1,4 +1,4 @@
-Imports MSComctlLib
+Imports VBLibrary.MSComctlLib
 Imports VBGeneration
 Imports System.Drawing.Imaging
 Imports System.Collections.Generic

@@ -184,7 +184,7 @@ Public Class VB6MSComm
         End Set
     End Property
 
-    <Category("Behavior"), DefaultValue(GetType(MSCommLib.HandshakingConstants), "0")> _
+    <Category("Behavior"), DefaultValue(GetType(MSCommLib.HandshakeConstants), "0")> _
     Public Property Handshaking() As MSCommLib.HandshakeConstants
         Get
             Return _control.Handshaking

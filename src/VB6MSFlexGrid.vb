@@ -888,7 +888,7 @@ Partial Public Class VB6MSFlexGrid
         End Set
     End Property
     <System.ComponentModel.Category("Behavior")> _
-    <System.ComponentModel.DefaultValue(MSFlexGridLib.ScrollBarsSettings.flexScrollBoth)> _
+    <System.ComponentModel.DefaultValue(MSFlexGridLib.ScrollBarsSettings.flexScrollBarBoth)> _
     Public Property ScrollBars() As MSFlexGridLib.ScrollBarsSettings
         Get
             ' The enums are converted by numeric value in both directions, so the flex settings

@@ -93,7 +93,7 @@ Imports System.Windows.Forms
 		MyBase.OnLoad(e)
 		Dim test As MdiClient = MdiClientWindow
 		If VB6MdiForm.PendingMdiChildForm IsNot Nothing Then
-			VB6MdiForm.PendingMdiChildForm.Show(Data.ClosingReason.None, Nothing)
+			VB6MdiForm.PendingMdiChildForm.Show(VBRUN.FormShowConstants.vbModeless, Nothing)
 		End If
 	End Sub
 

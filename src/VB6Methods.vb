@@ -1509,7 +1509,7 @@ Public Module VB6Methods
             ' A fixed string is measured by the length of its Value string.
             Return Len6(DirectCast(value, IVB6FixedString).Value)
         ElseIf TypeOf value Is AutoStringBuilder Then
-            Return Len6(DirectCast(value, AutoStringBuilder).Buffer.Length)
+            Return Len6(DirectCast(value, AutoStringBuilder))
         ElseIf TypeOf value Is Decimal Then
             ' A boxed Decimal or Double is measured by its text form; for example, 12.5 gives 4,
             ' not the byte size the typed overloads report.

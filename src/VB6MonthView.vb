@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports VBRUN
+Imports VBLibrary.VBRUN
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Runtime.CompilerServices
@@ -356,7 +356,7 @@ Public Class VB6MonthView
             End If
 
             ' retrieve bolded dates for this period
-            GetDayBoldEventDispatcher.Raise(Me, "GetDayBold", display.Start, CType(daCount, Int16), daBolds)
+            VB6GetDayBoldEventDispatcher.Raise(Me, "GetDayBold", display.Start, CType(daCount, Int16), daBolds)
         End If
 
         ' update the bolded dates
@@ -851,7 +851,7 @@ Public Class VB6MonthView
         End Set
     End Property
 
-    <Browsable(False), DefaultValue(MSComCtl2.MousePointerConstants.MousePointerDefault)>
+    <Browsable(False), DefaultValue(MSComCtl2.MousePointerConstants.cc2Default)>
     Public Overloads Property MousePointer() As MSComCtl2.MousePointerConstants Implements IVB6Control.MousePointer
         Get
             Return Me._mousePointer

@@ -40,7 +40,7 @@ Public Class VB6Nodes
         ' get node collection and starting index
         If (relative IsNot Nothing) AndAlso Not VB6VariantMethods.IsNull6(relative) Then
             Dim relativeTo As TreeNode = Me.FindItem(relative, True).Object
-            If relationship = TvwRelationshipConstants.tvwChild Then
+            If relationship = MSComctlLib.TreeRelationshipConstants.tvwChild Then
                 col = relativeTo.Nodes
                 sorted = Me.FindVB6Item(relativeTo).Sorted
             ElseIf relativeTo.Parent IsNot Nothing Then
@@ -48,17 +48,17 @@ Public Class VB6Nodes
                 sorted = Me.FindVB6Item(relativeTo.Parent).Sorted
             End If
             Select Case relationship
-                Case TvwRelationshipConstants.tvwFirst
+                Case MSComctlLib.TreeRelationshipConstants.tvwFirst
                     index = 0
-                Case TvwRelationshipConstants.tvwNext
+                Case MSComctlLib.TreeRelationshipConstants.tvwNext
                     ' For example, with the relative at position 2, tvwNext inserts at 3.
                     ' tvwPrevious inserts at 2 and pushes the relative to 3. Other relationships
                     ' keep -1, which appends the node.
                     index = relativeTo.Index + 1
-                Case TvwRelationshipConstants.tvwPrevious
+                Case MSComctlLib.TreeRelationshipConstants.tvwPrevious
                     index = relativeTo.Index
             End Select
-        ElseIf relationship = TvwRelationshipConstants.tvwFirst Then
+        ElseIf relationship = MSComctlLib.TreeRelationshipConstants.tvwFirst Then
             index = 0
         End If
         ' if in sorted order find the proper place

@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.ComponentModel
-Imports MSComctlLib
+Imports VBLibrary.MSComctlLib
 
 ''' <summary>
 ''' The default text colour is declared as the system colour value &amp;H80000012, which matches the

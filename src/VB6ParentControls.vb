@@ -1,5 +1,5 @@
 Imports System.Runtime.InteropServices
-Imports VBRUN
+Imports VBLibrary.VBRUN
 
 <VB6Object("VBRUN.ParentControls", DefaultMember:="Item")> _
 Public Class VB6ParentControls

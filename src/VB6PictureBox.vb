@@ -580,7 +580,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     ''' the drawing.
     ''' </summary>
     Private Sub IVB6DragDropSource_OLECompleteDrag(ByRef effects As Integer) Implements IVB6DragDropSource.OLECompleteDrag
-        If effects = DropEffect.Move Then Picture = Nothing
+        If effects = VBRUN.OLEDropEffectConstants.vbDropEffectMove Then Picture = Nothing
     End Sub
 
     Private Sub IVB6DragDropSource_OLEGiveFeedback(ByRef effects As Integer, ByRef defaultCursors As Boolean) Implements IVB6DragDropSource.OLEGiveFeedback
@@ -594,7 +594,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     Private Sub IVB6DragDropSource_OLEStart(ByRef data As VB6DataObject, ByRef effects As Integer) Implements IVB6DragDropSource.OLEStart
         If Picture IsNot Nothing Then
             data.SetData(Picture, 2)
-            effects = DropEffect.Copy + DropEffect.Move
+            effects = VBRUN.OLEDropEffectConstants.vbDropEffectCopy Or VBRUN.OLEDropEffectConstants.vbDropEffectMove
         End If
     End Sub
 

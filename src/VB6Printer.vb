@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Drawing.Printing
 Imports System.Windows.Forms
-Imports VBRUN
+Imports VBLibrary.VBRUN
 Imports System.Runtime.InteropServices
 
 ' VB6 printer class.

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports VBLibrary.Events
 Imports VBLibrary.VB6Utils
 Imports VBLibrary.VB6Errors
-Imports MSComctlLib
+Imports VBLibrary.MSComctlLib
 
 ''' <summary>
 ''' Represents a VB6 Control: ProgressBar.

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.ComponentModel
 Imports System.Windows.Forms
-Imports Threed
+Imports VBLibrary.Threed
 Imports VBLibrary.Events
 Imports VB = Microsoft.VisualBasic
 

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
-Imports VBRUN
+Imports VBLibrary.VBRUN
 Imports VBLibrary.Events
-Imports Threed
+Imports VBLibrary.Threed
 
 ''' <summary>
 ''' The VB6Object attribute routes the legacy AutoSize member to AutoSize6 and makes Caption the
@@ -167,10 +167,10 @@ Public Class VB6SSPanel
 
     ''' <summary>
     ''' Paints the flood display over the base control's painting. It runs on every paint and after
-    ''' each change to a flood property. It does nothing while FloodType is ssFloodNone.
+    ''' each change to a flood property. It does nothing while FloodType is ssNoneFlood.
     ''' </summary>
     Private Sub UpdatePercentage(ByVal gr As Graphics)
-        If Me.FloodType = Constants_FloodType.ssFloodNone Then
+        If Me.FloodType = Constants_FloodType.ssNoneFlood Then
             Return
         End If
 
@@ -188,7 +188,7 @@ Public Class VB6SSPanel
 
         ' At 0% nothing is filled, but the background has already been erased, and the "0%" text
         ' is still drawn if FloodShowPct is set.
-        If Me.FloodType <> Constants_FloodType.ssFloodNone AndAlso Me.FloodPercent > 0 Then
+        If Me.FloodType <> Constants_FloodType.ssNoneFlood AndAlso Me.FloodPercent > 0 Then
             Using br As New SolidBrush(Me.FloodColor)
                 Dim v As Integer
                 Select Case Me.FloodType
@@ -500,10 +500,10 @@ Public Class VB6SSPanel
                 ' reads FloodType, not the new value.
                 Me._floodType = value
                 Me.UpdatePercentage()
-                ' UpdatePercentage returns early for ssFloodNone without erasing anything. Refresh
+                ' UpdatePercentage returns early for ssNoneFlood without erasing anything. Refresh
                 ' is what repaints the control and removes the previous fill. Without it the old
                 ' bar or circle stays on screen until the next paint.
-                If value = Constants_FloodType.ssFloodNone Then
+                If value = Constants_FloodType.ssNoneFlood Then
                     Refresh()
                 End If
             End If

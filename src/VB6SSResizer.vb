@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports ActiveResizer
+Imports VBLibrary.ActiveResizer
 Imports VBLibrary.Events
 
 ''' <summary>
@@ -88,9 +88,9 @@ Public Class VB6SSResizer
         For Each controlInfo As ControlInfo In _controlInfos.Values
             Dim ctrl As Control = controlInfo.Control
 
-            ' With ssOnlyThisContainer, only controls whose direct parent is the resizer's
+            ' With ssSiblings, only controls whose direct parent is the resizer's
             ' container are scaled.
-            If ResizeStyle = Constants_ResizeStyle.ssOnlyThisContainer AndAlso ctrl.Parent IsNot ContainerControl Then
+            If ResizeStyle = Constants_ResizeStyle.ssSiblings AndAlso ctrl.Parent IsNot ContainerControl Then
                 Continue For
             End If
 

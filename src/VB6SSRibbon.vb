@@ -2,7 +2,7 @@ Option Explicit On
 Option Strict On
 
 Imports System.ComponentModel
-Imports Threed
+Imports VBLibrary.Threed
 
 ''' <summary>
 ''' The defaults listed here for GroupAllowAllUp and GroupNumber must match the field initializers

@@ -1,4 +1,4 @@
-Imports TabDlg
+Imports VBLibrary.TabDlg
 Imports System.ComponentModel
 Imports VBLibrary.Events
 
@@ -53,7 +53,7 @@ Public Class VB6SSTab
     Private _ignoreClickEvent As Boolean
     Private _ignoreOnSelecting As Boolean
     Private _mouseIcon As Icon
-    Private _mousePointer As MousePointerConstants
+    Private _mousePointer As VBRUN.MousePointerConstants
     Private _objectIsInitializing As Boolean = True
     Private _oleDropMode As VBRUN.OLEDropConstants
     ''' <summary>
@@ -822,12 +822,12 @@ Public Class VB6SSTab
         End Set
     End Property
 
-    <Browsable(False), DefaultValue(MousePointerConstants.vbDefault)> _
-    Public Property MousePointer() As MousePointerConstants
+    <Browsable(False), DefaultValue(VBRUN.MousePointerConstants.vbDefault)> _
+    Public Property MousePointer() As VBRUN.MousePointerConstants
         Get
             Return _mousePointer
         End Get
-        Set(ByVal value As MousePointerConstants)
+        Set(ByVal value As VBRUN.MousePointerConstants)
             VB6Utils.SetMouseCursor(Me, CInt(value), _mouseIcon)
             _mousePointer = value
         End Set

@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports System.Windows.Forms.Design
-Imports ActiveTransition
+Imports VBLibrary.ActiveTransition
 
 <ToolboxItem(False)> _
 <VB6Object("ActiveTransition.SSTransition", DefaultMember:="Caption", DefaultPropertyValues:="BackColor=&H8000000F", IgnoreMembers:="AutoSize|MouseIcon|Picture*.|Locked", TranslateMembers:="AutoSize=AutoSize6")> _

@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports VBRUN
+Imports VBLibrary.VBRUN
 Imports Forms = System.Windows.Forms
 
 ' https://msdn.microsoft.com/en-us/library/office/aa265498(v=office.60).aspx

@@ -148,7 +148,7 @@ Public Class VB6Shape
 			End If
 
 			' The border is drawn after the fill so it stays on top of it.
-			If (Me.BorderStyle <> VBRUN.BorderStyleConstants.vbBSNone) Then
+			If (Me.BorderStyle <> VBRUN.BorderStyleConstants.vbTransparent) Then
 
 				Using borderPen As System.Drawing.Pen = VB6Utils.CreatePen(Me.BorderColor, Me.BorderWidth, VB6Utils.VB6BorderStyleToNetDrawStyle(Me.BorderStyle), VBRUN.DrawModeConstants.vbBlackness, Nothing, VBRUN.FillStyleConstants.vbFSTransparent, System.Drawing.Drawing2D.LineCap.Flat)
 					Select Case Me.Shape

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports VBLibrary.Events
-Imports VBRUN
-Imports MSComctlLib
+Imports VBLibrary.VBRUN
+Imports VBLibrary.MSComctlLib
 
 ''' <summary>
 ''' Legacy slider over TrackBar. The base control always holds an ascending range, while Min, Max
@@ -43,7 +43,7 @@ Public Class VB6Slider
     Private _dragMode As DragModeConstants
     Private _mousePointer As MSComctlLib.MousePointerConstants
     Private _mouseIcon As Icon
-    Private _oleDropMode As OLEDropConstants
+    Private _oleDropMode As VBRUN.OLEDropConstants
     ' True if min and max values are inverted for the bar.
     ' VB6 keeps values as set by user (eg. Minimum = 10, Maximum = 0).
     Private _minMaxInverted As Boolean
@@ -107,19 +107,19 @@ Public Class VB6Slider
 
     Protected Overrides Sub OnDragEnter(e As DragEventArgs)
         MyBase.OnDragEnter(e)
-        ProcessDragOver(e, DragOverConstants.vbEnter)
+        ProcessDragOver(e, VBRUN.DragOverConstants.vbEnter)
     End Sub
 
     Protected Overrides Sub OnDragLeave(e As EventArgs)
         MyBase.OnDragLeave(e)
         ' DragLeave carries no DragEventArgs, so an empty set is built for the vbLeave dispatch.
         Dim data As DragEventArgs = VB6Utils.CreateDragEventArgs()
-        ProcessDragOver(data, DragOverConstants.vbLeave)
+        ProcessDragOver(data, VBRUN.DragOverConstants.vbLeave)
     End Sub
 
     Protected Overrides Sub OnDragOver(e As DragEventArgs)
         MyBase.OnDragOver(e)
-        ProcessDragOver(e, DragOverConstants.vbOver)
+        ProcessDragOver(e, VBRUN.DragOverConstants.vbOver)
     End Sub
 
     Protected Overrides Sub OnGotFocus(e As EventArgs)
@@ -213,7 +213,7 @@ Public Class VB6Slider
     End Sub
 
 
-    Private Sub ProcessDragOver(e As DragEventArgs, state As DragOverConstants)
+    Private Sub ProcessDragOver(e As DragEventArgs, state As VBRUN.DragOverConstants)
         VB6Utils.DispatchOLEDragOverEvent(Me, e, state)
     End Sub
 
@@ -468,15 +468,15 @@ Public Class VB6Slider
 
 
     <Category("Behavior"), DefaultValue(0), Localizable(True)>
-    Public Property OLEDropMode As OLEDropConstants Implements IVB6Control.OLEDropMode
+    Public Property OLEDropMode As VBRUN.OLEDropConstants Implements IVB6Control.OLEDropMode
         Get
             Return _oleDropMode
         End Get
-        Set(value As OLEDropConstants)
+        Set(value As VBRUN.OLEDropConstants)
             _oleDropMode = value
             ' Any mode other than none turns on AllowDrop. Without it, the OnDrag overrides below
             ' never run.
-            AllowDrop = (value <> OLEDropConstants.vbOLEDropNone)
+            AllowDrop = (value <> VBRUN.OLEDropConstants.vbOLEDropNone)
         End Set
     End Property
 

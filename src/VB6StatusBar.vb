@@ -2,7 +2,7 @@ Imports VBLibrary.Events
 Imports System.Windows.Forms
 Imports System.Drawing
 Imports System.ComponentModel
-Imports MSComctlLib
+Imports VBLibrary.MSComctlLib
 
 ''' <summary>
 ''' The pattern matches every member name that does not begin with one of the listed names, so

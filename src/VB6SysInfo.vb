@@ -115,25 +115,25 @@ Public Class VB6SysInfo
     ''' </summary>
     Private Sub m_Subclasser_CallBackProc(ByRef m As System.Windows.Forms.Message) Handles _subclasser.CallBackProc
         Select Case m.Msg
-            Case APIDirectory.WM_TIMECHANGE
+            Case Win32.WM_TIMECHANGE
                 VB6EventDispatcher.Raise(Me, "TimeChanged")
 
-            Case APIDirectory.WM_SETTINGCHANGE
+            Case Win32.WM_SETTINGCHANGE
                 ' CShort throws OverflowException if the wParam value does not fit in a Short.
                 VB6SettingChangedEventDispatcher.Raise(Me, "SettingChanged", CShort(m.WParam.ToInt32))
 
-            Case APIDirectory.WM_SYSCOLORCHANGE
+            Case Win32.WM_SYSCOLORCHANGE
                 VB6EventDispatcher.Raise(Me, "SysColorsChanged")
 
-            Case APIDirectory.WM_DEVMODECHANGE
+            Case Win32.WM_DEVMODECHANGE
                 VB6EventDispatcher.Raise(Me, "DevModeChanged")
 
-            Case APIDirectory.WM_DISPLAYCHANGE
+            Case Win32.WM_DISPLAYCHANGE
                 VB6EventDispatcher.Raise(Me, "DisplayChanged")
 
-            Case APIDirectory.WM_POWERBROADCAST
+            Case Win32.WM_POWERBROADCAST
                 Select Case m.WParam.ToInt32
-                    Case APIDirectory.PBT_APMQUERYSUSPEND
+                    Case Win32.PBT_APMQUERYSUSPEND
 
                         'This message provides an opportunity for applications and
                         'kernel-mode drivers to halt system shutdown.
@@ -150,10 +150,10 @@ Public Class VB6SysInfo
                             m.Result = CType(&H424D5144, IntPtr) 'Deny query
                         End If
 
-                    Case APIDirectory.PBT_APMSUSPEND
+                    Case Win32.PBT_APMSUSPEND
                         'The computer is about to enter a suspended state.
                         VB6EventDispatcher.Raise(Me, "PowerSuspend")
-                    Case APIDirectory.PBT_APMRESUMECRITICAL, APIDirectory.PBT_APMRESUMESUSPEND, 18
+                    Case Win32.PBT_APMRESUMECRITICAL, Win32.PBT_APMRESUMESUSPEND, 18
                         'The system is resuming from a suspended state.
                         'This message is sent after PBT_APMRESUMECRITICAL if the system
                         'has been suspended for more than two minutes.
@@ -163,7 +163,7 @@ Public Class VB6SysInfo
                         'A change in the power status of the computer has been detected.
                         VB6EventDispatcher.Raise(Me, "PowerStatusChanged")
                 End Select
-            Case APIDirectory.WM_DEVICECHANGE
+            Case Win32.WM_DEVICECHANGE
                 'Used by devices to detect a disk change
 
                 'Key variables used for passing information to our
@@ -183,7 +183,7 @@ Public Class VB6SysInfo
 
                     'Grab just the essential header information and put it into the header class object.
                     Try
-                        If DBHEADER.dbcc_devicetype = APIDirectory.DBT_DEVTYP_DEVICEINTERFACE Then
+                        If DBHEADER.dbcc_devicetype = Win32.DBT_DEVTYP_DEVICEINTERFACE Then
                             'Grab the device interface data and put it into the device interface class object.
                             DBDEVICEINTERFACE = New DEV_BROADCAST_DEVICEINTERFACE()
                             ' The name field begins 28 bytes in, after three 4-byte fields and the
@@ -194,7 +194,7 @@ Public Class VB6SysInfo
 
                             Marshal.PtrToStructure(m.LParam, DBDEVICEINTERFACE)
                             DeviceData = New [String](DBDEVICEINTERFACE.dbcc_name, 0, iLen)
-                        ElseIf DBHEADER.dbcc_devicetype = APIDirectory.DBT_DEVTYP_VOLUME Then
+                        ElseIf DBHEADER.dbcc_devicetype = Win32.DBT_DEVTYP_VOLUME Then
                             'Grab the logical volumne data and put it into the device interface class object.
                             DBVOLUME = New DEV_BROADCAST_VOLUME
                             Marshal.PtrToStructure(m.LParam, DBVOLUME)

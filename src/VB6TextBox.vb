@@ -900,7 +900,7 @@ Public Class VB6TextBox
         ' A drag offers only the selected text, allowing copy or move. With nothing selected, data
         ' and effects are left as they came in.
         If Me.SelectedText.Length > 0 Then
-            data.SetData(Me.SelectedText, VB6ClipboardConstants.vbCFText)
+            data.SetData(Me.SelectedText, VBRUN.ClipBoardConstants.vbCFText)
             effects = VBRUN.OLEDropEffectConstants.vbDropEffectCopy Or VBRUN.OLEDropEffectConstants.vbDropEffectMove
         End If
     End Sub

@@ -3,7 +3,7 @@
 Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions
-Imports Scripting
+Imports VBLibrary.Scripting
 
 #End Region
 

@@ -4,8 +4,8 @@ Option Infer Off
 Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports VBRUN
-Imports MSComctlLib
+Imports VBLibrary.VBRUN
+Imports VBLibrary.MSComctlLib
 Imports VBLibrary.Events
 
 ''' <summary>
@@ -26,7 +26,7 @@ Public Class VB6Toolbar
 	Private _buttonWidth As Single = 824
 	Private _helpFile As String = ""
 	Private _imageList As VB6ImageList
-	Private _oleDropMode As OLEDropConstants
+	Private _oleDropMode As VBRUN.OLEDropConstants
 	Private _textAlignment As ToolbarTextAlignConstants
 	Private WithEvents _toolStrip As ToolStrip
 
@@ -187,16 +187,16 @@ Public Class VB6Toolbar
 	End Sub
 
 	Protected Overridable Sub InnerControl_DragEnter(ByVal sender As Object, ByVal e As DragEventArgs) Handles InnerControl.DragEnter
-		VB6Utils.DispatchOLEDragOverEvent(Me, e, DragOverConstants.vbEnter)
+		VB6Utils.DispatchOLEDragOverEvent(Me, e, VBRUN.DragOverConstants.vbEnter)
 	End Sub
 
 	Protected Overridable Sub InnerControl_DragLeave(ByVal sender As Object, ByVal e As EventArgs) Handles InnerControl.DragLeave
 		Dim args As DragEventArgs = VB6Utils.CreateDragEventArgs()
-		VB6Utils.DispatchOLEDragOverEvent(Me, args, DragOverConstants.vbLeave)
+		VB6Utils.DispatchOLEDragOverEvent(Me, args, VBRUN.DragOverConstants.vbLeave)
 	End Sub
 
 	Protected Overridable Sub InnerControl_DragOver(ByVal sender As Object, ByVal e As DragEventArgs) Handles InnerControl.DragOver
-		VB6Utils.DispatchOLEDragOverEvent(Me, e, DragOverConstants.vbOver)
+		VB6Utils.DispatchOLEDragOverEvent(Me, e, VBRUN.DragOverConstants.vbOver)
 	End Sub
 
 	Public Sub MoveControlOverButton(ByVal ctrl As IVB6Control, ByVal button As VB6Button, Optional ByVal resizeControl As Boolean = False)
@@ -482,14 +482,14 @@ Public Class VB6Toolbar
 	<Category("Behavior")>
 	<DefaultValue(0)>
 	<Localizable(True)>
-	Public Property OLEDropMode() As OLEDropConstants
+	Public Property OLEDropMode() As VBRUN.OLEDropConstants
 		Get
 			Return _oleDropMode
 		End Get
-		Set(ByVal value As OLEDropConstants)
+		Set(ByVal value As VBRUN.OLEDropConstants)
 			_oleDropMode = value
 			' Any mode other than vbOLEDropNone enables dropping.
-			Me.AllowDrop = value <> OLEDropConstants.vbOLEDropNone
+			Me.AllowDrop = value <> VBRUN.OLEDropConstants.vbOLEDropNone
 		End Set
 	End Property
 

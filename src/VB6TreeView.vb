@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports VBLibrary.Events
-Imports VBRUN
+Imports VBLibrary.VBRUN
 
 <DefaultEvent("BeforeLabelEdit"), ToolboxBitmap(GetType(TreeView)), ToolboxItem(True),
  VB6Object("MSComctlLib.TreeView", AlternateName:="MSComctlLib.TreeCtrl.2", DefaultPropertyValues:="Indentation=566.9291,LabelEdit=0,LineStyle=0,Style=0", IgnoreMembers:="Negotiate")> _

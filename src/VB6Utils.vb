@@ -2494,7 +2494,7 @@ ByVal gr As Graphics)
          If componentContainer Is Nothing Then Return
       End If
 
-      Dim invalidComponents As List(Of ComponentModel.Component) = Nothing
+      Dim invalidComponents As List(Of System.ComponentModel.Component) = Nothing
       Dim netCont As Object = container
       Dim ssTab As VB6SSTab = TryCast(netCont, VB6SSTab)
       If Not ssTab Is Nothing Then
@@ -2514,7 +2514,7 @@ ByVal gr As Graphics)
       Next
 
       If invalidComponents IsNot Nothing Then
-         For Each comp As ComponentModel.Component In invalidComponents
+         For Each comp As System.ComponentModel.Component In invalidComponents
             componentContainer.Components6.Remove(comp)
          Next
       End If

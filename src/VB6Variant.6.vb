@@ -54,7 +54,7 @@ Partial Public Structure VB6Variant
     End Function
 
     Public Function Clone() As VB6Variant
-        Return New VB6Variant(Me)
+        Return New VB6Variant(CObj(Me))
     End Function
 
 #Region "StrToDbl"

@@ -606,7 +606,6 @@ Public Delegate Sub VB6WinsockErrorEventHandler(ByVal Number As Short, ByRef Des
 Public Delegate Sub VB6WinsockSendProgressEventHandler(ByVal bytesSent As Integer, ByVal bytesRemaining As Integer)
 
 Namespace Events
-Public Delegate Sub VB6ShortEventHandler(ByVal value As Short)
 ''' <summary>
 ''' Special handler for UserControl.AsyncRead support
 ''' </summary>
@@ -662,24 +661,6 @@ Public Delegate Sub VB6KeyEventHandler(ByRef keyCode As Short, ByRef shift As Sh
 Public Delegate Sub VB6KeyPressEventHandler(ByRef keyAscii As Short)
 Public Delegate Sub VB6LinkExecuteEventHandler(ByRef cmd As String, ByRef cancel As Short)
 Public Delegate Sub VB6ListItemEventHandler(ByVal item As VB6ListItem)
-Public Delegate Sub VB6MouseEventHandler(ByRef button As Short, ByRef shift As Short, ByRef x As Single, ByRef y As Single)
-Public Delegate Sub VB6NavigateErrorEventHandler(ByVal pDisp As Object, ByRef url As Object, ByRef frame As Object, ByRef statusCode As Object, ByRef cancel As Boolean)
-Public Delegate Sub VB6NewWindow2EventHandler(ByRef ppDisp As Object, ByRef cancel As Boolean)
-Public Delegate Sub VB6OLECompleteDragEventHandler(ByRef effect As Integer)
-Public Delegate Sub VB6OLEDragDropEventHandler(ByRef data As VB6DataObject, ByRef effect As Integer, ByRef button As Short, ByRef shift As Short, ByRef x As Single, ByRef y As Single)
-Public Delegate Sub VB6OLEDragOverEventHandler(ByRef data As VB6DataObject, ByRef effect As Integer, ByRef button As Short, ByRef shift As Short, ByRef x As Single, ByRef y As Single, ByRef state As Short)
-Public Delegate Sub VB6OLEGiveFeedbackEventHandler(ByRef effect As Integer, ByRef defaultCursors As Boolean)
-Public Delegate Sub VB6OLESetDataEventHandler(ByRef data As VB6DataObject, ByRef dataFormat As Short)
-Public Delegate Sub VB6OLEStartDragEventHandler(ByRef data As VB6DataObject, ByRef allowedEffects As Integer)
-Public Delegate Sub VB6PanelEventHandler(ByVal panel As VB6Panel)
-Public Delegate Sub VB6ProgressChangeEventHandler(ByVal progress As Integer, ByVal progressMax As Integer)
-Public Delegate Sub VB6QueryUnloadEventHandler(ByRef cancel As Short, ByRef unloadMode As Short)
-Public Delegate Sub VB6RemoteDataErrorEventHandler(ByVal number As Integer, ByRef description As String, ByVal scode As Integer, ByVal source As String, ByVal helpFile As String, ByVal helpContext As Integer, ByRef cancelDisplay As Boolean)
-Public Delegate Sub VB6SelChangeEventHandler(ByVal startDate As Date, ByVal endDate As Date, ByRef cancel As Boolean)
-Public Delegate Sub VB6SettingChangedEventHandler(ByVal item As Short)
-Public Delegate Sub VB6StringEventHandler(ByVal name As String)
-Public Delegate Sub VB6TreeNodeEventHandler(ByVal node As VB6Node)
-Public Delegate Sub VB6UpdatePageStatusEventHandler(ByVal pDisp As Object, ByRef nPage As Object, ByRef fDone As Object)
 Public Delegate Sub VB6ValidationErrorEventHandler(ByRef invalidText As String, ByRef startPosition As Short)
 Public Delegate Sub VB6WebBrowserObjectEventHandler(ByVal pDisp As Object)
 Public Delegate Sub VB6WindowClosingEventHandler(ByVal isChildWindow As Boolean, ByRef cancel As Boolean)

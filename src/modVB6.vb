@@ -1030,4 +1030,18 @@ Friend Class Win32
     Public Const WM_VSCROLL As Integer = &H115
     <SuppressMessage("Microsoft.Performance", "CA1823")>
     Public Const WM_WININICHANGE As Integer = &H1A
+    <SuppressMessage("Microsoft.Performance", "CA1823")>
+    Public Const WM_SETTINGCHANGE As Integer = WM_WININICHANGE
+    <SuppressMessage("Microsoft.Performance", "CA1823")>
+    Public Const PBT_APMQUERYSUSPEND As Integer = &H0
+    <SuppressMessage("Microsoft.Performance", "CA1823")>
+    Public Const PBT_APMSUSPEND As Integer = &H4
+    <SuppressMessage("Microsoft.Performance", "CA1823")>
+    Public Const PBT_APMRESUMECRITICAL As Integer = &H6
+    <SuppressMessage("Microsoft.Performance", "CA1823")>
+    Public Const PBT_APMRESUMESUSPEND As Integer = &H7
+    <SuppressMessage("Microsoft.Performance", "CA1823")>
+    Public Const DBT_DEVTYP_VOLUME As Integer = &H2
+    <SuppressMessage("Microsoft.Performance", "CA1823")>
+    Public Const DBT_DEVTYP_DEVICEINTERFACE As Integer = &H5
 End Class ' Class Win32

@@ -1,6 +1,6 @@
 Imports VBLibrary.VB6VBControlExtender
 Imports VB = Microsoft.VisualBasic
-Imports ms = System.Windows.Forms
+Imports Forms = System.Windows.Forms
 
 Namespace Events
 Public Class VB6EventDispatcher : Inherits VB6EventDispatcherBase
@@ -28,18 +28,18 @@ Public Class VB6DragDropEventDispatcher : Inherits VB6EventDispatcherBase
 	''' <summary>
 	''' source is by reference, so a handler can swap the control that the caller sees.
 	''' </summary>
-	Public Delegate Sub ArrayEventHandler(ByRef index As Int16, ByRef source As ms.Control, ByRef x As Single, ByRef y As Single)
-	Public Sub EventHandler(ByRef source As ms.Control, ByRef x As Single, ByRef y As Single)
+	Public Delegate Sub ArrayEventHandler(ByRef index As Int16, ByRef source As Forms.Control, ByRef x As Single, ByRef y As Single)
+	Public Sub EventHandler(ByRef source As Forms.Control, ByRef x As Single, ByRef y As Single)
 		Dim args() As Object = New Object() {source, x, y}
 
 		Interceptor.DispatchEvent(args)
 
-		source = CType(args(0), ms.Control)
+		source = CType(args(0), Forms.Control)
 		x = CSng(args(1))
 		y = CSng(args(2))
 	End Sub
 	Public Overrides Sub Dispatch(ByVal handler As [Delegate], ByVal index As Int16, ByVal ParamArray args() As Object)
-		Dim source As ms.Control = CType(args(0), ms.Control)
+		Dim source As Forms.Control = CType(args(0), Forms.Control)
 		Dim x As Single = CSng(args(1))
 		Dim y As Single = CSng(args(2))
 
@@ -51,20 +51,20 @@ Public Class VB6DragDropEventDispatcher : Inherits VB6EventDispatcherBase
 
 		args(0) = source : args(1) = x : args(2) = y
 	End Sub
-	Public Shared Sub Raise(ByVal sender As IVB6Component, ByVal eventName As String, ByRef source As ms.Control, ByRef x As Single, ByRef y As Single)
+	Public Shared Sub Raise(ByVal sender As IVB6Component, ByVal eventName As String, ByRef source As Forms.Control, ByRef x As Single, ByRef y As Single)
 		Dim args() As Object = New Object() {source, x, y}
 
 		VB6Utils.DispatchEvent(sender, eventName, args)
 
-		source = CType(args(0), ms.Control)
+		source = CType(args(0), Forms.Control)
 		x = CSng(args(1))
 		y = CSng(args(2))
 	End Sub
 End Class
 
 Public Class VB6DragOverEventDispatcher : Inherits VB6EventDispatcherBase
-	Public Delegate Sub ArrayEventHandler(ByRef index As Int16, ByRef source As ms.Control, ByRef x As Single, ByRef y As Single, ByRef state As Int16)
-	Public Sub EventHandler(ByRef source As ms.Control, ByRef x As Single, ByRef y As Single, ByRef state As Int16)
+	Public Delegate Sub ArrayEventHandler(ByRef index As Int16, ByRef source As Forms.Control, ByRef x As Single, ByRef y As Single, ByRef state As Int16)
+	Public Sub EventHandler(ByRef source As Forms.Control, ByRef x As Single, ByRef y As Single, ByRef state As Int16)
 		Dim args() As Object = New Object() {source, x, y, state}
 
 		Interceptor.DispatchEvent(args)
@@ -72,7 +72,7 @@ Public Class VB6DragOverEventDispatcher : Inherits VB6EventDispatcherBase
 		state = CShort(args(3))
 	End Sub
 	Public Overrides Sub Dispatch(ByVal handler As [Delegate], ByVal index As Int16, ByVal ParamArray args() As Object)
-		Dim source As ms.Control = CType(args(0), ms.Control)
+		Dim source As Forms.Control = CType(args(0), Forms.Control)
 		Dim x As Single = CSng(args(1))
 		Dim y As Single = CSng(args(2))
 		Dim state As Int16 = CShort(args(3))
@@ -85,12 +85,12 @@ Public Class VB6DragOverEventDispatcher : Inherits VB6EventDispatcherBase
 
 		args(0) = source : args(1) = x : args(2) = y : args(3) = state
 	End Sub
-	Public Shared Sub Raise(ByVal sender As IVB6Component, ByVal eventName As String, ByRef source As ms.Control, ByRef x As Single, ByRef y As Single, ByRef state As Int16)
+	Public Shared Sub Raise(ByVal sender As IVB6Component, ByVal eventName As String, ByRef source As Forms.Control, ByRef x As Single, ByRef y As Single, ByRef state As Int16)
 		Dim args() As Object = New Object() {source, x, y, state}
 
 		VB6Utils.DispatchEvent(sender, eventName, args)
 
-		source = CType(args(0), ms.Control)
+		source = CType(args(0), Forms.Control)
 		x = CSng(args(1))
 		y = CSng(args(2))
 		state = CShort(args(3))

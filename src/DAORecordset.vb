@@ -199,10 +199,13 @@ Public Class DAORecordset
         End Get
     End Property
 
-    Public ReadOnly Property Bookmark As Byte()
+    Public Property Bookmark As Byte()
         Get
             Return _obj.Bookmark
         End Get
+        Set(value As Byte())
+            _obj.Bookmark = value
+        End Set
     End Property
 
     Public ReadOnly Property Bookmarkable As Boolean

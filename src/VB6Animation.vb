@@ -41,24 +41,24 @@ Partial Public Class VB6Animation
     ''' Most of these events are raised by name through VB6EventDispatcher or VB6Utils. Renaming one
     ''' means changing the matching string as well.
     ''' </summary>
-    Public Event Click As VB6EventHandler Implements IVB6Control.Click
-    Public Event DblClick As VB6EventHandler Implements IVB6Control.DblClick
-    Public Event DragDrop As VB6DragDropEventHandler Implements IVB6Control.DragDrop
-    Public Event DragOver As VB6DragOverEventHandler Implements IVB6Control.DragOver
-    Public Shadows Event GotFocus As VB6EventHandler Implements IVB6Control.GotFocus
-    Public Shadows Event LostFocus As VB6EventHandler Implements IVB6Control.LostFocus
-    Public Event MouseDown As VB6MouseEventHandler Implements IVB6Control.MouseDown
-    Public Event MouseMove As VB6MouseEventHandler Implements IVB6Control.MouseMove
-    Public Event MouseUp As VB6MouseEventHandler Implements IVB6Control.MouseUp
-    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler Implements IVB6Control.OLECompleteDrag
-    Public Event OLEDragDrop As VB6OLEDragDropEventHandler Implements IVB6Control.OLEDragDrop
-    Public Event OLEDragOver As VB6OLEDragOverEventHandler Implements IVB6Control.OLEDragOver
-    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler Implements IVB6Control.OLEGiveFeedback
-    Public Event OLESetData As VB6OLESetDataEventHandler Implements IVB6Control.OLESetData
-    Public Event OLEStartDrag As VB6OLEStartDragEventHandler Implements IVB6Control.OLEStartDrag
-    Public Event Validate As VB6CancelEventHandler Implements IVB6Control.Validate
+    Public Event Click As VB6EventHandler
+    Public Event DblClick As VB6EventHandler
+    Public Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
+    Public Shadows Event GotFocus As VB6EventHandler
+    Public Shadows Event LostFocus As VB6EventHandler
+    Public Event MouseDown As VB6MouseEventHandler
+    Public Event MouseMove As VB6MouseEventHandler
+    Public Event MouseUp As VB6MouseEventHandler
+    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler
+    Public Event OLEDragDrop As VB6OLEDragDropEventHandler
+    Public Event OLEDragOver As VB6OLEDragOverEventHandler
+    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler
+    Public Event OLESetData As VB6OLESetDataEventHandler
+    Public Event OLEStartDrag As VB6OLEStartDragEventHandler
+    Public Event Validate As VB6CancelEventHandler
 
-    Public Sub Close() Implements IVB6Control.Close
+    Public Sub Close()
         ' Reading Handle creates the window if it does not exist yet. The repaint clears the last
         ' frame left after unloading.
         APIWrappers.UnloadAnimation(New HandleRef(Me, Handle))
@@ -77,7 +77,7 @@ Partial Public Class VB6Animation
         VB6Utils.Move(Of VB6Animation)(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag() Implements IClassicDragDrop.OLEDrag
+    Public Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
@@ -248,7 +248,7 @@ Partial Public Class VB6Animation
     Private _center As Boolean
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property Container() As Object
+    Public Property Container() As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -277,7 +277,7 @@ Partial Public Class VB6Animation
 
     <DefaultValue(GetType(Icon), Nothing)>
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-    Public Shadows Property DragIcon() As System.Drawing.Bitmap
+    Public Shadows Property DragIcon() As System.Drawing.Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -288,7 +288,7 @@ Partial Public Class VB6Animation
     Private _DragIcon As System.Drawing.Bitmap
 
     <DefaultValue(DragModeConstants.vbManual)>
-    Public Shadows Property DragMode() As DragModeConstants
+    Public Shadows Property DragMode() As DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -305,7 +305,7 @@ Partial Public Class VB6Animation
     ''' the designer so that only the normal Location and Size are serialized.
     ''' </summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Height() As Single
+    Public Shadows Property Height() As Single Implements IVB6Control.Height
         Get
             Return VB6Utils.GetHeight(Me)
         End Get
@@ -317,7 +317,7 @@ Partial Public Class VB6Animation
     <Category("Help")>
     <DefaultValue(0)>
     <Localizable(True)>
-    Public Property HelpContextID() As Integer
+    Public Property HelpContextID() As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -328,7 +328,7 @@ Partial Public Class VB6Animation
     Private _HelpContextID As Integer
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property hWnd() As Integer
+    Public ReadOnly Property hWnd() As Integer Implements IVB6Control.hWnd
         Get
             Return VB6Utils.GetControlHandle(Me)
         End Get
@@ -342,7 +342,7 @@ Partial Public Class VB6Animation
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Left() As Single
+    Public Shadows Property Left() As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -351,7 +351,7 @@ Partial Public Class VB6Animation
         End Set
     End Property
 
-    Public Overloads Property Name() As String
+    Public Overloads Property Name() As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -387,7 +387,7 @@ Partial Public Class VB6Animation
     Private _oleDropMode As VBRUN.OLEDropConstants
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property Parent() As Object
+    Public ReadOnly Property Parent() As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -396,7 +396,7 @@ Partial Public Class VB6Animation
     <Category("Misc")>
     <DefaultValue("")>
     <Localizable(True)>
-    Public Property ToolTipText() As String
+    Public Property ToolTipText() As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get
@@ -406,7 +406,7 @@ Partial Public Class VB6Animation
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Top() As Single
+    Public Shadows Property Top() As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Me)
         End Get
@@ -418,7 +418,7 @@ Partial Public Class VB6Animation
     <Category("Help")>
     <DefaultValue(0)>
     <Localizable(True)>
-    Public Property WhatsThisHelpID() As Integer
+    Public Property WhatsThisHelpID() As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get
@@ -429,7 +429,7 @@ Partial Public Class VB6Animation
     Private _WhatsThisHelpID As Integer
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Width() As Single
+    Public Shadows Property Width() As Single Implements IVB6Control.Width
         Get
             Return VB6Utils.GetWidth(Me)
         End Get

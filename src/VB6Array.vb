@@ -28,7 +28,7 @@ Public Class VB6Array(Of T)
 
 
     ' clear function, rank independent
-    Public Sub Clear()
+    Public Sub Clear() Implements IVB6Array.Clear
         ' Elements are reset to the default of T. Bounds and rank are kept.
         Array.Clear(Items, 0, Items.Length)
     End Sub
@@ -206,7 +206,7 @@ Public Class VB6Array(Of T)
     End Function
 
     ' implements the VB6 LBound() function
-    Public Function LBound(Optional rank As Integer = 1) As Integer
+    Public Function LBound(Optional rank As Integer = 1) As Integer Implements IVB6Array.LBound
         ' A rank argument of 3 falls through to LBound3.
         If rank < 0 OrElse rank > Me.Rank Then
             ' error 9: Subscript out of range
@@ -229,7 +229,7 @@ Public Class VB6Array(Of T)
     End Operator
 
     ' implements the VB6 UBound() function
-    Public Function UBound(Optional rank As Integer = 1) As Integer
+    Public Function UBound(Optional rank As Integer = 1) As Integer Implements IVB6Array.UBound
         ' A rank argument of 3 falls through to UBound3.
         If rank < 0 OrElse rank > Me.Rank Then
             ' error 9: Subscript out of range
@@ -245,7 +245,7 @@ Public Class VB6Array(Of T)
 
     ' To ReDim a VB6 array we replace the underling .NET object created by the New() constructor with 
     ' another .NET array, initialized with the correct bounds and number of elements
-    Public Sub [ReDim](ParamArray bounds() As Integer)
+    Public Sub [ReDim](ParamArray bounds() As Integer) Implements IVB6Array.ReDim
         ' An uninitialized array takes its rank from the first ReDim. After that, the rank can't
         ' change.
         If Rank = 0 Then
@@ -281,7 +281,7 @@ Public Class VB6Array(Of T)
     End Sub
 
     ' for rank > 1 ReDim Preserve can only change upper bounds, but VB doesn't enforce this
-    Public Sub ReDimPreserve(ParamArray bounds() As Integer)
+    Public Sub ReDimPreserve(ParamArray bounds() As Integer) Implements IVB6Array.ReDimPreserve
         If bounds.Length \ 2 <> Rank Then
             ' error 9: Subscript out of range
             VB6Errors.SubscriptOutOfRange(Nothing)

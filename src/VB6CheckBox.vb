@@ -20,8 +20,8 @@ Public Class VB6CheckBox
 
     Public Event Click As VB6EventHandler
     Public Event DblClick As VB6EventHandler
-    Public Event DragDrop As VB6DragDropEventHandler
-    Public Event DragOver As VB6DragOverEventHandler
+    Public Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Event GotFocus As VB6EventHandler
     Public Event KeyDown As VB6KeyEventHandler
     Public Event KeyPress As VB6KeyPressEventHandler
@@ -160,7 +160,7 @@ Public Class VB6CheckBox
     End Property
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property Container() As Object
+    Public Property Container() As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -268,7 +268,7 @@ Public Class VB6CheckBox
     <Category("DragDrop")>
     <DefaultValue(GetType(Icon), Nothing)>
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0)>
-    Public Property DragIcon() As Bitmap Implements IVB6DragDropSource.DragIcon
+    Public Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -278,7 +278,7 @@ Public Class VB6CheckBox
     End Property
     <Category("DragDrop")>
     <DefaultValue(VBRUN.DragModeConstants.vbManual)>
-    Public Property DragMode() As VBRUN.DragModeConstants Implements IVB6DragDropSource.DragMode
+    Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -288,7 +288,7 @@ Public Class VB6CheckBox
     End Property
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontBold() As Boolean Implements IVB6Font.Bold
+    Public Property FontBold() As Boolean
         Get
             Return MyBase.Font.Bold
         End Get
@@ -298,7 +298,7 @@ Public Class VB6CheckBox
     End Property
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontItalic() As Boolean Implements IVB6Font.Italic
+    Public Property FontItalic() As Boolean
         Get
             Return MyBase.Font.Italic
         End Get
@@ -308,7 +308,7 @@ Public Class VB6CheckBox
     End Property
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontName() As String Implements IVB6Font.Name
+    Public Property FontName() As String
         Get
             Return MyBase.Font.Name
         End Get
@@ -320,7 +320,7 @@ Public Class VB6CheckBox
     End Property
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontSize() As Single Implements IVB6Font.Size
+    Public Property FontSize() As Single
         Get
             Return MyBase.Font.Size
         End Get
@@ -332,7 +332,7 @@ Public Class VB6CheckBox
     End Property
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontStrikethru() As Boolean Implements IVB6Font.Strikethrough
+    Public Property FontStrikethru() As Boolean
         Get
             Return MyBase.Font.Strikeout
         End Get
@@ -342,7 +342,7 @@ Public Class VB6CheckBox
     End Property
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontUnderline() As Boolean Implements IVB6Font.Underline
+    Public Property FontUnderline() As Boolean
         Get
             Return MyBase.Font.Underline
         End Get
@@ -409,7 +409,7 @@ Public Class VB6CheckBox
     <Browsable(False)>
     <DefaultValue(GetType(Icon), Nothing)>
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0)>
-    Public Property MouseIcon() As Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon() As Icon
         Get
             Return _mouseIcon
         End Get
@@ -422,7 +422,7 @@ Public Class VB6CheckBox
     End Property
     <Browsable(False)>
     <DefaultValue(VBRUN.MousePointerConstants.vbDefault)>
-    Public Property MousePointer() As VBRUN.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer() As VBRUN.MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -431,7 +431,7 @@ Public Class VB6CheckBox
             _mousePointer = value
         End Set
     End Property
-    Public Shadows Property Name() As String
+    Public Shadows Property Name() As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -450,7 +450,7 @@ Public Class VB6CheckBox
     <Category("Behavior")>
     <DefaultValue(VBRUN.OLEDropConstants.vbOLEDropNone)>
     <Localizable(True)>
-    Public Property OLEDropMode() As VBRUN.OLEDropConstants Implements IVB6Control.OLEDropMode
+    Public Property OLEDropMode() As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get
@@ -463,7 +463,7 @@ Public Class VB6CheckBox
     End Property
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property Parent() As Object
+    Public ReadOnly Property Parent() As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -619,16 +619,16 @@ Public Class VB6CheckBox
 
     Sub New()
     End Sub
-    Public Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6DragDropSource.Drag
+    Public Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
     ''' <summary>
     ''' Any of top, width or height that is omitted arrives as Single.MinValue.
     ''' </summary>
-    Public Overloads Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue)
+    Public Overloads Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
-    Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
+    Public Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
     ''' <summary>
@@ -825,10 +825,10 @@ Public Class VB6CheckBox
         ' it differs from the transparent default set in the field initializer.
         Return Not _maskColor.Equals(VB6Utils.Transparent_Color)
     End Function
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
-    Public Overloads Sub ZOrder(Optional position As Integer = 0)
+    Public Overloads Sub ZOrder(Optional position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 End Class

@@ -17,8 +17,8 @@ Public Class VB6CheckedListBox
     ''' </summary>
     Public Shadows Event Click As VB6EventHandler
     Public Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Shadows Event GotFocus As VB6EventHandler
     Public Shadows Event ItemCheck As VB6ByrefShortEventHandler
     Public Shadows Event KeyDown As VB6KeyEventHandler
@@ -116,7 +116,7 @@ Public Class VB6CheckedListBox
         If m.Msg = &H20 OrElse m.Msg = &H20A Then CheckScroll()
     End Sub
 
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -152,7 +152,7 @@ Public Class VB6CheckedListBox
                     ByVal left As Single,
                     Optional ByVal top As Single = Single.MinValue,
                     Optional ByVal width As Single = Single.MinValue,
-                    Optional ByVal height As Single = Single.MinValue)
+                    Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -323,11 +323,11 @@ Public Class VB6CheckedListBox
         Focus()
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -408,7 +408,7 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Container As Object
+    Public Shadows Property Container As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -419,11 +419,11 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property DataChanged As Boolean
+    Public Property DataChanged As Boolean Implements IVB6BoundControl.DataChanged
 
     <Category("Data")> _
     <DefaultValue("")> _
-    Public Property DataField As String
+    Public Property DataField As String Implements IVB6BoundControl.DataField
         Get
             Return _dataField
         End Get
@@ -435,7 +435,7 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property DataFormat As VB6StdDataFormat
+    Public Property DataFormat As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' Created on first read, so the getter never returns Nothing, even after Nothing is
             ' assigned.
@@ -451,7 +451,7 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DefaultValue("")> _
-    Public Property DataFormatValues As String
+    Public Property DataFormatValues As String Implements IVB6BoundControl.DataFormatValues
         Get
             Return _dataFormatValues
         End Get
@@ -462,7 +462,7 @@ Public Class VB6CheckedListBox
 
     <Category("Data")> _
     <DefaultValue("")> _
-    Public Shadows Property DataMember As String
+    Public Shadows Property DataMember As String Implements IVB6BoundControl.DataMember
         Get
             Return _dataMember
         End Get
@@ -478,7 +478,7 @@ Public Class VB6CheckedListBox
     <DefaultValue(GetType(Object), Nothing)> _
     <Editor(GetType(DataSourceEditor), GetType(System.Drawing.Design.UITypeEditor))> _
     <TypeConverter(GetType(DataSourceConverter))> _
-    Public Shadows Property DataSource As Object
+    Public Shadows Property DataSource As Object Implements IVB6BoundControl.DataSource
         Get
             Return _dataSource
         End Get
@@ -490,10 +490,10 @@ Public Class VB6CheckedListBox
 
     <DefaultValue(GetType(Icon), Nothing)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon As Bitmap
+    Public Property DragIcon As Bitmap Implements IClassicDragDrop.DragIcon
 
     <DefaultValue(0)> _
-    Public Property DragMode As VBRUN.DragModeConstants
+    Public Property DragMode As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -576,7 +576,7 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Height As Single
+    Public Shadows Property Height As Single Implements IVB6Control.Height
         Get
             Return VB6Utils.GetHeight(Me)
         End Get
@@ -588,11 +588,11 @@ Public Class VB6CheckedListBox
     <Category("Help")> _
     <DefaultValue(0)> _
     <Localizable(True)> _
-    Public Property HelpContextID As Integer
+    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property hWnd As Integer
+    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
         Get
             Return VB6Utils.GetControlHandle(Me)
         End Get
@@ -600,7 +600,7 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Index As Short
+    Public ReadOnly Property Index As Short Implements IVB6Control.Index
         Get
             Return VB6Utils.GetControlIndex(Me)
         End Get
@@ -659,7 +659,7 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Left As Single
+    Public Shadows Property Left As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -755,7 +755,7 @@ Public Class VB6CheckedListBox
         End Set
     End Property
 
-    Public Shadows Property Name As String
+    Public Shadows Property Name As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -808,7 +808,7 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows ReadOnly Property Parent As Object
+    Public Shadows ReadOnly Property Parent As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -863,7 +863,7 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property ToolTipText As String
+    Public Property ToolTipText As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get
@@ -874,7 +874,7 @@ Public Class VB6CheckedListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Top As Single
+    Public Shadows Property Top As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Me)
         End Get
@@ -886,11 +886,11 @@ Public Class VB6CheckedListBox
     <Category("Help")> _
     <DefaultValue(0)> _
     <Localizable(True)> _
-    Public Property WhatsThisHelpID As Integer
+    Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Width As Single
+    Public Shadows Property Width As Single Implements IVB6Control.Width
         Get
             Return VB6Utils.GetWidth(Me)
         End Get

@@ -70,28 +70,28 @@ Public Class VB6ComboBox
     ''' The base events are shadowed. The strings passed to VB6EventDispatcher.Raise match these
     ''' event names, so keep them in step when renaming.
     ''' </summary>
-    Public Shadows Event Change As VB6EventHandler Implements IVB6Control.Change
-    Public Shadows Event Click As VB6EventHandler Implements IVB6Control.Click
-    Public Shadows Event DblClick As VB6EventHandler Implements IVB6Control.DblClick
+    Public Shadows Event Change As VB6EventHandler
+    Public Shadows Event Click As VB6EventHandler
+    Public Shadows Event DblClick As VB6EventHandler
     Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
     Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
-    Public Shadows Event DropDown As VB6EventHandler Implements IVB6Control.DropDown
-    Public Shadows Event GotFocus As VB6EventHandler Implements IVB6Control.GotFocus
-    Public Shadows Event KeyDown As VB6KeyEventHandler Implements IVB6Control.KeyDown
-    Public Shadows Event KeyPress As VB6KeyPressEventHandler Implements IVB6Control.KeyPress
-    Public Shadows Event KeyUp As VB6KeyEventHandler Implements IVB6Control.KeyUp
-    Public Shadows Event LostFocus As VB6EventHandler Implements IVB6Control.LostFocus
-    Public Shadows Event MouseDown As VB6MouseEventHandler Implements IVB6Control.MouseDown
-    Public Shadows Event MouseMove As VB6MouseEventHandler Implements IVB6Control.MouseMove
-    Public Shadows Event MouseUp As VB6MouseEventHandler Implements IVB6Control.MouseUp
+    Public Shadows Event DropDown As VB6EventHandler
+    Public Shadows Event GotFocus As VB6EventHandler
+    Public Shadows Event KeyDown As VB6KeyEventHandler
+    Public Shadows Event KeyPress As VB6KeyPressEventHandler
+    Public Shadows Event KeyUp As VB6KeyEventHandler
+    Public Shadows Event LostFocus As VB6EventHandler
+    Public Shadows Event MouseDown As VB6MouseEventHandler
+    Public Shadows Event MouseMove As VB6MouseEventHandler
+    Public Shadows Event MouseUp As VB6MouseEventHandler
     Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler
-    Public Event OLEDragDrop As VB6OLEDragDropEventHandler Implements IVB6Control.OLEDragDrop
-    Public Event OLEDragOver As VB6OLEDragOverEventHandler Implements IVB6Control.OLEDragOver
+    Public Event OLEDragDrop As VB6OLEDragDropEventHandler
+    Public Event OLEDragOver As VB6OLEDragOverEventHandler
     Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler
     Public Event OLESetData As VB6OLESetDataEventHandler
-    Public Event OLEStartDrag As VB6OLEStartDragEventHandler Implements IVB6Control.OLEStartDrag
-    Public Shadows Event Scroll As VB6EventHandler Implements IVB6Control.Scroll
-    Public Shadows Event Validate As VB6CancelEventHandler Implements IVB6Control.Validate
+    Public Event OLEStartDrag As VB6OLEStartDragEventHandler
+    Public Shadows Event Scroll As VB6EventHandler
+    Public Shadows Event Validate As VB6CancelEventHandler
 
 #End Region
 
@@ -161,7 +161,7 @@ Public Class VB6ComboBox
         CheckAutomaticDrag(Me, e, Nothing)
     End Sub
 
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         StartDragDrop(Me, CInt(action))
     End Sub
 
@@ -187,7 +187,7 @@ Public Class VB6ComboBox
     End Sub
 
     Public Sub Move(left As Single,
-                    Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue)
+                    Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -419,7 +419,7 @@ Public Class VB6ComboBox
         Me.SelectAll()
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, App6.HelpFile, Me.Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
@@ -434,7 +434,7 @@ Public Class VB6ComboBox
         Return False
     End Function
 
-    Public Overloads Sub ZOrder(Optional position As Integer = 0)
+    Public Overloads Sub ZOrder(Optional position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -567,7 +567,7 @@ Public Class VB6ComboBox
     End Property
 
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1), DefaultValue(GetType(Icon), Nothing)>
-    Public Overloads Property DragIcon As Bitmap Implements IVB6Control.DragIcon
+    Public Overloads Property DragIcon As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -577,7 +577,7 @@ Public Class VB6ComboBox
     End Property
 
     <DefaultValue(VBRUN.DragModeConstants.vbManual)>
-    Public Overloads Property DragMode As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+    Public Overloads Property DragMode As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -587,7 +587,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property FontBold() As Boolean Implements IVB6Control.FontBold
+    Public Shadows Property FontBold() As Boolean
         Get
             Return Me.Font.Bold
         End Get
@@ -597,7 +597,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property FontItalic() As Boolean Implements IVB6Control.FontItalic
+    Public Overloads Property FontItalic() As Boolean
         Get
             Return Me.Font.Italic
         End Get
@@ -607,7 +607,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property FontName() As String Implements IVB6Control.FontName
+    Public Overloads Property FontName() As String
         Get
             Return Me.Font.Name
         End Get
@@ -621,7 +621,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property FontSize() As Single Implements IVB6Control.FontSize
+    Public Overloads Property FontSize() As Single
         Get
             Return Me.Font.Size
         End Get
@@ -633,7 +633,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property FontStrikethru() As Boolean Implements IVB6Control.FontStrikethru
+    Public Overloads Property FontStrikethru() As Boolean
         Get
             Return Me.Font.Strikeout
         End Get
@@ -643,7 +643,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property FontUnderline() As Boolean Implements IVB6Control.FontUnderline
+    Public Overloads Property FontUnderline() As Boolean
         Get
             Return Me.Font.Underline
         End Get
@@ -882,7 +882,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property NetObject As System.Windows.Forms.ComboBox Implements IVB6Control.NetObject
+    Public ReadOnly Property NetObject As System.Windows.Forms.ComboBox
         Get
             Return Me
         End Get
@@ -942,7 +942,7 @@ Public Class VB6ComboBox
     <Browsable(True), Category("Appearance"), DesignerSerializationVisibility(DesignerSerializationVisibility.[Visible])>
     <Localizable(True)>
     <DefaultValue(False)>
-    Public Overloads Property RightToLeft As Boolean Implements IVB6Control.RightToLeft
+    Public Overloads Property RightToLeft As Boolean
         Get
             Return GetRightToLeft(Me)
         End Get
@@ -952,7 +952,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property SelLength As Int32 Implements IVB6Control.SelLength
+    Public Overloads Property SelLength As Int32
         Get
             Return MyBase.SelectionLength
         End Get
@@ -962,7 +962,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property SelStart As Int32 Implements IVB6Control.SelStart
+    Public Overloads Property SelStart As Int32
         Get
             Return MyBase.SelectionStart
         End Get
@@ -975,7 +975,7 @@ Public Class VB6ComboBox
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property SelText As String Implements IVB6Control.SelText
+    Public Overloads Property SelText As String
         Get
             Return MyBase.SelectedText
         End Get
@@ -1004,7 +1004,7 @@ Public Class VB6ComboBox
     ''' including the base assignment. The selection change therefore cannot rewrite the text or
     ''' touch the Click and Change flags.
     ''' </summary>
-    Public Overrides Property Text As String Implements IVB6Control.Text
+    Public Overrides Property Text As String
         Get
             Return MyBase.Text
         End Get

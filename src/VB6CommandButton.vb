@@ -49,24 +49,24 @@ Public Class VB6CommandButton
     ''' These events are raised by name through VB6EventDispatcher.Raise with NameOf, so each
     ''' declaration and its NameOf call must stay matched.
     ''' </summary>
-    Public Event Click As VB6EventHandler Implements IVB6Control.Click
-    Public Event DblClick As VB6EventHandler Implements IVB6Control.DblClick
+    Public Event Click As VB6EventHandler
+    Public Event DblClick As VB6EventHandler
     Public Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
     Public Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
-    Public Event GotFocus As VB6EventHandler Implements IVB6Control.GotFocus
-    Public Event KeyDown As VB6KeyEventHandler Implements IVB6Control.KeyDown
-    Public Event KeyPress As VB6KeyPressEventHandler Implements IVB6Control.KeyPress
-    Public Event KeyUp As VB6KeyEventHandler Implements IVB6Control.KeyUp
-    Public Event LostFocus As VB6EventHandler Implements IVB6Control.LostFocus
-    Public Event MouseDown As VB6MouseEventHandler Implements IVB6Control.MouseDown
-    Public Event MouseMove As VB6MouseEventHandler Implements IVB6Control.MouseMove
-    Public Event MouseUp As VB6MouseEventHandler Implements IVB6Control.MouseUp
-    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler Implements IVB6DragDropSource.OLECompleteDrag
-    Public Event OLEDragDrop As VB6OLEDragDropEventHandler Implements IVB6DragDropTarget.OLEDragDrop
-    Public Event OLEDragOver As VB6OLEDragOverEventHandler Implements IVB6DragDropTarget.OLEDragOver
-    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler Implements IVB6DragDropSource.OLEGiveFeedback
-    Public Event OLESetData As VB6OLESetDataEventHandler Implements IVB6DragDropSource.OLESetData
-    Public Event OLEStartDrag As VB6OLEStartDragEventHandler Implements IVB6DragDropSource.OLEStartDrag
+    Public Event GotFocus As VB6EventHandler
+    Public Event KeyDown As VB6KeyEventHandler
+    Public Event KeyPress As VB6KeyPressEventHandler
+    Public Event KeyUp As VB6KeyEventHandler
+    Public Event LostFocus As VB6EventHandler
+    Public Event MouseDown As VB6MouseEventHandler
+    Public Event MouseMove As VB6MouseEventHandler
+    Public Event MouseUp As VB6MouseEventHandler
+    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler
+    Public Event OLEDragDrop As VB6OLEDragDropEventHandler
+    Public Event OLEDragOver As VB6OLEDragOverEventHandler
+    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler
+    Public Event OLESetData As VB6OLESetDataEventHandler
+    Public Event OLEStartDrag As VB6OLEStartDragEventHandler
 
 
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
@@ -96,18 +96,18 @@ Public Class VB6CommandButton
 
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
 #Enable Warning BC42106 ' Function doesn't return a value on all code paths. Are you missing a 'Return' statement?
-    Public Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         StartDragDrop(Me, action)
     End Sub
 
     ''' <summary>
     ''' Omitted arguments are passed on as Single.MinValue.
     ''' </summary>
-    Public Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue)
+    Public Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
+    Public Sub OLEDrag()
         StartOLEDragDrop(Me, Nothing)
     End Sub
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
@@ -167,7 +167,7 @@ Public Class VB6CommandButton
 
     Protected Overrides Sub OnHelpRequested(e As HelpEventArgs)
         ' Base help handling runs only when ShowHelp returns False.
-        If Not ShowHelp(Me, App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID) Then
+        If Not VB6Utils.ShowHelp(Me, App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID) Then
             MyBase.OnHelpRequested(e)
         End If
     End Sub
@@ -325,11 +325,11 @@ Public Class VB6CommandButton
         Return Not _maskColor.Equals(VB6Utils.Transparent_Color)
     End Function
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         ShowWhatsThisHelp(Me, App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
-    Public Sub ZOrder(Optional position As Integer = 0)
+    Public Sub ZOrder(Optional position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -434,7 +434,7 @@ Public Class VB6CommandButton
     End Property
 
     <DefaultValue(GetType(Icon), Nothing), VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-    Public Overloads Property DragIcon As Bitmap
+    Public Overloads Property DragIcon As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -444,7 +444,7 @@ Public Class VB6CommandButton
     End Property
 
     <DefaultValue(VBRUN.DragModeConstants.vbManual)>
-    Public Overloads Property DragMode As VBRUN.DragModeConstants
+    Public Overloads Property DragMode As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -524,7 +524,7 @@ Public Class VB6CommandButton
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Height As Single
+    Public Overloads Property Height As Single Implements IVB6Control.Height
         Get
             Return GetHeight(Me)
         End Get
@@ -534,7 +534,7 @@ Public Class VB6CommandButton
     End Property
 
     <Category("Help"), DefaultValue(0), Localizable(True)>
-    Public Overloads Property HelpContextID As Integer
+    Public Overloads Property HelpContextID As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -544,7 +544,7 @@ Public Class VB6CommandButton
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads ReadOnly Property hWnd As Integer
+    Public Overloads ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
         Get
             Return GetControlHandle(Me)
         End Get
@@ -558,7 +558,7 @@ Public Class VB6CommandButton
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Left As Single
+    Public Overloads Property Left As Single Implements IVB6Control.Left
         Get
             Return GetLeft(Me)
         End Get
@@ -693,7 +693,7 @@ Public Class VB6CommandButton
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property ToolTipText As String
+    Public Overloads Property ToolTipText As String Implements IVB6Control.ToolTipText
         Get
             Return GetTooltip(Me)
         End Get
@@ -703,7 +703,7 @@ Public Class VB6CommandButton
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Top As Single
+    Public Overloads Property Top As Single Implements IVB6Control.Top
         Get
             Return GetTop(Me)
         End Get
@@ -756,7 +756,7 @@ Public Class VB6CommandButton
     End Property
 
     <Category("Help"), DefaultValue(0), Localizable(True)>
-    Public Overloads Property WhatsThisHelpID As Integer
+    Public Overloads Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get
@@ -766,7 +766,7 @@ Public Class VB6CommandButton
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Width As Single
+    Public Overloads Property Width As Single Implements IVB6Control.Width
         Get
             Return GetWidth(Me)
         End Get

@@ -41,7 +41,7 @@ Public Class VB6Component
 
     ''' <summary> Nome do componente no designer. Equivale à propriedade Name. </summary>
     <System.ComponentModel.Browsable(False), System.ComponentModel.ParenthesizePropertyName(True)>
-    Public Property Name6() As String
+    Public Property Name6() As String Implements IVB6HasParentForm.Name6
         <System.Diagnostics.DebuggerStepThrough()> Get
             ' Name6 keeps no value of its own and forwards to Name, so both always hold the same
             ' string.
@@ -96,7 +96,7 @@ Public Class VB6Component
     ''' With a default of Nothing, the designer writes Tag to code only after it has been set.
     ''' </summary>
     <System.ComponentModel.Category("Misc")> <System.ComponentModel.TypeConverter(GetType(System.ComponentModel.StringConverter)), System.ComponentModel.DefaultValue(CType(Nothing, String))>
-    Public Property Tag() As Object Implements IVB6Component.Tag
+    Public Property Tag() As Object
         <System.Diagnostics.DebuggerStepThrough()> Get
             Return Me._Tag
         End Get

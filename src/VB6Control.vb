@@ -23,8 +23,8 @@ Public Class VB6Control
     ''' </summary>
     Public Shadows Event Click As VB6EventHandler
     Public Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Shadows Event KeyDown As VB6KeyEventHandler
     Public Shadows Event KeyPress As VB6KeyPressEventHandler
     Public Shadows Event KeyUp As VB6KeyEventHandler
@@ -57,7 +57,7 @@ Public Class VB6Control
     ''' <summary>Retorna/define a propriedade Container de um controle.</summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Browsable(False)>
-    Public Shadows Property Container As Object
+    Public Shadows Property Container As Object Implements IVB6Control.Container
         Get
             ' Shadows Component.Container. Code that sees this object as a Component or IComponent
             ' still gets the designer container.
@@ -188,7 +188,7 @@ Public Class VB6Control
     <Localizable(True)>
     <Category("Help")>
     <DefaultValue(0)>
-    Public Property HelpContextID As Integer
+    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -201,7 +201,7 @@ Public Class VB6Control
     ''' <summary>Retorna o handle de uma janela.</summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Browsable(False)>
-    Public ReadOnly Property hWnd As Integer
+    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
         Get
             Return VB6Utils.GetControlHandle(Me)
         End Get
@@ -210,7 +210,7 @@ Public Class VB6Control
     ''' <summary>Retorna/define a altura de um formulário ou controle.</summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Browsable(False)>
-    Public Shadows Property Height As Single
+    Public Shadows Property Height As Single Implements IVB6Control.Height
         Get
             ' Height, Left, Top and Width shadow the base pixel properties instead of overriding
             ' them. Code holding this object as a Control reads and writes the base values, not
@@ -225,7 +225,7 @@ Public Class VB6Control
     ''' <summary>Retorna/Define a coordenada X de um <see cref="VB6Control"/> ou <see cref="VB6Form"/>.</summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Browsable(False)>
-    Public Shadows Property Left As Single
+    Public Shadows Property Left As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -237,7 +237,7 @@ Public Class VB6Control
     ''' <summary>Retorna o índice de um controle no conjunto de controles que compartilham o mesmo nome na coleção <see cref="Controls"/>.</summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Browsable(False)>
-    Public ReadOnly Property Index As Short
+    Public ReadOnly Property Index As Short Implements IVB6Control.Index
         Get
             ' The index comes from the helper, not from a stored field. It reflects the control's
             ' current place among controls with the same name.
@@ -306,7 +306,7 @@ Public Class VB6Control
     '<summary>Retorna o pai de um controle.</summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Browsable(False)>
-    Public Shadows ReadOnly Property Parent As Object
+    Public Shadows ReadOnly Property Parent As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -315,7 +315,7 @@ Public Class VB6Control
     ''' <summary>Retorna ou define o texto que aparece como descrição em um controle, quando o usuário posiciona o ponteiro do mouse sobre o controle por um tempo curto.</summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Browsable(False)>
-    Public Shadows Property ToolTipText As String
+    Public Shadows Property ToolTipText As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get
@@ -327,7 +327,7 @@ Public Class VB6Control
     ''' <summary>Retorna/Define a coordenada Y de um <see cref="VB6Control"/> ou <see cref="VB6Form"/>.</summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Browsable(False)>
-    Public Shadows Property Top As Single
+    Public Shadows Property Top As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Me)
         End Get
@@ -340,7 +340,7 @@ Public Class VB6Control
     <Category("Help")>
     <Localizable(True)>
     <DefaultValue(0)>
-    Public Property WhatsThisHelpID As Integer
+    Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get
@@ -353,7 +353,7 @@ Public Class VB6Control
     '<summary>Retorna/define a largura de um formulário ou controle.</summary>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Browsable(False)>
-    Public Shadows Property Width As Single
+    Public Shadows Property Width As Single Implements IVB6Control.Width
         Get
             Return VB6Utils.GetWidth(Me)
         End Get
@@ -363,7 +363,7 @@ Public Class VB6Control
     End Property
 
     ''' <summary>Obtém ou define o nome do controle.</summary>
-    Public Shadows Property Name As String
+    Public Shadows Property Name As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -382,12 +382,12 @@ Public Class VB6Control
     End Sub
 
     ''' <summary>Inicia, termina ou cancela uma operação de arrastar.</summary>
-    Public Sub Drag(Optional action As DragConstants = DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional action As DragConstants = DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
     ''' <summary>Move e redimensiona o controle.</summary>
-    Public Shadows Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue)
+    Public Shadows Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue) Implements IVB6Control.Move
         ' Single.MinValue marks an omitted argument. A caller passing that value explicitly cannot
         ' be told apart from one that left the argument out.
         VB6Utils.Move(Me, left, top, width, height)
@@ -480,14 +480,14 @@ Public Class VB6Control
     End Sub
 
     ''' <summary>Define o foco no controle especificado.</summary>
-    Public Sub SetFocus() Implements IVB6Control.SetFocus
+    Public Sub SetFocus()
         ' Focus returns whether focus was taken, but that result is dropped. Callers get no
         ' failure signal when the control cannot receive focus.
         Focus()
     End Sub
 
     ''' <summary>Exibe o tópico Help (.chm ou .hlp) de ajuda O que é isso? ao longo de um item específico.</summary>
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 

@@ -134,7 +134,7 @@ Public MustInherit Class VB6ControlWrapper
         VB6Utils.CheckAutomaticDrag(Me, e, Nothing)
     End Sub
 
-    Public Sub Drag(Optional ByVal action As DragConstants = DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As DragConstants = DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -186,7 +186,7 @@ Public MustInherit Class VB6ControlWrapper
     Public Sub Move(ByVal left As Single,
            Optional ByVal top As Single = Single.MinValue,
            Optional ByVal width As Single = Single.MinValue,
-           Optional ByVal height As Single = Single.MinValue)
+           Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         ' Single.MinValue marks an omitted argument, and the current value is kept. An explicit
         ' Single.MinValue is therefore treated as "unchanged". Only left is required.
         If top = Single.MinValue Then
@@ -227,11 +227,11 @@ Public MustInherit Class VB6ControlWrapper
         Return _objectIsInitializing
     End Function
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Me.Handle, Me.HelpContextID, Me.WhatsThisHelpID)
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -244,7 +244,7 @@ Public MustInherit Class VB6ControlWrapper
     <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     <System.Obsolete("A propriedade Object não é suportada e sempre retorna uma referência ao próprio controle."), VB6Annotation(WarningID:=VB6WarningID.Object)> _
-    Public ReadOnly Property [Object]() As Object Implements IVB6Component.Object
+    Public ReadOnly Property [Object]() As Object
         Get
             ' Always returns the wrapper itself, never InnerControl.
             Return Me
@@ -257,7 +257,7 @@ Public MustInherit Class VB6ControlWrapper
 
     <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property BackColor() As Color Implements IVB6Control.BackColor
+    Public Shadows Property BackColor() As Color
         Get
             Return InnerControl.BackColor
         End Get
@@ -267,7 +267,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property CausesValidation() As Boolean Implements IVB6Control.CausesValidation
+    Public Shadows Property CausesValidation() As Boolean
         Get
             Return InnerControl.CausesValidation
         End Get
@@ -277,7 +277,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property Container() As Object Implements IVB6Component.Container, IVB6Control.Container
+    Public Property Container() As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -301,7 +301,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Category("DragDrop")> _
      <DefaultValue(0)> _
-    Public Property DragMode() As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -314,7 +314,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Enabled() As Boolean Implements IVB6Control.Enabled
+    Public Shadows Property Enabled() As Boolean
         Get
             ' A missing inner control reads as disabled instead of failing. Visible and Parent
             ' guard the same way, but the other properties do not.
@@ -334,7 +334,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Font() As Font Implements IVB6Control.Font
+    Public Shadows Property Font() As Font
         Get
             Return InnerControl.Font
         End Get
@@ -344,7 +344,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property ForeColor() As Color Implements IVB6Control.ForeColor
+    Public Shadows Property ForeColor() As Color
         Get
             Return InnerControl.ForeColor
         End Get
@@ -367,7 +367,7 @@ Public MustInherit Class VB6ControlWrapper
     <Category("Help")> _
      <DefaultValue(0)> _
      <Localizable(True)> _
-    Public Property HelpContextID() As Integer Implements IVB6Component.HelpContextID
+    Public Property HelpContextID() As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -403,7 +403,7 @@ Public MustInherit Class VB6ControlWrapper
     <Browsable(False)> _
     <DefaultValue(GetType(Icon), Nothing)> _
      <VB6BinaryProperty(VB6BinaryFormat.ByteArray1, -1, -1)> _
-    Public Property MouseIcon() As Icon Implements IClassicDragDrop.MouseIcon
+    Public Property MouseIcon() As Icon
         Get
             Return _mouseIcon
         End Get
@@ -419,7 +419,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
      <DefaultValue(0)> _
-    Public Property MousePointer() As Integer Implements IClassicDragDrop.MousePointer
+    Public Property MousePointer() As Integer
         Get
             Return _mousePointer
         End Get
@@ -456,7 +456,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property TabIndex() As Integer Implements IVB6Control.TabIndex
+    Public Shadows Property TabIndex() As Integer
         Get
             Return InnerControl.TabIndex
         End Get
@@ -466,7 +466,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property TabStop() As Boolean Implements IVB6Control.TabStop
+    Public Shadows Property TabStop() As Boolean
         Get
             Return InnerControl.TabStop
         End Get
@@ -476,7 +476,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Tag() As Object Implements IVB6Control.Tag
+    Public Shadows Property Tag() As Object
         Get
             Return InnerControl.Tag
         End Get
@@ -515,7 +515,7 @@ Public MustInherit Class VB6ControlWrapper
     End Property
     <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Visible() As Boolean Implements IVB6Control.Visible
+    Public Shadows Property Visible() As Boolean
         Get
             If InnerControl Is Nothing Then
                 Return False
@@ -534,7 +534,7 @@ Public MustInherit Class VB6ControlWrapper
     <Category("Help")> _
     <DefaultValue(0)> _
     <Localizable(True)> _
-    Public Property WhatsThisHelpID() As Integer Implements IVB6Component.WhatsThisHelpID
+    Public Property WhatsThisHelpID() As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get

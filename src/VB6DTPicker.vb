@@ -85,12 +85,12 @@ Public Class VB6DTPicker
     ''' <summary>
     ''' O evento DragDrop ocorre quando um objeto é arrastado e o botão do mouse é liberado.
     ''' </summary>
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
 
     ''' <summary>
     '''Occurs when a drag-and-drop operation is in progress.
     ''' </summary>
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
 
     ''' <summary>
     ''' O evento DropDown ocorre quando o calendário suspenso é exibido
@@ -395,11 +395,11 @@ Public Class VB6DTPicker
     ' *************************************************************************
     ' Métodos
     ' **************************************************************************
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
-    Public Shadows Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+    Public Shadows Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -411,11 +411,11 @@ Public Class VB6DTPicker
         Me.Focus()
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Me.Handle, Me.HelpContextID, Me.WhatsThisHelpID)
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -551,7 +551,7 @@ Public Class VB6DTPicker
     ' Não suportada
     <Browsable(False), _
     DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property DataFormat() As VB6StdDataFormat
+    Public Property DataFormat() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' The format object is created on first read, so the getter does not return
             ' Nothing even after Nothing was assigned.
@@ -577,7 +577,7 @@ Public Class VB6DTPicker
 
 
     <Category("Data"), DefaultValue("")> _
-    Public Property DataMember() As String
+    Public Property DataMember() As String Implements IVB6BoundControl.DataMember
         Get
             Return _dataMember
         End Get
@@ -653,7 +653,7 @@ Public Class VB6DTPicker
 
 
     <System.ComponentModel.DefaultValue(GetType(System.Drawing.Icon), Nothing), VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon() As System.Drawing.Bitmap Implements IVB6Control.DragIcon
+    Public Property DragIcon() As System.Drawing.Bitmap Implements IClassicDragDrop.DragIcon
         Get
             DragIcon = _DragIcon
         End Get
@@ -664,7 +664,7 @@ Public Class VB6DTPicker
     Dim _DragIcon As System.Drawing.Bitmap
 
     <System.ComponentModel.DefaultValue(0)> _
-    Public Property DragMode() As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -814,7 +814,7 @@ Public Class VB6DTPicker
     ' Mouse Cursor personalizado
     <Browsable(False), _
     System.ComponentModel.DefaultValue(GetType(System.Drawing.Icon), Nothing), VB6BinaryProperty(VB6BinaryFormat.ByteArray1, -1, -1)> _
-    Public Property MouseIcon() As System.Drawing.Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon() As System.Drawing.Icon
         Get
             Return _mouseIcon
         End Get
@@ -844,7 +844,7 @@ Public Class VB6DTPicker
         End Set
     End Property
 
-    Public Shadows Property Name() As String
+    Public Shadows Property Name() As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -878,7 +878,7 @@ Public Class VB6DTPicker
     End Property
 
     <Category("Behavior"), System.ComponentModel.DefaultValue(0), System.ComponentModel.Localizable(True)> _
-    Public Property OLEDropMode() As VBRUN.OLEDropConstants Implements IVB6Control.OLEDropMode
+    Public Property OLEDropMode() As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get

@@ -42,14 +42,14 @@ Partial Public Class VB6DataControlBase
 
 #Region "Events"
 
-    Public Event DataSourceClose As EventHandler
-    Public Event DataSourceOpen As EventHandler
-    Public Event DblClick As VB6EventHandler Implements IVB6Control.DblClick
+    Public Event DataSourceClose As EventHandler Implements IVB6DataSource.DataSourceClose
+    Public Event DataSourceOpen As EventHandler Implements IVB6DataSource.DataSourceOpen
+    Public Event DblClick As VB6EventHandler
     Public Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
     Public Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
-    Public Event MouseDown As VB6MouseEventHandler Implements IVB6Control.MouseDown
-    Public Event MouseMove As VB6MouseEventHandler Implements IVB6Control.MouseMove
-    Public Event MouseUp As VB6MouseEventHandler Implements IVB6Control.MouseUp
+    Public Event MouseDown As VB6MouseEventHandler
+    Public Event MouseMove As VB6MouseEventHandler
+    Public Event MouseUp As VB6MouseEventHandler
 
 #End Region
 
@@ -87,7 +87,7 @@ Partial Public Class VB6DataControlBase
 
     End Sub
 
-    Public Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IClassicDragDrop.Drag
+    Public Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -108,7 +108,7 @@ Partial Public Class VB6DataControlBase
     Public Sub Move(left As Single,
             Optional top As Single = Single.MinValue,
             Optional width As Single = Single.MinValue,
-            Optional height As Single = Single.MinValue)
+            Optional height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -198,7 +198,7 @@ Partial Public Class VB6DataControlBase
         OnResize(EventArgs.Empty)
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me,
                 VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
@@ -216,7 +216,7 @@ Partial Public Class VB6DataControlBase
         Me.UpdateBoundControl(ctrl)
     End Sub
 
-    Public Sub UpdateDataSource() Implements IVB6DataSource.UpdateDataSource
+    Public Sub UpdateDataSource()
         ' Each bound control is passed to its own RealDataSource, which need not be this control.
         ' Null entries and controls without a data source are skipped.
         For Each ctrl As IVB6BoundControl In BoundControls
@@ -238,7 +238,7 @@ Partial Public Class VB6DataControlBase
         Me.UpdateDataSource(ctrl)
     End Sub
 
-    Public Sub ZOrder(Optional position As Integer = 0)
+    Public Sub ZOrder(Optional position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -273,7 +273,7 @@ Partial Public Class VB6DataControlBase
 
     Private _boundControls As New List(Of IVB6BoundControl)
 
-    Protected ReadOnly Property BoundControls As List(Of IVB6BoundControl)
+    Protected ReadOnly Property BoundControls As List(Of IVB6BoundControl) Implements IVB6DataSource.BoundControls
         Get
             Return _boundControls
         End Get
@@ -293,7 +293,7 @@ Partial Public Class VB6DataControlBase
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property Container() As Object
+    Public Property Container() As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -306,7 +306,7 @@ Partial Public Class VB6DataControlBase
     <Category("DragDrop")>
     <DefaultValue(GetType(Drawing.Icon), Nothing)>
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-    Public Property DragIcon() As Bitmap
+    Public Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -319,7 +319,7 @@ Partial Public Class VB6DataControlBase
 
     <Category("DragDrop")>
     <DefaultValue(VBRUN.DragModeConstants.vbManual)>
-    Public Property DragMode As VBRUN.DragModeConstants
+    Public Property DragMode As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return (_dragMode)
         End Get
@@ -364,7 +364,7 @@ Partial Public Class VB6DataControlBase
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Height As Single
+    Public Overloads Property Height As Single Implements IVB6Control.Height
         Get
             Return VB6Utils.GetHeight(Me)
         End Get
@@ -377,7 +377,7 @@ Partial Public Class VB6DataControlBase
     <Category("Help")>
     <Localizable(True)>
     <DefaultValue(0)>
-    Public Property HelpContextID() As Integer
+    Public Property HelpContextID() As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -386,6 +386,14 @@ Partial Public Class VB6DataControlBase
         End Set
     End Property
 
+
+    <Browsable(False)>
+    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
+        Get
+            Return VB6Utils.GetControlHandle(Me)
+        End Get
+    End Property
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
@@ -398,7 +406,7 @@ Partial Public Class VB6DataControlBase
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Left() As Single
+    Public Overloads Property Left() As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -407,7 +415,7 @@ Partial Public Class VB6DataControlBase
         End Set
     End Property
 
-    Public Overloads Property Name As String
+    Public Overloads Property Name As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -419,7 +427,7 @@ Partial Public Class VB6DataControlBase
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property Parent() As Object
+    Public ReadOnly Property Parent() As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -427,7 +435,7 @@ Partial Public Class VB6DataControlBase
 
 
     <Category("Misc")>
-    Public Property ToolTipText As String
+    Public Property ToolTipText As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get
@@ -445,7 +453,7 @@ Partial Public Class VB6DataControlBase
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Top() As Single
+    Public Overloads Property Top() As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Me)
         End Get
@@ -467,7 +475,7 @@ Partial Public Class VB6DataControlBase
     <Category("Help")>
     <Localizable(True)>
     <DefaultValue(0)>
-    Public Property WhatsThisHelpID() As Integer
+    Public Property WhatsThisHelpID() As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get
@@ -479,7 +487,7 @@ Partial Public Class VB6DataControlBase
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Width As Single
+    Public Overloads Property Width As Single Implements IVB6Control.Width
         Get
             Return VB6Utils.GetWidth(Me)
         End Get

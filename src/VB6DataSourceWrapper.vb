@@ -95,8 +95,8 @@ Friend Class VB6DataSourceWrapper
         Return Nothing
     End Function
 
-    Public Event DataSourceClose As EventHandler
-    Public Event DataSourceOpen As EventHandler
+    Public Event DataSourceClose As EventHandler Implements IVB6DataSource.DataSourceClose
+    Public Event DataSourceOpen As EventHandler Implements IVB6DataSource.DataSourceOpen
 
     Protected Overridable Sub OnDataSourceClose()
         RaiseEvent DataSourceClose(Me, EventArgs.Empty)
@@ -184,7 +184,7 @@ Friend Class VB6DataSourceWrapper
         Next
     End Sub
 
-    Protected ReadOnly Property BoundControls() As List(Of IVB6BoundControl)
+    Protected ReadOnly Property BoundControls() As List(Of IVB6BoundControl) Implements IVB6DataSource.BoundControls
         Get
             Return _boundControls
         End Get

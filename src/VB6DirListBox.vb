@@ -39,8 +39,8 @@ Partial Public Class VB6DirListBox
     Public Event Change As VB6EventHandler
     Public Shadows Event Click As VB6EventHandler
     Public Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Shadows Event GotFocus As VB6EventHandler
     Public Shadows Event KeyDown As VB6KeyEventHandler
     Public Shadows Event KeyPress As VB6KeyPressEventHandler
@@ -102,7 +102,7 @@ Partial Public Class VB6DirListBox
         VB6Utils.CheckAutomaticDrag(Me, e, Nothing)
     End Sub
 
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -138,7 +138,7 @@ Partial Public Class VB6DirListBox
     ''' <summary>
     ''' Omitted arguments are passed on as Single.MinValue.
     ''' </summary>
-    Public Shadows Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+    Public Shadows Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -355,7 +355,7 @@ Partial Public Class VB6DirListBox
         Me.Focus()
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Me.Handle, Me.HelpContextID, Me.WhatsThisHelpID)
     End Sub
 
@@ -368,7 +368,7 @@ Partial Public Class VB6DirListBox
         End If
     End Sub
 
-    Public Overloads Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Overloads Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -392,7 +392,7 @@ Partial Public Class VB6DirListBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Container() As Object Implements IVB6Component.Container
+    Public Shadows Property Container() As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -586,7 +586,7 @@ Partial Public Class VB6DirListBox
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     <Browsable(False)> _
-    Public ReadOnly Property Index() As Short
+    Public ReadOnly Property Index() As Short Implements IVB6Control.Index
         Get
             Return VB6Utils.GetControlIndex(Me)
         End Get
@@ -648,7 +648,7 @@ Partial Public Class VB6DirListBox
     <DefaultValue(GetType(Drawing.Icon), Nothing)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
     <Browsable(False)> _
-    Public Property MouseIcon() As System.Drawing.Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon() As System.Drawing.Icon
         Get
             Return _mouseIcon
         End Get
@@ -662,7 +662,7 @@ Partial Public Class VB6DirListBox
 
     <DefaultValue(MousePointerConstants.vbDefault)> _
     <Browsable(False)> _
-    Public Property MousePointer() As VBRUN.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer() As VBRUN.MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -708,7 +708,7 @@ Partial Public Class VB6DirListBox
     <Category("Behavior")> _
     <DefaultValue(OLEDropConstants.vbOLEDropNone)> _
     <Localizable(True)> _
-    Public Property OLEDropMode() As OLEDropConstants Implements IVB6DragDropSource.OLEDropMode
+    Public Property OLEDropMode() As OLEDropConstants
         Get
             Return _oleDropMode
         End Get

@@ -20,8 +20,8 @@ Partial Public Class VB6DriveListBox
     Public Event Change As VB6EventHandler
     Public Event Click As VB6EventHandler
     Public Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Event GotFocus As VB6EventHandler
     Public Shadows Event KeyDown As VB6KeyEventHandler
     Public Shadows Event KeyPress As VB6KeyPressEventHandler
@@ -127,7 +127,7 @@ Partial Public Class VB6DriveListBox
         VB6Utils.CheckAutomaticDrag(Me, e, Nothing)
     End Sub
 
-    Public Overloads Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Overloads Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -208,11 +208,11 @@ Partial Public Class VB6DriveListBox
     Public Shadows Sub Move(ByVal left As Single, _
                      Optional ByVal top As Single = Single.MinValue, _
                      Optional ByVal width As Single = Single.MinValue, _
-                     Optional ByVal height As Single = Single.MinValue)
+                     Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag() Implements IClassicDragDrop.OLEDrag
+    Public Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
@@ -421,7 +421,7 @@ Partial Public Class VB6DriveListBox
         MyBase.Focus()
     End Sub
 
-    Public Overloads Sub ShowWhatsThis()
+    Public Overloads Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, App6.HelpFile, Me.Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
@@ -445,7 +445,7 @@ Partial Public Class VB6DriveListBox
         End If
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -454,8 +454,7 @@ Partial Public Class VB6DriveListBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property Appearance() As VB6AppearanceConstants _
-     Implements IVB6Control.Appearance
+    Public Property Appearance() As VB6AppearanceConstants
         Get
             Return _Appearance
         End Get
@@ -477,7 +476,7 @@ Partial Public Class VB6DriveListBox
 
     <DefaultValue(GetType(Icon), Nothing), _
      VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon() As Bitmap Implements IVB6Control.DragIcon
+    Public Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -487,7 +486,7 @@ Partial Public Class VB6DriveListBox
     End Property
 
     <DefaultValue(VBRUN.DragModeConstants.vbManual)> _
-    Public Property DragMode() As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -562,7 +561,7 @@ Partial Public Class VB6DriveListBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontBold() As Boolean Implements IVB6Control.FontBold
+    Public Property FontBold() As Boolean
         Get
             Return Font.Bold
         End Get
@@ -573,7 +572,7 @@ Partial Public Class VB6DriveListBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontItalic() As Boolean Implements IVB6Control.FontItalic
+    Public Property FontItalic() As Boolean
         Get
             Return Font.Italic
         End Get
@@ -584,7 +583,7 @@ Partial Public Class VB6DriveListBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property FontName() As String Implements IVB6Control.FontName
+    Public Shadows Property FontName() As String
         Get
             Return MyBase.Font.Name
         End Get
@@ -598,7 +597,7 @@ Partial Public Class VB6DriveListBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property FontSize() As Single Implements IVB6Control.FontSize
+    Public Shadows Property FontSize() As Single
         Get
             Return MyBase.Font.Size
         End Get
@@ -612,7 +611,7 @@ Partial Public Class VB6DriveListBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontStrikethru() As Boolean Implements IVB6Control.FontStrikethru
+    Public Property FontStrikethru() As Boolean
         Get
             Return Font.Strikeout
         End Get
@@ -623,7 +622,7 @@ Partial Public Class VB6DriveListBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontUnderline() As Boolean Implements IVB6Control.FontUnderline
+    Public Property FontUnderline() As Boolean
         Get
             Return Font.Underline
         End Get
@@ -730,7 +729,7 @@ Partial Public Class VB6DriveListBox
     <Browsable(False), _
      DefaultValue(GetType(Icon), Nothing), _
      VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Shadows Property MouseIcon() As Icon Implements IVB6Control.MouseIcon
+    Public Shadows Property MouseIcon() As Icon
         Get
             Return _mouseIcon
         End Get
@@ -744,7 +743,7 @@ Partial Public Class VB6DriveListBox
 
     <Browsable(False), _
      DefaultValue(VBRUN.MousePointerConstants.vbDefault)> _
-    Public Property MousePointer() As VBRUN.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer() As VBRUN.MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -766,7 +765,7 @@ Partial Public Class VB6DriveListBox
     <Category("Behavior"), _
      DefaultValue(VBRUN.OLEDropConstants.vbOLEDropNone), _
      Localizable(True)> _
-    Public Property OLEDropMode() As VBRUN.OLEDropConstants Implements IVB6Control.OLEDropMode
+    Public Property OLEDropMode() As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get

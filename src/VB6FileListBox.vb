@@ -194,47 +194,30 @@ Public Class VB6FileListBox
 #Region " Events "
 
 	' Generate events
-	Public Event Click As VB6EventHandler _
-		Implements IVB6Control.Click
-	Public Event DblClick As VB6EventHandler _
-		Implements IVB6Control.DblClick
+	Public Event Click As VB6EventHandler
+	Public Event DblClick As VB6EventHandler
 	Public Event DragDrop As VB6DragDropEventHandler _
-		Implements IVB6Control.DragDrop
+		Implements IClassicDragDrop.DragDrop
 	Public Event DragOver As VB6DragOverEventHandler _
-		Implements IVB6Control.DragOver
-	Public Event GotFocus As VB6EventHandler _
-		Implements IVB6Control.GotFocus
-	Public Shadows Event KeyDown As VB6KeyEventHandler _
-		Implements IVB6Control.KeyDown
-	Public Event KeyPress As VB6KeyPressEventHandler _
-		Implements IVB6Control.KeyPress
-	Public Event KeyUp As VB6KeyEventHandler _
-		Implements IVB6Control.KeyUp
-	Public Event LostFocus As VB6EventHandler _
-		Implements IVB6Control.LostFocus
-	Public Event MouseDown As VB6MouseEventHandler _
-		Implements IVB6Control.MouseDown
-	Public Event MouseMove As VB6MouseEventHandler _
-		Implements IVB6Control.MouseMove
-	Public Event MouseUp As VB6MouseEventHandler _
-		Implements IVB6Control.MouseUp
-	Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler _
-		Implements IVB6Control.OLECompleteDrag
-	Public Event OLEDragDrop As VB6OLEDragDropEventHandler _
-		Implements IVB6Control.OLEDragDrop
-	Public Event OLEDragOver As VB6OLEDragOverEventHandler _
-		Implements IVB6Control.OLEDragOver
-	Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler _
-		Implements IVB6Control.OLEGiveFeedback
-	Public Event OLESetData As VB6OLESetDataEventHandler _
-		Implements IVB6Control.OLESetData
-	Public Event OLEStartDrag As VB6OLEStartDragEventHandler _
-		Implements IVB6Control.OLEStartDrag
+		Implements IClassicDragDrop.DragOver
+	Public Event GotFocus As VB6EventHandler
+	Public Shadows Event KeyDown As VB6KeyEventHandler
+	Public Event KeyPress As VB6KeyPressEventHandler
+	Public Event KeyUp As VB6KeyEventHandler
+	Public Event LostFocus As VB6EventHandler
+	Public Event MouseDown As VB6MouseEventHandler
+	Public Event MouseMove As VB6MouseEventHandler
+	Public Event MouseUp As VB6MouseEventHandler
+	Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler
+	Public Event OLEDragDrop As VB6OLEDragDropEventHandler
+	Public Event OLEDragOver As VB6OLEDragOverEventHandler
+	Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler
+	Public Event OLESetData As VB6OLESetDataEventHandler
+	Public Event OLEStartDrag As VB6OLEStartDragEventHandler
 	Public Event PathChange As VB6EventHandler
 	Public Event PatternChange As VB6EventHandler
 	Public Event Scroll As VB6EventHandler
-	Public Event Validate As VB6CancelEventHandler _
-		Implements IVB6Control.Validate
+	Public Event Validate As VB6CancelEventHandler
 
 	''' <summary>
 	''' Raise the Click event when the selection changes.
@@ -402,7 +385,7 @@ Public Class VB6FileListBox
 #Region " Public Methods "
 
 	' Allow users to begin dragging operations.
-	Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+	Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
 		VB6Utils.StartDragDrop(Me, action)
 	End Sub
 	' Allow users to begin OLE dragging operations.
@@ -452,7 +435,7 @@ Public Class VB6FileListBox
 	''' <summary>
 	''' Omitted arguments arrive as Single.MinValue.
 	''' </summary>
-	Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+	Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
 		VB6Utils.Move(Me, left, top, width, height)
 	End Sub
 
@@ -477,7 +460,7 @@ Public Class VB6FileListBox
 	''' <summary>
 	''' Displays context-sensitive Help for the control.
 	''' </summary>
-	Public Sub ShowWhatsThis()
+	Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
 		VB6Utils.ShowWhatsThisHelp(Me, App6.HelpFile, Me.Handle, Me.HelpContextID, Me.WhatsThisHelpID)
 	End Sub
 
@@ -486,7 +469,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	''' <param name="position">Specifies where the objects are moved in the z-order.</param>
 	''' <remarks></remarks>
-	Public Sub ZOrder(Optional ByVal position As Integer = 0)
+	Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
 		VB6Utils.ZOrder(Me, position)
 	End Sub
 
@@ -562,7 +545,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Property Container() As Object
+	Public Property Container() As Object Implements IVB6Control.Container
 		Get
 			Return VB6Utils.GetControlContainer(Me)
 		End Get
@@ -576,7 +559,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	<DefaultValue(GetType(Icon), Nothing), _
 	VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-	Public Property DragIcon() As Bitmap
+	Public Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
 		Get
 			Return _DragIcon
 		End Get
@@ -590,7 +573,7 @@ Public Class VB6FileListBox
 	''' or initiates a drag-and-drop operation.
 	''' </summary>
 	<DefaultValue(VBRUN.DragModeConstants.vbManual)> _
-	Public Property DragMode() As VBRUN.DragModeConstants
+	Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
 		Get
 			Return _dragMode
 		End Get
@@ -634,7 +617,7 @@ Public Class VB6FileListBox
 
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Property FontBold() As Boolean Implements IVB6Control.FontBold
+	Public Property FontBold() As Boolean
 		Get
 			Return MyBase.Font.Bold
 		End Get
@@ -645,7 +628,7 @@ Public Class VB6FileListBox
 
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Property FontItalic() As Boolean Implements IVB6Control.FontItalic
+	Public Property FontItalic() As Boolean
 		Get
 			Return MyBase.Font.Italic
 		End Get
@@ -656,7 +639,7 @@ Public Class VB6FileListBox
 
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Property FontName() As String Implements IVB6Control.FontName
+	Public Property FontName() As String
 		Get
 			Return MyBase.Font.Name
 		End Get
@@ -671,7 +654,7 @@ Public Class VB6FileListBox
 
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Property FontSize() As Single Implements IVB6Control.FontSize
+	Public Property FontSize() As Single
 		Get
 			Return MyBase.Font.Size
 		End Get
@@ -686,7 +669,7 @@ Public Class VB6FileListBox
 
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Property FontStrikethru() As Boolean Implements IVB6Control.FontStrikethru
+	Public Property FontStrikethru() As Boolean
 		Get
 			Return MyBase.Font.Strikeout
 		End Get
@@ -697,7 +680,7 @@ Public Class VB6FileListBox
 
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Property FontUnderline() As Boolean Implements IVB6Control.FontUnderline
+	Public Property FontUnderline() As Boolean
 		Get
 			Return MyBase.Font.Underline
 		End Get
@@ -711,7 +694,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Shadows Property Height() As Single
+	Public Shadows Property Height() As Single Implements IVB6Control.Height
 		Get
 			Return VB6Utils.GetHeight(Me)
 		End Get
@@ -755,7 +738,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Shadows ReadOnly Property hWnd() As Integer
+	Public Shadows ReadOnly Property hWnd() As Integer Implements IVB6Control.hWnd
 		Get
 			Return VB6Utils.GetControlHandle(Me)
 		End Get
@@ -766,7 +749,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public ReadOnly Property Index() As Short
+	Public ReadOnly Property Index() As Short Implements IVB6Control.Index
 		Get
 			Return VB6Utils.GetControlIndex(Me)
 		End Get
@@ -778,7 +761,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Shadows Property Left() As Single
+	Public Shadows Property Left() As Single Implements IVB6Control.Left
 		Get
 			Return VB6Utils.GetLeft(Me)
 		End Get
@@ -831,7 +814,7 @@ Public Class VB6FileListBox
 	<Browsable(False), _
 	VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1), _
 	DefaultValue(GetType(Icon), Nothing)> _
-	Public Overloads Property MouseIcon() As Icon Implements IVB6Control.MouseIcon
+	Public Overloads Property MouseIcon() As Icon
 		Get
 			Return _mouseIcon
 		End Get
@@ -848,7 +831,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	<Browsable(False), _
 	DefaultValue(VBRUN.MousePointerConstants.vbDefault)> _
-	Public Overloads Property MousePointer() As VBRUN.MousePointerConstants Implements IVB6Control.MousePointer
+	Public Overloads Property MousePointer() As VBRUN.MousePointerConstants
 		Get
 			Return _mousePointer
 		End Get
@@ -893,7 +876,7 @@ Public Class VB6FileListBox
 	''' We re-declare the inherited Name property so that 
 	''' it is properly serialized.
 	''' </summary>
-	Public Shadows Property Name() As String
+	Public Shadows Property Name() As String Implements IVB6Control.Name
 		Get
 			Return MyBase.Name
 		End Get
@@ -1104,7 +1087,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Shadows Property Top() As Single
+	Public Shadows Property Top() As Single Implements IVB6Control.Top
 		Get
 			Return VB6Utils.GetTop(Me)
 		End Get
@@ -1130,7 +1113,7 @@ Public Class VB6FileListBox
 	''' </summary>
 	<Browsable(False), _
 	DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-	Public Shadows Property Width() As Single
+	Public Shadows Property Width() As Single Implements IVB6Control.Width
 		Get
 			Return VB6Utils.GetWidth(Me)
 		End Get

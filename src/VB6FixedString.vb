@@ -89,7 +89,7 @@ Public Class VB6FixedString
     End Function
 
     <System.Runtime.InteropServices.DispId(0)>
-    Public Property Value As String
+    Public Property Value As String Implements IVB6FixedString.Value
         Get
             ' A new buffer holds only null characters. Value pads assigned text with spaces, while
             ' ValueAsciiZ pads with null characters.

@@ -17,8 +17,8 @@ Public Partial Class VB6FlatScrollBar
     ''' so renaming either event means updating those calls.
     ''' </summary>
     Public Event Change As VB6EventHandler
-    Public Event DragDrop As VB6DragDropEventHandler
-    Public Event DragOver As VB6DragOverEventHandler
+    Public Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Event Scroll As VB6EventHandler
 
     Public Sub New()
@@ -150,7 +150,7 @@ Public Partial Class VB6FlatScrollBar
 
 #End Region
 
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         Call VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -160,17 +160,17 @@ Public Partial Class VB6FlatScrollBar
     Public Shadows Sub Move(ByVal left As Single, _
                    Optional ByVal top As Single = Single.MinValue, _
                    Optional ByVal width As Single = Single.MinValue, _
-                   Optional ByVal height As Single = Single.MinValue)
+                   Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         ' Implements control moving in the same way as VB6's Move method
         VB6Utils.Move(Of VB6FlatScrollBar)(Me, left, top, width, height)
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         ' Shows the control's WhatsThisHelp window
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Me.Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -228,7 +228,7 @@ Public Partial Class VB6FlatScrollBar
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property Container() As Object
+    Public Property Container() As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -249,7 +249,7 @@ Public Partial Class VB6FlatScrollBar
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Parent() As Object
+    Public ReadOnly Property Parent() As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -257,7 +257,7 @@ Public Partial Class VB6FlatScrollBar
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property hWnd() As Integer
+    Public ReadOnly Property hWnd() As Integer Implements IVB6Control.hWnd
         ' hWnd is read-only, because modifying it not only has
         ' no meaning in .NET, but might cause provoke BugChecks
         Get
@@ -358,7 +358,7 @@ Public Partial Class VB6FlatScrollBar
     <Browsable(False)> _
     <DefaultValue(GetType(System.Drawing.Icon), Nothing)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray1, -1, -1)> _
-    Public Property MouseIcon() As System.Drawing.Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon() As System.Drawing.Icon
         Get
             Return _mouseIcon
         End Get
@@ -372,7 +372,7 @@ Public Partial Class VB6FlatScrollBar
 
     <Browsable(False)> _
     <DefaultValue(MSComCtl2.MousePointerConstants.cc2Default)> _
-    Public Property MousePointer() As MSComCtl2.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer() As MSComCtl2.MousePointerConstants
         Get
             Return _mousePointer
         End Get

@@ -191,7 +191,7 @@ Public Class VB6Form
     Private _AutoRedraw As Boolean
 
     ' BACKCOLOR PROPERTY
-    Public Overrides Property BackColor() As Color
+    Public Overrides Property BackColor() As Color Implements IVB6GraphicsSupport.BackColor
         Get
             Return MyBase.BackColor
         End Get
@@ -259,7 +259,7 @@ Public Class VB6Form
 
     ' COMPONENTS6 PROPERTY
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Components6() As List(Of System.ComponentModel.Component)
+    Public ReadOnly Property Components6() As List(Of System.ComponentModel.Component) Implements IVB6ComponentContainer.Components6
         Get
             Return _components6
         End Get
@@ -267,7 +267,7 @@ Public Class VB6Form
 
     ' COMPONENTSNET PROPERTY
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property ComponentsNET() As System.ComponentModel.IContainer
+    Public ReadOnly Property ComponentsNET() As System.ComponentModel.IContainer Implements IVB6ComponentContainer.ComponentsNET
         Get
             Return components
         End Get
@@ -288,7 +288,7 @@ Public Class VB6Form
 
     ' CONTROLS6 PROPERTY
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Controls6() As VB6ControlCollection
+    Public ReadOnly Property Controls6() As VB6ControlCollection Implements IVB6ComponentContainer.Controls6
         Get
             ' A new collection is built on every read, so Count and each loop over Controls6 pay
             ' that cost.
@@ -317,7 +317,7 @@ Public Class VB6Form
 
     ' CURRENTX PROPERTY
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property CurrentX() As Single
+    Public Property CurrentX() As Single Implements IVB6GraphicsSupport.CurrentX
         Get
             Return _CurrentX
         End Get
@@ -329,7 +329,7 @@ Public Class VB6Form
 
     ' CURRENTY PROPERTY
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property CurrentY() As Single
+    Public Property CurrentY() As Single Implements IVB6GraphicsSupport.CurrentY
         Get
             Return _CurrentY
         End Get
@@ -362,7 +362,7 @@ Public Class VB6Form
 
     ' DRAWMODE PROPERTY
     <DefaultValue(VBRUN.DrawModeConstants.vbCopyPen), VB6Annotation(WarningID:=VB6WarningID.DrawMode)> _
-    Public Property DrawMode() As VBRUN.DrawModeConstants
+    Public Property DrawMode() As VBRUN.DrawModeConstants Implements IVB6GraphicsSupport.DrawMode
         Get
             Return _DrawMode
         End Get
@@ -374,7 +374,7 @@ Public Class VB6Form
 
     ' DRAWSTYLE PROPERTY
     <Category("Behavior"), DefaultValue(VBRUN.DrawStyleConstants.vbSolid), Localizable(True)> _
-    Public Property DrawStyle() As VBRUN.DrawStyleConstants
+    Public Property DrawStyle() As VBRUN.DrawStyleConstants Implements IVB6GraphicsSupport.DrawStyle
         Get
             Return _DrawStyle
         End Get
@@ -386,7 +386,7 @@ Public Class VB6Form
 
     ' DRAWWIDTH PROPERTY
     <Category("Behavior"), DefaultValue(CShort(1)), Localizable(True)> _
-    Public Property DrawWidth() As Short
+    Public Property DrawWidth() As Short Implements IVB6GraphicsSupport.DrawWidth
         Get
             Return _drawWidth
         End Get
@@ -399,7 +399,7 @@ Public Class VB6Form
 
     ' FILLCOLOR PROPERTY
     <Category("Behavior"), DefaultValue(GetType(Color), "Black"), Localizable(True)> _
-    Public Property FillColor() As Color
+    Public Property FillColor() As Color Implements IVB6GraphicsSupport.FillColor
         Get
             Return _FillColor
         End Get
@@ -411,7 +411,7 @@ Public Class VB6Form
 
     ' FILLSTYLE PROPERTY
     <Category("Behavior"), DefaultValue(VBRUN.FillStyleConstants.vbFSTransparent)> _
-    Public Property FillStyle() As VBRUN.FillStyleConstants
+    Public Property FillStyle() As VBRUN.FillStyleConstants Implements IVB6GraphicsSupport.FillStyle
         Get
             Return _FillStyle
         End Get
@@ -422,7 +422,7 @@ Public Class VB6Form
     Private _FillStyle As VBRUN.FillStyleConstants
 
     ' FONT PROPERTY
-    Public Overrides Property Font() As System.Drawing.Font
+    Public Overrides Property Font() As System.Drawing.Font Implements IVB6GraphicsSupport.Font
         Get
             Return MyBase.Font
         End Get
@@ -513,7 +513,7 @@ Public Class VB6Form
     End Property
 
     ' FORECOLOR PROPERTY
-    Public Overrides Property ForeColor() As Color
+    Public Overrides Property ForeColor() As Color Implements IVB6GraphicsSupport.ForeColor
         Get
             Return _foreColor
         End Get
@@ -613,7 +613,7 @@ Public Class VB6Form
 
     ' IMAGE PROPERTY
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Image() As System.Drawing.Image
+    Public ReadOnly Property Image() As System.Drawing.Image Implements IVB6GraphicsSupport.Image
         Get
             If IsDesignMode Then
                 Return Nothing
@@ -667,7 +667,7 @@ Public Class VB6Form
     End Property
 
     ' LIGHTWEIGHTCONTROLS PROPERTY
-    Friend Property LightweightControls() As List(Of VB6LightweightControl)
+    Friend Property LightweightControls() As List(Of VB6LightweightControl) Implements IVB6ComponentContainer.LightweightControls
         Get
             If _lightweightControls Is Nothing Then _lightweightControls = GetLightweightControls(Me)
             Return _lightweightControls
@@ -891,7 +891,7 @@ Public Class VB6Form
 
     ' PICTURE PROPERTY
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property Picture() As System.Drawing.Image
+    Public Property Picture() As System.Drawing.Image Implements IVB6GraphicsSupport.Picture
         Get
             Return MyBase.BackgroundImage
         End Get
@@ -1022,7 +1022,7 @@ Public Class VB6Form
 
     ' SCALEMODE PROPERTY
     <Category("Scale"), DefaultValue(VBRUN.ScaleModeConstants.vbTwips)> _
-    Public Property ScaleMode() As VBRUN.ScaleModeConstants
+    Public Property ScaleMode() As VBRUN.ScaleModeConstants Implements IVB6ControlContainer.ScaleMode
         Get
             Return _scaleMode
         End Get
@@ -1138,7 +1138,7 @@ Public Class VB6Form
     End Property
 
     ' TRANSPARENTCONTROLS PROPERTY
-    Protected Friend Property TransparentControls() As List(Of IVB6TransparentControl)
+    Protected Friend Property TransparentControls() As List(Of IVB6TransparentControl) Implements IVB6ControlContainer.TransparentControls
         Get
             Return VB6Utils.GetTransparentControls(_transparentControls, Me.Controls)
         End Get
@@ -1360,7 +1360,7 @@ Public Class VB6Form
     Public Sub Circle(ByVal options As VBRUN.GraphicsOptions, ByVal x As Single, ByVal y As Single, ByVal radius As Single, _
         Optional ByVal color As Object = Nothing, _
         Optional ByVal arcStart As Double = 0.0, Optional ByVal arcEnd As Double = 2 * Math.PI, _
-        Optional ByVal aspect As Single = 1)
+        Optional ByVal aspect As Single = 1) Implements IVB6GraphicsSupport.Circle
 
         If color Is Nothing Then color = Me.ForeColor
         If (options And VBRUN.GraphicsOptions.Step) <> 0 Then
@@ -1605,7 +1605,7 @@ Public Class VB6Form
 
     <VB6Annotation(GraphicMethod:=True)> _
     Public Sub Line(ByVal options As VBRUN.GraphicsOptions, ByVal x2 As Single, ByVal y2 As Single, _
-        Optional ByVal color As Int32 = &H80000000)
+        Optional ByVal color As Int32 = &H80000000) Implements IVB6GraphicsSupport.Line
 
         ' The short form draws from CurrentX/Y. Step becomes Step2, so (x2, y2) is an offset from
         ' that start point.
@@ -1619,7 +1619,7 @@ Public Class VB6Form
 
     <VB6Annotation(GraphicMethod:=True)> _
     Public Sub Line(ByVal options As VBRUN.GraphicsOptions, ByVal x1 As Single, ByVal y1 As Single, _
-        ByVal x2 As Single, ByVal y2 As Single, Optional ByVal color As Object = Nothing)
+        ByVal x2 As Single, ByVal y2 As Single, Optional ByVal color As Object = Nothing) Implements IVB6GraphicsSupport.Line
 
         If color Is Nothing Then color = Me.ForeColor
         If (options And VBRUN.GraphicsOptions.Step) <> 0 Then
@@ -1709,7 +1709,7 @@ Public Class VB6Form
         Optional ByVal width1 As Single = Single.MinValue, Optional ByVal height1 As Single = Single.MinValue, _
         Optional ByVal x2 As Single = 0, Optional ByVal y2 As Single = 0, _
         Optional ByVal width2 As Single = -1, Optional ByVal height2 As Single = -1, _
-        Optional ByVal opcode As VBRUN.DrawModeConstants = VBRUN.DrawModeConstants.vbNop)
+        Optional ByVal opcode As VBRUN.DrawModeConstants = VBRUN.DrawModeConstants.vbNop) Implements IVB6GraphicsSupport.PaintPicture
 
         If picture Is Nothing Then Return
         Dim gr As Graphics = AllocateGraphics()
@@ -1768,7 +1768,7 @@ Public Class VB6Form
         Return New PointF(x2, y2)
     End Function
 
-    Public Function Point(ByVal x As Single, ByVal y As Single) As Int32
+    Public Function Point(ByVal x As Single, ByVal y As Single) As Int32 Implements IVB6GraphicsSupport.Point
         Dim pt As Point = ScaleCoordsToPixels(x, y)
         Dim gr As Graphics = AllocateGraphics()
         ' A Graphics with an outstanding GetHdc cannot be used until ReleaseHdc. With AutoRedraw
@@ -1784,7 +1784,7 @@ Public Class VB6Form
     End Function
 
     <VB6Annotation(GraphicMethod:=True)> _
-    Public Sub Print(ByVal ParamArray arguments() As Object)
+    Public Sub Print(ByVal ParamArray arguments() As Object) Implements IVB6GraphicsSupport.Print
         VB6Utils.DrawText(Me, Me, arguments)
     End Sub
 
@@ -1843,7 +1843,7 @@ Public Class VB6Form
     End Sub
 
     <VB6Annotation(GraphicMethod:=True)> _
-    Public Sub Scale(ByVal ParamArray args() As Single)
+    Public Sub Scale(ByVal ParamArray args() As Single) Implements IVB6GraphicsSupport.Scale
         ' No arguments restores twips; four arguments are two corners, (x1, y1)-(x2, y2); any
         ' other count throws.
         If args.Length = 0 Then
@@ -1875,7 +1875,7 @@ Public Class VB6Form
         Return New Point(intX, intY)
     End Function
 
-    Public Function ScaleX(ByVal width As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single
+    Public Function ScaleX(ByVal width As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleX
         Return ScaleXY(width, fromScale, toScale, True)
     End Function
 
@@ -1883,7 +1883,7 @@ Public Class VB6Form
         Return VB6Utils.ScaleXY(Me, Me.DesignMode, ScaleMode, value, fromScale, toScale, xAxis)
     End Function
 
-    Public Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single
+    Public Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleY
         Return ScaleXY(height, fromScale, toScale, False)
     End Function
 
@@ -1976,7 +1976,7 @@ Public Class VB6Form
         End Try
     End Sub
 
-    Public Function EventsAreDisabled() As Boolean
+    Public Function EventsAreDisabled() As Boolean Implements IVB6ComponentContainer.EventsAreDisabled
         Return IsDesignMode OrElse ObjectIsInitializing OrElse ApplicationIsExiting OrElse FormIsUnloaded
     End Function
 
@@ -2114,7 +2114,7 @@ Public Class VB6Form
 
     <VB6Annotation(GraphicMethod:=True)> _
     Public Sub PSet(ByVal options As VBRUN.GraphicsOptions, ByVal x As Single, ByVal y As Single, _
-        Optional ByVal color As Object = Nothing)
+        Optional ByVal color As Object = Nothing) Implements IVB6GraphicsSupport.PSet
 
         ' a point is drawn as a line as long as DrawWidth pixels
         Dim lx As Single = FromPixelsX(Me.DrawWidth, True)
@@ -2297,7 +2297,7 @@ Public Class VB6Form
 
     End Sub
 
-    Public Function TextHeight(ByVal [text] As String) As Single
+    Public Function TextHeight(ByVal [text] As String) As Single Implements IVB6GraphicsSupport.TextHeight
         Dim gr As Graphics = AllocateGraphics()
         Dim realFont As System.Drawing.Font = If(PrintFont, Me.Font)
         Dim pixHeight As Integer = VB6Utils.TextHeight([text], gr, realFont)
@@ -2307,7 +2307,7 @@ Public Class VB6Form
         Return FromPixelsY(pixHeight, True)
     End Function
 
-    Public Function TextWidth(ByVal [text] As String) As Single
+    Public Function TextWidth(ByVal [text] As String) As Single Implements IVB6GraphicsSupport.TextWidth
         Dim gr As Graphics = AllocateGraphics()
         Dim realFont As System.Drawing.Font = If(PrintFont, Me.Font)
         Dim pixWidth As Integer = VB6Utils.TextWidth([text], gr, realFont)

@@ -25,8 +25,8 @@ Public Class VB6Frame
 
     Public Shadows Event Click As VB6EventHandler
     Public Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Shadows Event MouseDown As VB6MouseEventHandler
     Public Shadows Event MouseMove As VB6MouseEventHandler
     Public Shadows Event MouseUp As VB6MouseEventHandler
@@ -59,7 +59,7 @@ Public Class VB6Frame
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Obsolete("A propriedade Appearance não é suportada. Atribuir zero dispara uma exceção.")>
     <VB6Annotation(WarningID:=VB6WarningID.Appearance)>
-    Public Property Appearance As VB6AppearanceConstants Implements IVB6Control.Appearance
+    Public Property Appearance As VB6AppearanceConstants
         Get
             ' The getter always reports ThreeD. Any other value goes to UnsupportedMember, and
             ' ThreeD is accepted silently.
@@ -74,7 +74,7 @@ Public Class VB6Frame
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Obsolete("Atribuições a propriedade BorderStyle podem causar erros de execução.")>
     <VB6Annotation(WarningID:=VB6WarningID.Frame_BorderStyle)>
-    Public Property BorderStyle As VB6BorderStyleConstants Implements IVB6Control.BorderStyle
+    Public Property BorderStyle As VB6BorderStyleConstants
         Get
             ' The getter always reports FixedSingle. Any other value goes to UnsupportedMember.
             Return VB6BorderStyleConstants.FixedSingle
@@ -106,7 +106,7 @@ Public Class VB6Frame
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     <Obsolete("A propriedade ClipControls não é suportada. Atribuir True dispara uma exceção.")>
     <VB6Annotation(WarningID:=VB6WarningID.ClipControls)>
-    Public Overloads Property ClipControls As Boolean Implements IVB6ControlContainer.ClipControls
+    Public Overloads Property ClipControls As Boolean
         Get
             ' The getter always reports False. Only True goes to UnsupportedMember.
             Return False
@@ -139,7 +139,7 @@ Public Class VB6Frame
     End Property
 
     <DefaultValue(0)>
-    Public Property DragMode As DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode As DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -152,7 +152,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontBold As Boolean Implements IVB6Control.FontBold
+    Public Property FontBold As Boolean
         Get
             Return Me.Font.Bold
         End Get
@@ -163,7 +163,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontItalic As Boolean Implements IVB6Control.FontItalic
+    Public Property FontItalic As Boolean
         Get
             Return Me.Font.Italic
         End Get
@@ -174,7 +174,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property FontName As String Implements IVB6Control.FontName
+    Public Overloads Property FontName As String
         Get
             Return MyBase.Font.Name
         End Get
@@ -187,7 +187,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property FontSize As Single Implements IVB6Control.FontSize
+    Public Overloads Property FontSize As Single
         Get
             Return MyBase.Font.Size
         End Get
@@ -200,7 +200,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontStrikethru As Boolean Implements IVB6Control.FontStrikethru
+    Public Property FontStrikethru As Boolean
         Get
             Return Me.Font.Strikeout
         End Get
@@ -211,7 +211,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontUnderline As Boolean Implements IVB6Control.FontUnderline
+    Public Property FontUnderline As Boolean
         Get
             Return Me.Font.Underline
         End Get
@@ -222,7 +222,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Height As Single Implements IVB6Control.Height, IVB6ControlContainer.Height
+    Public Shadows Property Height As Single Implements IVB6Control.Height
         Get
             Return VB6Utils.GetHeight(Of VB6Frame)(Me)
         End Get
@@ -234,7 +234,7 @@ Public Class VB6Frame
     <Category("Help")>
     <DefaultValue(0)>
     <Localizable(True)>
-    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID, IVB6ControlContainer.HelpContextID
+    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -245,7 +245,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd, IVB6ControlContainer.hWnd
+    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
         Get
             Return VB6Utils.GetControlHandle(Me)
         End Get
@@ -253,7 +253,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property Index As Short
+    Public ReadOnly Property Index As Short Implements IVB6Component.Index
         Get
             Return VB6Utils.GetControlIndex(Me)
         End Get
@@ -261,7 +261,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Left As Single Implements IVB6Control.Left, IVB6ControlContainer.Left
+    Public Shadows Property Left As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Of VB6Frame)(Me)
         End Get
@@ -273,7 +273,7 @@ Public Class VB6Frame
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
     <DefaultValue(GetType(Icon), Nothing)>
     <Browsable(False)>
-    Public Property MouseIcon As Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon As Icon
         Get
             Return _mouseIcon
         End Get
@@ -287,7 +287,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DefaultValue(0)>
-    Public Property MousePointer As MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer As MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -299,7 +299,7 @@ Public Class VB6Frame
         End Set
     End Property
 
-    Public Shadows Property Name As String Implements IVB6Control.Name, IVB6ControlContainer.Name
+    Public Shadows Property Name As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -310,7 +310,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property NetObject As GroupBox Implements IVB6ControlContainer.NetObject
+    Public ReadOnly Property NetObject As GroupBox
         Get
             ' Returns this instance typed as GroupBox for container callers.
             Return Me
@@ -320,7 +320,7 @@ Public Class VB6Frame
     <Category("Behavior")>
     <DefaultValue(0)>
     <Localizable(True)>
-    Public Property OLEDropMode As OLEDropConstants Implements IVB6Control.OLEDropMode, IVB6ControlContainer.OLEDropMode
+    Public Property OLEDropMode As OLEDropConstants
         Get
             Return _oleDropMode
         End Get
@@ -345,7 +345,7 @@ Public Class VB6Frame
     <DefaultValue(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)>
     <Localizable(True)>
-    Public Shadows Property RightToLeft As Boolean Implements IVB6Component.RightToLeft
+    Public Shadows Property RightToLeft As Boolean
         Get
             Return VB6Utils.GetRightToLeft(Me)
         End Get
@@ -380,7 +380,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Top As Single Implements IVB6Control.Top, IVB6ControlContainer.Top
+    Public Shadows Property Top As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Of VB6Frame)(Me)
         End Get
@@ -410,7 +410,7 @@ Public Class VB6Frame
     <Category("Help")>
     <DefaultValue(0)>
     <Localizable(True)>
-    Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID, IVB6ControlContainer.WhatsThisHelpID
+    Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get
@@ -421,7 +421,7 @@ Public Class VB6Frame
 
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Width As Single Implements IVB6Control.Width, IVB6ControlContainer.Width
+    Public Shadows Property Width As Single Implements IVB6Control.Width
         Get
             Return VB6Utils.GetWidth(Of VB6Frame)(Me)
         End Get
@@ -438,7 +438,7 @@ Public Class VB6Frame
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
-    Public Overloads Sub Invalidate() Implements IVB6Control.Invalidate, IVB6ControlContainer.Invalidate
+    Public Overloads Sub Invalidate() Implements IVB6ControlContainer.Invalidate
         MyBase.Invalidate()
     End Sub
 
@@ -446,11 +446,11 @@ Public Class VB6Frame
     ''' Omitted top, width and height reach VB6Utils.Move as Single.MinValue. An explicit
     ''' Single.MinValue cannot be told apart from an omitted argument.
     ''' </summary>
-    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move, IVB6ControlContainer.Move
+    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Of VB6Frame)(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag() Implements IVB6ControlContainer.OLEDrag
+    Public Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
@@ -467,7 +467,7 @@ Public Class VB6Frame
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder, IVB6ControlContainer.ZOrder
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 

@@ -19,8 +19,8 @@ Public Class VB6FrameNoBorder
     ' These events use the specifc VB6-wrappers for handler types
     Public Shadows Event Click As VB6EventHandler
     Public Shadows Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     ''' <summary>
     ''' These Shadows events hide the base mouse events only for code typed as this class.
     ''' Subscribers holding a Control reference still get the .NET events raised by the
@@ -89,7 +89,7 @@ Public Class VB6FrameNoBorder
     End Sub
 
 
-    Public Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -107,7 +107,7 @@ Public Class VB6FrameNoBorder
     End Function
 
 
-    Public Overloads Sub Invalidate()
+    Public Overloads Sub Invalidate() Implements IVB6ControlContainer.Invalidate
         MyBase.Invalidate()
     End Sub
 
@@ -116,7 +116,7 @@ Public Class VB6FrameNoBorder
     ''' Single.MinValue is the marker for an omitted top, width or height, so that value can never
     ''' be passed as a real coordinate or size.
     ''' </summary>
-    Public Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue)
+    Public Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue) Implements IVB6Control.Move
         ' VB6 custom move method
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
@@ -311,7 +311,7 @@ Public Class VB6FrameNoBorder
     End Sub
 
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, Me.HelpContextID, Me.WhatsThisHelpID)
     End Sub
 
@@ -330,7 +330,7 @@ Public Class VB6FrameNoBorder
     End Function
 
 
-    Public Sub ZOrder(Optional position As Integer = 0)
+    Public Sub ZOrder(Optional position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -412,7 +412,7 @@ Public Class VB6FrameNoBorder
 
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property Container As Object
+    Public Property Container As Object Implements IVB6Control.Container
         Set(ByVal value As Object)
             ' Assigning Container moves the control through VB6Utils rather than through the
             ' native Parent.
@@ -425,7 +425,7 @@ Public Class VB6FrameNoBorder
 
 
     <DefaultValue(GetType(Icon), Nothing), VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-    Public Property DragIcon As Bitmap
+    Public Property DragIcon As Bitmap Implements IClassicDragDrop.DragIcon
         ' not yet used, supported
         Set(ByVal value As Bitmap)
             _DragIcon = value
@@ -442,7 +442,7 @@ Public Class VB6FrameNoBorder
     ''' adds or removes.
     ''' </summary>
     <DefaultValue(VBRUN.DragModeConstants.vbManual)>
-    Public Property DragMode As VBRUN.DragModeConstants
+    Public Property DragMode As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Set(ByVal value As VBRUN.DragModeConstants)
             ' handle toggle or initialization of internal handler
             ' for automatic drag-and-drop of OLE (VB-drag/drop handled natively here)
@@ -539,7 +539,7 @@ Public Class VB6FrameNoBorder
     ''' the base Integer pixel Height.
     ''' </summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Height As Single
+    Public Shadows Property Height As Single Implements IVB6Control.Height
         Set(ByVal value As Single)
             VB6Utils.SetHeight(Me, value)
         End Set
@@ -550,7 +550,7 @@ Public Class VB6FrameNoBorder
 
 
     <Category("Help"), DefaultValue(0), Localizable(True)>
-    Public Property HelpContextID As Integer
+    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID
         ' not used or supported - stored for VB6 defaults and compatability
         Set(ByVal value As Integer)
             _HelpContextID = value
@@ -562,7 +562,7 @@ Public Class VB6FrameNoBorder
 
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property hWnd As Integer
+    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
         Get
             ' The handle is exposed as Integer, as VB6 code expects.
             Return VB6Utils.GetControlHandle(Me)
@@ -571,7 +571,7 @@ Public Class VB6FrameNoBorder
 
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property Index As Short
+    Public ReadOnly Property Index As Short Implements IVB6Control.Index
         Get
             Return VB6Utils.GetControlIndex(Me)
         End Get
@@ -579,7 +579,7 @@ Public Class VB6FrameNoBorder
 
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Left As Single
+    Public Shadows Property Left As Single Implements IVB6Control.Left
         Set(ByVal value As Single)
             VB6Utils.SetLeft(Me, value)
         End Set
@@ -620,7 +620,7 @@ Public Class VB6FrameNoBorder
     End Property
 
 
-    Shadows Property Name As String
+    Shadows Property Name As String Implements IVB6Control.Name
         ' implemented as native
         Set(ByVal value As String)
             MyBase.Name = value
@@ -657,7 +657,7 @@ Public Class VB6FrameNoBorder
 
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property Parent As Object
+    Public ReadOnly Property Parent As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -691,7 +691,7 @@ Public Class VB6FrameNoBorder
 
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property ToolTipText As String
+    Public Shadows Property ToolTipText As String Implements IVB6Control.ToolTipText
         ' tooltips
         ' - either standard .NET tooltip or .NET-style tooltip with defined icon and/or title
         Set(ByVal value As String)
@@ -704,7 +704,7 @@ Public Class VB6FrameNoBorder
 
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Top As Single
+    Public Shadows Property Top As Single Implements IVB6Control.Top
         Set(ByVal value As Single)
             VB6Utils.SetTop(Me, value)
         End Set
@@ -727,7 +727,7 @@ Public Class VB6FrameNoBorder
 
 
     <Category("Help"), DefaultValue(0), Localizable(True)>
-    Public Property WhatsThisHelpID As Integer
+    Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
         ' not used or supported - stored for VB6 defaults and compatability
         Set(ByVal value As Integer)
             _WhatsThisHelpID = value
@@ -739,7 +739,7 @@ Public Class VB6FrameNoBorder
 
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Width As Single
+    Public Shadows Property Width As Single Implements IVB6Control.Width
         Set(ByVal value As Single)
             VB6Utils.SetWidth(Me, value)
         End Set

@@ -18,17 +18,17 @@ Public Class VB6HScrollBar
 
     ' Component events
     Public Event Change As Events.VB6EventHandler
-    Public Event DragDrop As Events.VB6DragDropEventHandler Implements IVB6Control.DragDrop
-    Public Event DragOver As Events.VB6DragOverEventHandler Implements IVB6Control.DragOver
-    Public Event GotFocus As Events.VB6EventHandler Implements IVB6Control.GotFocus
-    Public Event KeyDown As Events.VB6KeyEventHandler Implements IVB6Control.KeyDown
-    Public Event KeyPress As Events.VB6KeyPressEventHandler Implements IVB6Control.KeyPress
-    Public Event KeyUp As Events.VB6KeyEventHandler Implements IVB6Control.KeyUp
-    Public Event LostFocus As Events.VB6EventHandler Implements IVB6Control.LostFocus
+    Public Event DragDrop As Events.VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Event DragOver As Events.VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
+    Public Event GotFocus As Events.VB6EventHandler
+    Public Event KeyDown As Events.VB6KeyEventHandler
+    Public Event KeyPress As Events.VB6KeyPressEventHandler
+    Public Event KeyUp As Events.VB6KeyEventHandler
+    Public Event LostFocus As Events.VB6EventHandler
     Public Event Scroll As Events.VB6EventHandler
 
     ' Control events
-    Public Event Validate As Events.VB6CancelEventHandler Implements IVB6Control.Validate
+    Public Event Validate As Events.VB6CancelEventHandler
 
 #End Region
 
@@ -101,7 +101,7 @@ Public Class VB6HScrollBar
 
 #Region "Methods"
 
-    Public Sub Drag(Optional ByVal action As DragConstants = DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As DragConstants = DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         Call VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -120,7 +120,7 @@ Public Class VB6HScrollBar
     Public Sub Move(ByVal left As Single,
                     Optional ByVal top As Single = Single.MinValue,
                     Optional ByVal width As Single = Single.MinValue,
-                    Optional ByVal height As Single = Single.MinValue)
+                    Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -208,7 +208,7 @@ Public Class VB6HScrollBar
         Return VB6Variant.ConvertToType(Of VB6HScrollBar)(var)
     End Operator
 
-    Public Sub SetFocus() Implements IVB6Control.SetFocus
+    Public Sub SetFocus()
         Me.Focus()
     End Sub
 
@@ -251,7 +251,7 @@ Public Class VB6HScrollBar
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -391,7 +391,7 @@ Public Class VB6HScrollBar
     <Browsable(False)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0)> _
     <DefaultValue(GetType(Icon), Nothing)> _
-    Public Shadows Property MouseIcon As Icon Implements IVB6Control.MouseIcon
+    Public Shadows Property MouseIcon As Icon
         Get
             Return _mouseIcon
         End Get
@@ -405,7 +405,7 @@ Public Class VB6HScrollBar
 
     <Browsable(False)> _
     <DefaultValue(MousePointerConstants.vbDefault)> _
-    Public Shadows Property MousePointer As MousePointerConstants Implements IVB6Control.MousePointer
+    Public Shadows Property MousePointer As MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -462,6 +462,16 @@ Public Class VB6HScrollBar
         Set(ByVal value As Short)
             _smallChange = value
             MyBase.SmallChange = value
+        End Set
+    End Property
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Property ToolTipText As String Implements IVB6Control.ToolTipText
+        Get
+            Return VB6Utils.GetTooltip(Me)
+        End Get
+        Set(value As String)
+            VB6Utils.SetTooltip(Me, value)
         End Set
     End Property
 

@@ -54,12 +54,20 @@ Public Class VB6Image
         Return Visible AndAlso Picture Is Nothing AndAlso BorderStyle = VB6BorderStyleConstants.None
     End Function
 
-    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
+    End Sub
+
+    ''' <summary>The Image takes no part in classic drag-and-drop (it is no IClassicDragDrop), so there is nothing to drag.</summary>
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
+    End Sub
+
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
+        VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
     Protected Overrides Sub OnMouseClick(ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -149,13 +157,23 @@ Public Class VB6Image
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Height As Single
+    Public Shadows Property Height As Single Implements IVB6Control.Height
         Get
             Return VB6Utils.GetHeight(Me)
         End Get
         Set(ByVal value As Single)
             VB6Utils.SetHeight(Me, value)
         End Set
+    End Property
+
+    <Category("Help"), DefaultValue(0)>
+    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
+        Get
+            Return VB6Utils.GetControlHandle(Me)
+        End Get
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
@@ -177,7 +195,7 @@ Public Class VB6Image
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Left As Single
+    Public Shadows Property Left As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -252,7 +270,7 @@ Public Class VB6Image
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property ToolTipText As String
+    Public Property ToolTipText As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get
@@ -262,7 +280,7 @@ Public Class VB6Image
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Top As Single
+    Public Shadows Property Top As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Me)
         End Get
@@ -282,8 +300,11 @@ Public Class VB6Image
         End Set
     End Property
 
+    <Category("Help"), DefaultValue(0)>
+    Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
+
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Width As Single
+    Public Shadows Property Width As Single Implements IVB6Control.Width
         Get
             Return VB6Utils.GetWidth(Me)
         End Get

@@ -58,8 +58,8 @@ Public Class VB6ImageCombo
     Public Shadows Event Change As VB6EventHandler
     Public Shadows Event Click As VB6EventHandler
     Public Shadows Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Shadows Event DropDown As VB6EventHandler
     Public Shadows Event GotFocus As VB6EventHandler
     Public Shadows Event KeyDown As VB6KeyEventHandler
@@ -109,7 +109,7 @@ Public Class VB6ImageCombo
 #End Region
 
 #Region "Methods"
-    Public Sub Drag(Optional ByVal action As DragConstants = DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As DragConstants = DragConstants.vbBeginDrag) Implements IVB6Control.Drag
 
         VB6Utils.StartDragDrop(Me, CInt(action))
     End Sub
@@ -161,7 +161,7 @@ Public Class VB6ImageCombo
     ''' <summary>
     ''' Single.MinValue marks an argument that was not given.
     ''' </summary>
-    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -338,11 +338,11 @@ Public Class VB6ImageCombo
         Focus()
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Me.Handle, Me.HelpContextID, Me.WhatsThisHelpID)
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -358,7 +358,7 @@ Public Class VB6ImageCombo
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Container() As Object
+    Public Shadows Property Container() As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -368,10 +368,10 @@ Public Class VB6ImageCombo
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-Public Property DataChanged() As Boolean
+Public Property DataChanged() As Boolean Implements IVB6BoundControl.DataChanged
 
     <Category("Data"), DefaultValue("")> _
-    Property [DataField]() As String
+    Property [DataField]() As String Implements IVB6BoundControl.DataField
         Get
             Return _dataField
         End Get
@@ -382,7 +382,7 @@ Public Property DataChanged() As Boolean
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-Public Property [DataFormat]() As VB6StdDataFormat
+Public Property [DataFormat]() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' The format is created on first read, so this getter never returns Nothing.
             If _dataFormat Is Nothing Then _dataFormat = New VB6StdDataFormat()
@@ -394,7 +394,7 @@ Public Property [DataFormat]() As VB6StdDataFormat
     End Property
 
     <Browsable(False), DefaultValue("")> _
-Public Property [DataFormatValues]() As String
+Public Property [DataFormatValues]() As String Implements IVB6BoundControl.DataFormatValues
         Get
             Return _dataFormatValues
         End Get
@@ -404,7 +404,7 @@ Public Property [DataFormatValues]() As String
     End Property
 
     <Category("Data"), DefaultValue("")> _
-    Property [DataMember]() As String
+    Property [DataMember]() As String Implements IVB6BoundControl.DataMember
         Get
             Return _dataMember
         End Get
@@ -417,7 +417,7 @@ Public Property [DataFormatValues]() As String
     End Property
 
     <Category("DragDrop"), DefaultValue(GetType(Icon), Nothing), VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon() As Bitmap
+    Public Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -428,7 +428,7 @@ Public Property [DataFormatValues]() As String
 
     Private _RealDataSource As IVB6DataSource
     <Category("Data"), DefaultValue(GetType(Object), Nothing), Editor(GetType(DataSourceEditor), GetType(System.Drawing.Design.UITypeEditor)), TypeConverter(GetType(DataSourceConverter))> _
-    Public Property [DataSource]() As Object
+    Public Property [DataSource]() As Object Implements IVB6BoundControl.DataSource
         Get
             Return _dataSource
         End Get
@@ -440,7 +440,7 @@ Public Property [DataFormatValues]() As String
         End Set
     End Property
     <Category("DragDrop"), DefaultValue(0)> _
-    Property [DragMode]() As DragModeConstants
+    Property [DragMode]() As DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -461,7 +461,7 @@ Public Property [DataFormatValues]() As String
         End Set
     End Property
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Overloads Property [Height]() As Single
+    Overloads Property [Height]() As Single Implements IVB6Control.Height
         Get
             Return VB6Utils.GetHeight(Me)
         End Get
@@ -471,7 +471,7 @@ Public Property [DataFormatValues]() As String
     End Property
 
     <Localizable(True), DefaultValue(0), Category("Help")> _
-Public Property [HelpContextID]() As Integer
+Public Property [HelpContextID]() As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -481,7 +481,7 @@ Public Property [HelpContextID]() As Integer
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-Public Shadows ReadOnly Property hWnd() As Integer
+Public Shadows ReadOnly Property hWnd() As Integer Implements IVB6Control.hWnd
         Get
             Return VB6Utils.GetControlHandle(Me)
         End Get
@@ -516,14 +516,14 @@ Public Shadows ReadOnly Property hWnd() As Integer
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-Public ReadOnly Property [Index]() As Short
+Public ReadOnly Property [Index]() As Short Implements IVB6Control.Index
         Get
             Return VB6Utils.GetControlIndex(Me)
         End Get
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-Property [Left]() As Single
+Property [Left]() As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -583,7 +583,7 @@ Public Property [Locked]() As Boolean
         End Set
     End Property
 
-    Public Shadows Property [Name]() As String
+    Public Shadows Property [Name]() As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -628,7 +628,7 @@ Public Property [Locked]() As Boolean
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property [Parent]() As Object
+    Public ReadOnly Property [Parent]() As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -692,7 +692,7 @@ Public Property [Locked]() As Boolean
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Shadows Property [ToolTipText]() As String
+    Shadows Property [ToolTipText]() As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get
@@ -701,7 +701,7 @@ Public Property [Locked]() As Boolean
         End Set
     End Property
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Property [Top]() As Single
+    Property [Top]() As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Me)
         End Get
@@ -711,7 +711,7 @@ Public Property [Locked]() As Boolean
     End Property
 
     <DefaultValue(0), Category("Help"), Localizable(True)> _
-Public Property [WhatsThisHelpID]() As Integer
+Public Property [WhatsThisHelpID]() As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get
@@ -721,7 +721,7 @@ Public Property [WhatsThisHelpID]() As Integer
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Overloads Property [Width]() As Single
+    Overloads Property [Width]() As Single Implements IVB6Control.Width
         Get
             Return VB6Utils.GetWidth(Me)
         End Get

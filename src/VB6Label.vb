@@ -23,94 +23,94 @@ Public Class VB6Label
     'XEvDoc //Label.Change|Event|Syntax for the Microsoft Windows implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub label_Change()Div Class="SyntaxBody" <em>statements</em>End SubHr Class="LineDivider" /Dl<dt><i>statements</i></dt><dd>Optional. This code is called in response to the event. Code the processing that occurs when the event is triggered by a user action.</dd>
     'XEvDoc //Label.Change|Event|String Caption Default Text. Sets or returns the text to display in a Label.|
-    Public Event Change As VB6EventHandler Implements IVB6Control.Change
+    Public Event Change As VB6EventHandler
     'EvDoc //Label.Click|Event|Occurs when you click on a form, menu, or control. Unlike MouseUp or MouseDown events, the Click event is not generated if the mouse pointer is moved off the object before the mouse button is released.|
     'XEvDoc //Label.Click|Event|Syntax for the event procedure using the TextBox control:
     'XEvDoc //Div Class="SyntaxHeader"Sub label_Click()Div Class="SyntaxBody" <em>statements</em>End SubHr Class="LineDivider" /Dl<dt><i>statements</i></dt><dd>Optional. This code is called in response to the event. Code the processing that occurs when the event is triggered by a user action.</dd>
     'XEvDoc //Label.Click|Event|Click Event, Procedure. Occurs when you press and release a mouse button on an object.|
-    Public Event Click As VB6EventHandler Implements IVB6Control.Click
+    Public Event Click As VB6EventHandler
     'EvDoc //Label.DblClick|Event|Occurs when you click and release the mouse button, and then quickly click and release the mouse button again over a form or control. The actions that result lead to the Click and DblClick events. Although this procedure is optional, you can use it for similar or related purposes.|
     'XEvDoc //Label.DblClick|Event|Syntax for the event procedure using the Label control:
     'XEvDoc //Div Class="SyntaxHeader"(Syntax 1)Sub object_DblClick(index As Integer, Cancel As Integer)End SubDiv Class="SyntaxBody" (Syntax 2)Sub object_DblClick()End SubHr Class="LineDivider" /Dl<dt><i>index</i></dt><dd>Integer that uniquely identifies a control if it is in a control array.</dd><dt><i>Cancel</i></dt><dd>Integer set to True to activate the CommandButton associated with the form if the user:Clicks the CommandButton (and CommandButton's Cancel property is set to True).Or,Presses ESC (and the focus is on the form and no KeyPreview or KeyDown event procedure is present).</dd>
     'XEvDoc //Label.DblClick|Event|DblClick Event|
-    Public Event DblClick As VB6EventHandler Implements IVB6Control.DblClick
+    Public Event DblClick As VB6EventHandler
     'EvDoc //Label.DragDrop|Event|Occurs when you drag some data onto a form or an enabled control (or, on a MDI Form, when a control is dragged over the form) and release the mouse button. To generate the event, the DragMode property must be set to Automatic, or the Control.Drag method must be used.|
     'XEvDoc //Label.DragDrop|Event|Syntax for the event procedure using the Label control:
     'XEvDoc //Div Class="SyntaxHeader"Sub Form_DragDrop( objSource As Control, x As Single, y As Single)End Sub|Dl<dt><i>objSource</i></dt><dd>The control being dragged or the Source parameter of the Drag method (usually the control being dragged). Different properties may have different settings when a control is being dragged automatically as opposed to it being dragged manually.</dd><dt><i>x, y</i></dt><dd>Single values specifying the position of the mouse pointer (which corresponds to the pointer when dragging) when the control is dragged. </dd>
     'XEvDoc //Label.DragDrop|Event|DragDrop Event, Procedure|
-    Public Event DragDrop As VB6DragDropEventHandler Implements IVB6Control.DragDrop
+    Public Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
     'EvDoc //Label.DragOver|Event|Occurs when you drag a control over a form or enabled control.|
     'XEvDoc //Label.DragOver|Event|Syntax for the event procedure using the Label control:
     'XEvDoc //Div Class="SyntaxHeader"Sub object_DragOver(objSource As Control, x As Single, y As Single, state As Integer)End Sub|Dl<dt><i>objSource</i></dt><dd>The control being dragged. The DragMode property determines whether this parameter may have different settings when a control is dragged manually as opposed to when it is dragged automatically.</dd><dt><i>x, y</i></dt><dd>Single values specifying the current position of the mouse pointer within the target form or control. The x and y parameters always specify the position of the mouse pointer with respect to the upper-left corner of a form or control, regardless of the container. You can reference the control using the Control method.</dd><dt><i>state</i></dt><dd>0 Enter − Source control is being dragged within the range of a target.1 Leave − Source control is being dragged out of the range of a target.2 Over − Source control has moved from one position in the target to another.</dd>
     'XEvDoc //Label.DragOver|Event|DragOver Event, Associated Properties|
-    Public Event DragOver As VB6DragOverEventHandler Implements IVB6Control.DragOver
+    Public Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     'EvDoc //Label.LinkClose|Event|Occurs when the Dynamic Data Exchange (Dde) conversation terminates.|
     'XEvDoc //Label.LinkClose|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub object_LinkClose()Div Class="SyntaxBody" <em>statements</em>End SubHr Class="LineDivider" /Dl<dt><i>statements</i></dt><dd>Optional. Code the processing that occurs when the event is triggered by the Dde conversation being terminated.</dd>
     'XEvDoc //Label.LinkClose|Event|LinkClose Event|
-    Public Event LinkClose As VB6EventHandler Implements IVB6Control.LinkClose
+    Public Event LinkClose As VB6EventHandler
     'EvDoc //Label.LinkError|Event|Occurs when a Dynamic Data Exchange (Dde) conversation cannot be initiated or continued.|
     'XEvDoc //Label.LinkError|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub label_LinkError([index As Integer, ] ErrorCode As Integer)End SubHr Class="LineDivider" /Dl<dt><i>index</i></dt><dd>Integer that uniquely identifies a control if it is in a control array. Clicking a control that is part of a control array causes an index to be passed as an argument to the event procedure identifying which control in the control array was clicked.</dd><dt><i>ErrorCode</i></dt><dd>Source application does not respond. Reissuing the LinkExecute method or setting the LinkMode property cannot initiate a conversation.</dd>
     'XEvDoc //Label.LinkError|Event|LinkError Event|
     <Obsolete("O evento LinkError não é suportado e nunca é disparado."),
     VB6Annotation(WarningID:=VB6WarningID.LinkError)>
-    Public Event LinkError As VB6ByrefShortEventHandler Implements IVB6Control.LinkError
+    Public Event LinkError As VB6ByrefShortEventHandler
     'EvDoc //Label.LinkNotify|Event|Occurs when the Dynamic Data Exchange (Dde) source item has changed and the LinkMode property is set to 2 (Notify).|
     'XEvDoc //Label.LinkNotify|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub label_LinkNotify([index As Integer])End SubHr Class="LineDivider" /Dl<dt><i>index</i></dt><dd>Integer that uniquely identifies a control if it is in a control array. Clicking a control that is part of a control array causes an index to be passed as an argument to the event procedure identifying which control in the control array was clicked.</dd>
     'XEvDoc //Label.LinkNotify|Event|LinkNotify Event|
-    Public Event LinkNotify As VB6EventHandler Implements IVB6Control.LinkNotify
+    Public Event LinkNotify As VB6EventHandler
     'EvDoc //Label.LinkOpen|Event|Occurs when a Dynamic Data Exchange (Dde) conversation is about to be initiated by a destination Label control.|
     'XEvDoc //Label.LinkOpen|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub label_LinkOpen([index As Integer, ] Cancel As Integer)End SubHr Class="LineDivider" /Dl<dt><i>index</i></dt><dd>Integer that uniquely identifies a control if it is in a control array. Clicking a control that is part of a control array causes an index to be passed as an argument to the event procedure identifying which control in the control array was clicked.</dd><dt><i>Cancel</i></dt><dd>Determines whether the conversation is opened. 0 (default) Open. The conversation with the source is opened.VbTrue Cancel. The conversation with the source is not opened.</dd>
     'XEvDoc //Label.LinkOpen|Event|LinkOpen Event|
-    Public Event LinkOpen As VB6ByrefShortEventHandler Implements IVB6Control.LinkOpen
+    Public Event LinkOpen As VB6ByrefShortEventHandler
     'EvDoc //Label.MouseDown|Event|Occurs when the user presses the mouse button.|
     'XEvDoc //Label.MouseDown|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub form_MouseDown (Button As Integer, Shift As Integer, X As Single, Y As Single)End SubHr Class="LineDivider" /Dl<dt><i>Button</i></dt><dd>Integer that identifies the button that was pressed to cause the MouseDown event. Bits set in the argument indicate the state of the buttons: only one of the bits should be set. The argument is defined as follows: VbLeftButton 1 Left button (bit 0 set) VbRightButton 2 Right button (bit 1 set) VbMiddleButton 4 Middle button (bit 2 set) Only one of the bits will be set corresponding to the button that was pressed. To determine which button is pressed, compare for the value of the argument (1, 2, or 4). The low−order bit corresponds to the left mouse button, and the high−order bit corresponds to the right mouse button. The three low−order bits of the argument indicate the state of the mouse buttons and shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning 0 set VbLeftButton Left mouse button is pressed. 1 set VbRightButton Right mouse button is pressed. 2 set VbMiddleButton Middle mouse button is pressed.</dd><dt><i>Shift</i></dt><dd>Integer that corresponds to the state of the SHIFT, CTRL, and ALT keys. A bit is set if the key is down; more than one bit can be set. The argument is defined as follows: The three low−order bits of the argument indicate the state of the shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning 0 set VbShiftMask The SHIFT key is down. (Bit 0 set) 1 set VbCtrlMask The CTRL key is down. (Bit 1 set) 2 set VbAltMask The ALT key is down. (Bit 2 set) The CTRL+ALT combination can represent the ALTGR key rather than the combination, depending on your keyboard driver.</dd><dt><i>X, Y</i></dt><dd>Single. value specifying the current location of the mouse pointer. The X and Y values are always expressed in terms of the coordinate system set by the ScaleHeight, ScaleWidth, ScaleTop, and ScaleLeft properties of a form, Printer, or PictureBox, or the TwipsPerPixelX and TwipsPerPixelY properties of other controls.</dd>
     'XEvDoc //Label.MouseDown|Event|MouseDown Event, Procedure|
-    Public Event MouseDown As VB6MouseEventHandler Implements IVB6Control.MouseDown
+    Public Event MouseDown As VB6MouseEventHandler
     'EvDoc //Label.MouseMove|Event|Occurs when the user moves the mouse.|
     'XEvDoc //Label.MouseMove|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub form_MouseMove (Button As Integer, Shift As Integer, X As Single, Y As Single)End SubHr Class="LineDivider" /Dl<dt><i>Button</i></dt><dd>Integer that identifies the button that was pressed to cause the MouseMove event. Bits set in the argument indicate the state of the buttons: only one of the bits should be set. The argument is defined as follows: VbLeftButton 1 Left button (bit 0 set) VbRightButton 2 Right button (bit 1 set) VbMiddleButton 4 Middle button (bit 2 set) Only one of the bits is set, indicating the button that was pressed to cause the MouseUp event. No value is set if no button is pressed, which is possible if Mouse Move is the only event being trapped. Use the Mouse Move event procedure and check for the value of Button (1, 2, or 4). The low−order bit corresponds to the left mouse button, and the high−order bit corresponds to the right mouse button. The three low−order bits of the argument indicate the state of the mouse buttons and shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning 0 set VbLeftButton Left mouse button is pressed. 1 set VbRightButton Right mouse button is pressed. 2 set VbMiddleButton Middle mouse button is pressed.</dd><dt><i>Shift</i></dt><dd>Integer that indicates the state of the SHIFT, CTRL, and ALT keys. A bit is set if the key is down − more than one bit can be set. The argument is defined as follows: The three low−order bits of the argument indicate the state of the shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning 0 set VbShiftMask The SHIFT key is down. (Bit 0 set) 1 set VbCtrlMask The CTRL key is down. (Bit 1 set) 2 set VbAltMask The ALT key is down. (Bit 2 set) The CTRL+ALT combination can represent the ALTGR key rather than the combination, depending on your keyboard driver.</dd><dt><i>X, Y</i></dt><dd>Single value specifying the current location of the mouse pointer. The X and Y values are always expressed in terms of the coordinate system set by the ScaleHeight, ScaleWidth, ScaleTop, and ScaleLeft properties of a form, Printer, or PictureBox, or the TwipsPerPixelX and TwipsPerPixelY properties of the other controls.</dd>
     'XEvDoc //Label.MouseMove|Event|MouseMove Event, Procedure|
-    Public Event MouseMove As VB6MouseEventHandler Implements IVB6Control.MouseMove
+    Public Event MouseMove As VB6MouseEventHandler
     'EvDoc //Label.MouseUp|Event|Occurs when the user releases the mouse button.|
     'XEvDoc //Label.MouseUp|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub form_MouseUp (Button As Integer, Shift As Integer, X As Single, Y As Single)End SubHr Class="LineDivider" /Dl<dt><i>Button</i></dt><dd>Integer that identifies the button that was released to cause the MouseUp event. Bits set in the argument indicate the state of the buttons; only one of the bits should be set. The argument is defined as follows: VbLeftButton 1 Left button (bit 0 set) VbRightButton 2 Right button (bit 1 set) VbMiddleButton 4 Middle button (bit 2 set) Only one of the bits is set, indicating the button that was released to cause the MouseUp event. Use the MouseUp event procedure to check for the value of Button (1, 2, or 4).The low−order bit corresponds to the left mouse button, and the high−order bit corresponds to the right mouse button. The three low−order bits of the argument indicate the state of the mouse buttons and shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning0 set VbLeftButton Left mouse button is pressed. 1 set VbRightButton Right mouse button is pressed. 2 set VbMiddleButton Middle mouse button is pressed.</dd><dt><i>Shift</i></dt><dd>Integer that indicates the state of the SHIFT, CTRL, and ALT keys. A bit is set if the key is down − more than one bit can be set. The argument is defined as follows: The three low−order bits of the argument indicate the state of the shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning 0 set VbShiftMask The SHIFT key is down. (Bit 0 set) 1 set VbCtrlMask The CTRL key is down. (Bit 1 set) 2 set VbAltMask The ALT key is down. (Bit 2 set) The CTRL+ALT combination can represent the ALTGR key rather than the combination, depending on your keyboard driver.</dd><dt><i>X, Y</i></dt><dd>Single. value specifying the current location of the mouse pointer. The X and Y values are always expressed in terms of the coordinate system set by the ScaleHeight, ScaleWidth, ScaleTop, and ScaleLeft properties of a form, Printer, or PictureBox, or the TwipsPerPixelX and TwipsPerPixelY properties of the other controls.</dd>
     'XEvDoc //Label.MouseUp|Event|MouseUp Event, Procedure|
-    Public Event MouseUp As VB6MouseEventHandler Implements IVB6Control.MouseUp
+    Public Event MouseUp As VB6MouseEventHandler
     'EvDoc //Label.OLECompleteDrag|Event|Occurs on a drop source component when an OLE drop−and−drag operation has completed, either in a successful drop or when the operation has been canceled.|
     'XEvDoc //Label.OLECompleteDrag|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub object_OLECompleteDrag (Effect As Long)End SubHr Class="LineDivider" /Dl<dt><i>Effect</i></dt><dd>Long. A nonzero (True) value indicates that the drop was successful. A zero (False) value indicates that the drop was canceled or failed. </dd>
     'XEvDoc //Label.OLECompleteDrag|Event|OLE Drag and Drop Events, Associated Properties|
-    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler Implements IVB6Control.OLECompleteDrag
+    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler
     'EvDoc //Label.OLEDragDrop|Event|Occurs on a drop target form or control when an OLE drop is completed.|
     'XEvDoc //Label.OLEDragDrop|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub object_OLEDragDrop (Data As DataObject, Effect As Long, Button As Integer, Shift As Integer, X As Single, Y As Single)End SubHr Class="LineDivider" /Dl<dt><i>Data</i></dt><dd>DataObject. An object that contains the drag−and−drop data and methods to retrieve the information from the source component. For more information on the DataObject object, see Using the DataObject Object for OLE Drag and Drop in Visual Basic Help.</dd><dt><i>Effect</i></dt><dd>Long. Specifies the action to be performed by the target and, after this event occurs, is set on the source by the system. The effect determines what OLEDrag returns, such as when a data object is cut from the source for storage in the target. The drop target should set Effect to a value similar to a corresponding value of the drop source's OLEDragMode property. For example, if OLEDragMode is set to vbOLEDragAutomatic and the target does not set an effect, by default the action performed is the one specified by the OLEDropMode property of the source.</dd><dt><i>Button</i></dt><dd>Integer that identifies the button pressed. Bits set in the argument indicate the state of the buttons: only one of the bits should be set. The argument is defined as follows: VbLeftButton 1 Left button (bit 0 set) VbRightButton 2 Right button (bit 1 set) VbMiddleButton 4 Middle button (bit 2 set) Only one of the bits is set. The low−order bit corresponds to the left mouse button, and the high−order bit corresponds to the right mouse button. The three low−order bits of the argument indicate the state of the mouse buttons and shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning 0 set VbLeftButton Left mouse button is pressed. 1 set VbRightButton Right mouse button is pressed. 2 set VbMiddleButton Middle mouse button is pressed.</dd><dt><i>Shift</i></dt><dd>Integer that indicates the state of the SHIFT, CTRL, and ALT keys. A bit is set if the key is down − more than one bit can be set. The argument is defined as follows: The three low−order bits of the argument indicate the state of the shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning 0 set VbShiftMask The SHIFT key is down. (Bit 0 set) 1 set VbCtrlMask The CTRL key is down. (Bit 1 set) 2 set VbAltMask The ALT key is down. (Bit 2 set) The CTRL+ALT combination can represent the ALTGR key rather than the combination, depending on your keyboard driver.</dd><dt><i>X, Y</i></dt><dd>Single values specifying the current location of the mouse pointer. The coordinate system in which these values are expressed is determined by the container's ScaleHeight, ScaleWidth, ScaleLeft, and ScaleTop. If the target is a form, the value is defined by the ScaleMode setting. If the target is a control, the value is determined by the container's ScaleMode setting.</dd>
     'XEvDoc //Label.OLEDragDrop|Event|OLE Drag and Drop Events, Associated Properties|
-    Public Event OLEDragDrop As VB6OLEDragDropEventHandler Implements IVB6Control.OLEDragDrop
+    Public Event OLEDragDrop As VB6OLEDragDropEventHandler
     'EvDoc //Label.OLEDragOver|Event|Occurs on a target form or control when a drag−and−drop operation moves over the target.|
     'XEvDoc //Label.OLEDragOver|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub object_OLEDragOver (Data As DataObject, Effect As Long, Button As Integer, Shift As Integer, x As Single, y As Single, state As Integer)End SubHr Class="LineDivider" /Dl<dt><i>Data</i></dt><dd>DataObject. An object that contains the drag−and−drop data and methods to retrieve the information from the source component. For more information on the DataObject object, see Using the DataObject Object for OLE Drag and Drop in Visual Basic Help.</dd><dt><i>Effect</i></dt><dd>Long. Specifies the action to be performed by the target and, after this event occurs, is set on the source by the system. This determines what is returned by OLEDrag, such as when a data object is cut from the drop source for storage in the drop target. The drop target should set the effect parameter to a value similar to a corresponding value of the drop source's OLEDragMode property. For example, if OLEDragMode is set to vbOLEDragAutomatic and the target does not set an effect, by default the action performed is the one specified by the OLEDropMode property of the source.</dd><dt><i>Button</i></dt><dd>Integer that identifies the button pressed during the drag operation. Bits set in the argument indicate the state of the buttons. Only one of the bits is set. The argument is defined as follows: VbLeftButton 1 Left button (bit 0 set) VbRightButton 2 Right button (bit 1 set) VbMiddleButton 4 Middle button (bit 2 set) Only one of the bits is set. The low−order bit corresponds to the left mouse button, and the high−order bit corresponds to the right mouse button. The three low−order bits of the argument indicate the state of the mouse buttons and shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning 0 set VbLeftButton Left mouse button is pressed. 1 set VbRightButton Right mouse button is pressed. 2 set VbMiddleButton Middle mouse button is pressed.</dd><dt><i>Shift</i></dt><dd>Integer that indicates the state of the SHIFT, CTRL, and ALT keys. A bit is set if the key is down − more than one bit can be set. The argument is defined as follows: The three low−order bits of the argument indicate the state of the shift keys; only the first two bits are significant, however. This argument contains a bit field with these meanings: Bit Mask Value Meaning 0 set VbShiftMask The SHIFT key is down. (Bit 0 set) 1 set VbCtrlMask The CTRL key is down. (Bit 1 set) 2 set VbAltMask The ALT key is down. (Bit 2 set) The CTRL+ALT combination can represent the ALTGR key rather than the combination, depending on your keyboard driver.</dd><dt><i>X, Y</i></dt><dd>Single values specifying the current location of the mouse pointer. The coordinate system in which these values are expressed is determined by the container's ScaleHeight, ScaleWidth, ScaleLeft, and ScaleTop properties. If the target is a form, the value is defined by the ScaleMode setting. If the target is a control, the value is determined by the container's ScaleMode setting.</dd><dt><i>state</i></dt><dd>Integer that represents the transition state of the drag−and−drop operation: a target window is entered, exited, or is still within the window boundaries after moving previously within it.</dd>
     'XEvDoc //Label.OLEDragOver|Event|OLE Drag and Drop Events, Associated Properties|
-    Public Event OLEDragOver As VB6OLEDragOverEventHandler Implements IVB6Control.OLEDragOver
+    Public Event OLEDragOver As VB6OLEDragOverEventHandler
     'EvDoc //Label.OLEGiveFeedback|Event|Occurs on a drop source component after every OLEDragOver event, giving the drop source an opportunity to specify a cursor.|
     'XEvDoc //Label.OLEGiveFeedback|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub object_OLEGiveFeedback (Effect As Long, DefaultCursors As Boolean)End SubHr Class="LineDivider" /Dl<dt><i>Effect</i></dt><dd>Long. The action to be performed by the target. This determines what is returned by OLEDrag, such as when a data object is cut from the drop source for storage in the drop target. The drop target should set the Effect parameter of the OLEDragOver event to a value similar to a corresponding value of the OLEDragMode property. For example, if OLEDragMode is set to vbOLEDragAutomatic and the target does not set an effect, by default the action performed is the one specified by the OLEDropMode property of the source.</dd><dt><i>DefaultCursors</i></dt><dd>Boolean. True (default) indicates that the system should display the standard mouse pointer. False indicates that the application/control is to display custom mouse pointers using the MousePointer or MouseIcon method. </dd>
     'XEvDoc //Label.OLEGiveFeedback|Event|OLE Drag and Drop Events, Associated Properties|
-    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler Implements IVB6Control.OLEGiveFeedback
+    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler
     'EvDoc //Label.OLESetData|Event|Occurs on a drop source when a drop target requests data in a particular format that was not provided when the drag operation was initiated (that is, the OLEDrag method was executed with no parameters).|
     'XEvDoc //Label.OLESetData|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub object_OLESetData (Data As DataObject, DataFormat As Integer)End SubHr Class="LineDivider" /Dl<dt><i>Data</i></dt><dd>DataObject. An object that contains the drag−and−drop data and a method to store information from the target component. For more information on the DataObject object, see Using the DataObject Object for OLE Drag and Drop in Visual Basic Help.</dd><dt><i>DataFormat</i></dt><dd>Integer that identifies the type of formatting requested for the data stored by the source. DataFormat can be one of the standard Clipboard constants: vbCFLink vbCFRTF (Rich Text Format) vbCFText </dd>
     'XEvDoc //Label.OLESetData|Event|OLE Drag and Drop Events, Associated Properties|
-    Public Event OLESetData As VB6OLESetDataEventHandler Implements IVB6Control.OLESetData
+    Public Event OLESetData As VB6OLESetDataEventHandler
     'EvDoc //Label.OLEStartDrag|Event|Occurs on a control when an OLE drag operation was initiated manually or automatically.|
     'XEvDoc //Label.OLEStartDrag|Event|Syntax for the Microsoft Visual Basic implementation:
     'XEvDoc //Div Class="SyntaxHeader"Sub object_OLEStartDrag (Data As DataObject, AllowedEffects As Long)End SubHr Class="LineDivider" /Dl<dt><i>Data</i></dt><dd>DataObject. An object to receive the drag−and−drop data and the formats supported by the drop. For more information on the DataObject object, see Using the DataObject Object for OLE Drag and Drop in Visual Basic Help.</dd><dt><i>AllowedEffects</i></dt><dd>Long. Specifies the action performed by the source, which is returned by OLEDrag, such as when a data object is cut from the drop source for storage in the drop target. This should be set to a constant based on the drop source's OLEDragMode or OLEDropMode properties. </dd>
     'XEvDoc //Label.OLEStartDrag|Event|OLE Drag and Drop Events, Associated Properties|
-    Public Event OLEStartDrag As VB6OLEStartDragEventHandler Implements IVB6Control.OLEStartDrag
+    Public Event OLEStartDrag As VB6OLEStartDragEventHandler
 #End Region
 
     ''' <summary>
@@ -165,7 +165,7 @@ Public Class VB6Label
     ''' <param name="pt">The screen point</param>
     ''' <returns>True if the point is located within the Label client area, False otherwise.</returns>
     ''' <remarks></remarks>
-    Public Function ContainsPoint(ByVal pt As Point) As Boolean
+    Public Function ContainsPoint(ByVal pt As Point) As Boolean Implements IVB6TransparentControl.ContainsPoint
         ' The rectangle starts at the client origin with the control's Size and is converted to
         ' screen coordinates. pt must already be in screen coordinates.
         Dim cliRect As New Rectangle(Point.Empty, Size)
@@ -186,7 +186,7 @@ Public Class VB6Label
     ''' 0	vbCancel	Cancels the drag operation. 
     ''' 1	vbBeginDrag	(Default) Begins dragging the control 
     ''' </param>
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         ' When called without an argument, this begins dragging (vbBeginDrag).
         VB6Utils.StartDragDrop(Me, action)
     End Sub
@@ -234,7 +234,7 @@ Public Class VB6Label
     ''' <param name="width">Optional The Width parameter specifies the new width of the Label or control. Specified in the control's container coordinates, this number is the distance between the Label's or control's left and right edges.</param>
     ''' <param name="height">Optional The Height parameter specifies the new height of the Label or control. Specified in the control's container coordinates, this number is the distance between the Label's or control's bottom and top edges. </param>
     ''' <remarks></remarks>
-    Public Overloads Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+    Public Overloads Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         ' Omitted top, width and height arrive as Single.MinValue and are passed on unchanged to
         ' VB6Utils.Move.
         VB6Utils.Move(Me, left, top, width, height)
@@ -470,7 +470,7 @@ Public Class VB6Label
         Return Not _backColor.Equals(SystemColors.ButtonFace)
     End Function
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         ' This uses the same help file, handle and IDs as OnHelpRequested, so both paths look up
         ' the same topic.
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Me.Handle, HelpContextID, WhatsThisHelpID)
@@ -482,7 +482,7 @@ Public Class VB6Label
     ''' <param name="pt">The screen point</param>
     ''' <returns>The point in the client area coordinates</returns>
     ''' <remarks></remarks>
-    Public Function ToClientPoint(ByVal pt As Point) As Point
+    Public Function ToClientPoint(ByVal pt As Point) As Point Implements IVB6TransparentControl.ToClientPoint
         Return PointToClient(pt)
     End Function
 
@@ -491,7 +491,7 @@ Public Class VB6Label
     ''' </summary>
     ''' <param name="position">An optional argument, an integer that specifies the new ZOrder position of the control within its level. If you omit this argument, the control is moved to the front or back of its graphical level. The following table lists the possible values for the position argument. Value	Description 0 Move to front 1 Move to back Moving a control in front of or behind another control is meaningful only when the controls are on the same form or within the same container, such as in a PictureBox or Frame control, and when the boxes' AutoRedraw property is set to True.</param>
     ''' <remarks></remarks>
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         ' When called without an argument, position is 0.
         VB6Utils.ZOrder(Me, position)
     End Sub
@@ -588,7 +588,7 @@ Public Class VB6Label
 
     <DefaultValue(GetType(Icon), Nothing),
     VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-    Public Property DragIcon As Bitmap Implements IVB6Control.DragIcon
+    Public Property DragIcon As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -598,7 +598,7 @@ Public Class VB6Label
     End Property
 
     <DefaultValue(VBRUN.DragModeConstants.vbManual)>
-    Public Property DragMode As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -610,7 +610,7 @@ Public Class VB6Label
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontBold As Boolean Implements IVB6Control.FontBold
+    Public Property FontBold As Boolean
         Get
             Return Font.Bold
         End Get
@@ -622,7 +622,7 @@ Public Class VB6Label
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontItalic As Boolean Implements IVB6Control.FontItalic
+    Public Property FontItalic As Boolean
         Get
             Return Font.Italic
         End Get
@@ -632,7 +632,7 @@ Public Class VB6Label
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property FontName As String Implements IVB6Control.FontName
+    Public Overloads Property FontName As String
         Get
             Return MyBase.Font.Name
         End Get
@@ -644,7 +644,7 @@ Public Class VB6Label
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property FontSize As Single Implements IVB6Control.FontSize
+    Public Overloads Property FontSize As Single
         Get
             Return MyBase.Font.Size
         End Get
@@ -656,7 +656,7 @@ Public Class VB6Label
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontStrikethru As Boolean Implements IVB6Control.FontStrikethru
+    Public Property FontStrikethru As Boolean
         Get
             Return Font.Strikeout
         End Get
@@ -666,7 +666,7 @@ Public Class VB6Label
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property FontUnderline As Boolean Implements IVB6Control.FontUnderline
+    Public Property FontUnderline As Boolean
         Get
             Return Font.Underline
         End Get
@@ -696,6 +696,13 @@ Public Class VB6Label
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
+        Get
+            Return VB6Utils.GetControlHandle(Me)
+        End Get
+    End Property
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     ReadOnly Property Index As Short Implements IVB6Control.Index
         Get
             ' The control is cast to IVB6Component for VB6Utils.GetControlIndex.
@@ -706,7 +713,7 @@ Public Class VB6Label
     <Category("Behavior"),
     DefaultValue(False),
     Description("True if this control is part of the background and is willing to forward mouse events to transparent controls above it.")>
-    Public Property IsBackgroundControl As Boolean Implements IVB6Control.IsBackgroundControl
+    Public Property IsBackgroundControl As Boolean Implements IVB6TransparentControl.IsBackgroundControl
         Get
             Return _IsBackgroundControl
         End Get
@@ -728,7 +735,7 @@ Public Class VB6Label
 
     <Category("DDE"),
     DefaultValue("")>
-    Public Property LinkItem As String Implements IVB6Control.LinkItem
+    Public Property LinkItem As String
         Get
             Return DDEHelper.LinkItem
         End Get
@@ -739,7 +746,7 @@ Public Class VB6Label
 
     <Category("DDE"),
     DefaultValue(CShort(0))>
-    Public Property LinkMode As Short Implements IVB6Control.LinkMode
+    Public Property LinkMode As Short
         Get
             ' The helper stores LinkModeConstants. This property exposes it as Short in both
             ' directions.
@@ -752,7 +759,7 @@ Public Class VB6Label
 
     <Category("DDE"),
     DefaultValue(CShort(50))>
-    Public Property LinkTimeout As Short Implements IVB6Control.LinkTimeout
+    Public Property LinkTimeout As Short
         Get
             Return DDEHelper.LinkTimeout
         End Get
@@ -763,7 +770,7 @@ Public Class VB6Label
 
     <Category("DDE"),
     DefaultValue("")>
-    Public Property LinkTopic As String Implements IVB6Control.LinkTopic
+    Public Property LinkTopic As String
         Get
             Return DDEHelper.LinkTopic
         End Get
@@ -775,7 +782,7 @@ Public Class VB6Label
     <Browsable(False),
     DefaultValue(GetType(Icon), Nothing),
     VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-    Public Property MouseIcon As Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon As Icon
         Get
             Return _mouseIcon
         End Get
@@ -789,7 +796,7 @@ Public Class VB6Label
 
     <Browsable(False),
     DefaultValue(VBRUN.MousePointerConstants.vbDefault)>
-    Public Property MousePointer As VBRUN.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer As VBRUN.MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -817,7 +824,7 @@ Public Class VB6Label
     ''' <returns></returns>
     ''' <remarks></remarks>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    ReadOnly Property NetObject As Label Implements IVB6Control.NetObject
+    ReadOnly Property NetObject As Label
         Get
             ' NetObject is the label itself. There is no separate wrapped control.
             Return Me
@@ -831,7 +838,7 @@ Public Class VB6Label
     ''' <returns></returns>
     ''' <remarks></remarks>
     <Category("Behavior"), DefaultValue(VBRUN.OLEDropConstants.vbOLEDropNone), Localizable(True)>
-    Public Shadows Property OLEDropMode As VBRUN.OLEDropConstants Implements IVB6Control.OLEDropMode
+    Public Shadows Property OLEDropMode As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get
@@ -869,7 +876,7 @@ Public Class VB6Label
 
     <Browsable(True),
     Category("Appearance"), DefaultValue(False), Localizable(True), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)>
-    Public Overloads Property RightToLeft As Boolean Implements IVB6Control.RightToLeft
+    Public Overloads Property RightToLeft As Boolean
         Get
             ' RightToLeft is exposed as a Boolean through VB6Utils rather than as the Windows
             ' Forms RightToLeft enum.
@@ -907,7 +914,7 @@ Public Class VB6Label
     ''' <returns></returns>
     ''' <remarks></remarks>
     <Category("Appearance"), DefaultValue(True), Localizable(True)>
-    Public Shadows Property Visible As Boolean Implements IVB6Control.Visible
+    Public Shadows Property Visible As Boolean
         Get
             ' This returns the requested flag, not whether the control is currently shown.
             Return _visible
@@ -1154,7 +1161,7 @@ Public Class VB6Label
     ''' <returns></returns>
     ''' <remarks></remarks>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Caption As String Implements IVB6Control.Caption
+    Public Shadows Property Caption As String
         Get
             Return Me.Text
         End Get

@@ -149,7 +149,7 @@ Public Class VB6ListBox
         End If
     End Sub
 
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         StartDragDrop(Me, action)
     End Sub
 
@@ -190,7 +190,7 @@ Public Class VB6ListBox
     ''' <summary>
     ''' Omitted arguments arrive as Single.MinValue.
     ''' </summary>
-    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -223,7 +223,7 @@ Public Class VB6ListBox
 
     Protected Overrides Sub OnHelpRequested(ByVal e As System.Windows.Forms.HelpEventArgs)
         ' The base help handling runs only when ShowHelp returns False.
-        If Not ShowHelp(Me, App6.HelpFile, Me.Handle, HelpContextID, WhatsThisHelpID) Then
+        If Not VB6Utils.ShowHelp(Me, App6.HelpFile, Me.Handle, HelpContextID, WhatsThisHelpID) Then
             MyBase.OnHelpRequested(e)
         End If
     End Sub
@@ -354,11 +354,11 @@ Public Class VB6ListBox
         MyBase.Focus()
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         ShowWhatsThisHelp(Me, App6.HelpFile, Me.Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
-    Public Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -439,7 +439,7 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property Container() As Object
+    Public Property Container() As Object Implements IVB6Control.Container
         Get
             Return GetControlContainer(Me)
         End Get
@@ -450,10 +450,10 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property DataChanged() As Boolean
+    Public Property DataChanged() As Boolean Implements IVB6BoundControl.DataChanged
 
     <Category("Data"), DefaultValue("")> _
-    Public Property DataField() As String
+    Public Property DataField() As String Implements IVB6BoundControl.DataField
         Get
             Return _dataField
         End Get
@@ -466,7 +466,7 @@ Public Class VB6ListBox
     Private _dataFormat As VB6StdDataFormat
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property DataFormat() As VB6StdDataFormat
+    Public Property DataFormat() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' The getter never returns Nothing. A new VB6StdDataFormat is created whenever the
             ' field is empty, including after Nothing has been assigned.
@@ -480,7 +480,7 @@ Public Class VB6ListBox
 
     Private _dataFormatValues As String = ""
     <Browsable(False), DefaultValue("")> _
-    Public Property DataFormatValues() As String
+    Public Property DataFormatValues() As String Implements IVB6BoundControl.DataFormatValues
         Get
             Return _dataFormatValues
         End Get
@@ -491,7 +491,7 @@ Public Class VB6ListBox
     End Property
 
     <Category("Data"), DefaultValue("")> _
-    Public Property DataMember() As String
+    Public Property DataMember() As String Implements IVB6BoundControl.DataMember
         Get
             Return _dataMember
         End Get
@@ -506,7 +506,7 @@ Public Class VB6ListBox
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Category("Data"), DefaultValue(GetType(Object), Nothing)> _
     <Editor(GetType(DataSourceEditor), GetType(System.Drawing.Design.UITypeEditor)), TypeConverter(GetType(DataSourceConverter))> _
-    Public Property DataSource() As Object
+    Public Property DataSource() As Object Implements IVB6BoundControl.DataSource
         Get
             Return _dataSource
         End Get
@@ -520,11 +520,11 @@ Public Class VB6ListBox
 
     <DefaultValue(GetType(Icon), Nothing)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon() As System.Drawing.Bitmap
+    Public Property DragIcon() As System.Drawing.Bitmap Implements IClassicDragDrop.DragIcon
 
     Private _dragMode As VBRUN.DragModeConstants = VBRUN.DragModeConstants.vbManual
     <DefaultValue(VBRUN.DragModeConstants.vbManual)> _
-    Public Property DragMode() As VBRUN.DragModeConstants
+    Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -611,7 +611,7 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property Height() As Single
+    Public Property Height() As Single Implements IVB6Control.Height
         Get
             Return GetHeight(Me)
         End Get
@@ -622,7 +622,7 @@ Public Class VB6ListBox
 
     Private _HelpContextID As Integer
     <Category("Help"), DefaultValue(0), Localizable(True)> _
-    Public Property HelpContextID() As Integer
+    Public Property HelpContextID() As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -633,14 +633,14 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    ReadOnly Property hWnd() As Integer
+    ReadOnly Property hWnd() As Integer Implements IVB6Control.hWnd
         Get
             Return GetControlHandle(Me)
         End Get
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Index() As Short
+    Public ReadOnly Property Index() As Short Implements IVB6Control.Index
         Get
             Return GetControlIndex(Me)
         End Get
@@ -698,7 +698,7 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property Left() As Single
+    Public Property Left() As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -791,7 +791,7 @@ Public Class VB6ListBox
     End Property
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
-    Public Shadows Property Name() As String
+    Public Shadows Property Name() As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -846,7 +846,7 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Parent() As Object
+    Public ReadOnly Property Parent() As Object Implements IVB6Control.Parent
         Get
             Return GetControlParent(Me)
         End Get
@@ -856,7 +856,7 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(True), Category("Appearance"), DefaultValue(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible), Localizable(True)> _
-    Public Shadows Property RightToLeft As Boolean Implements IVB6Control.RightToLeft
+    Public Shadows Property RightToLeft As Boolean
         Get
             Return GetRightToLeft(Me)
         End Get
@@ -898,7 +898,7 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property ToolTipText() As String
+    Public Property ToolTipText() As String Implements IVB6Control.ToolTipText
         Get
             Return GetTooltip(Me)
         End Get
@@ -909,7 +909,7 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property Top() As Single
+    Public Property Top() As Single Implements IVB6Control.Top
         Get
             Return GetTop(Me)
         End Get
@@ -920,7 +920,7 @@ Public Class VB6ListBox
 
     Private _WhatsThisHelpID As Integer
     <Category("Help"), DefaultValue(0), Localizable(True)> _
-    Public Property WhatsThisHelpID() As Integer
+    Public Property WhatsThisHelpID() As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get
@@ -931,7 +931,7 @@ Public Class VB6ListBox
 
     ''' <summary>@VBP2ExcludeFromIDE(True)</summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property Width() As Single
+    Public Property Width() As Single Implements IVB6Control.Width
         Get
             Return GetWidth(Me)
         End Get
@@ -950,8 +950,8 @@ Public Class VB6ListBox
     Public Shadows Event Click As VB6EventHandler
     Public Shadows Event DblClick As VB6EventHandler
 
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
 
     Public Shadows Event GotFocus As VB6EventHandler
 

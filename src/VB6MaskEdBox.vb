@@ -24,8 +24,8 @@ Public Class VB6MaskEdBox
     ''' names as strings to the dispatchers, so renaming one means changing those strings.
     ''' </summary>
     Public Shadows Event Change As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Shadows Event GotFocus As VB6EventHandler
     Public Shadows Event KeyDown As VB6KeyEventHandler
     Public Shadows Event KeyPress As VB6KeyPressEventHandler
@@ -187,7 +187,7 @@ Public Class VB6MaskEdBox
         Return result
     End Function
 
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IClassicDragDrop.Drag
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -334,7 +334,7 @@ Public Class VB6MaskEdBox
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
+    Public Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
@@ -568,7 +568,7 @@ Public Class VB6MaskEdBox
         MyBase.Text = currentText
     End Sub
 
-    Public Shadows Sub SetFocus() Implements IVB6Control.SetFocus
+    Public Shadows Sub SetFocus()
         Focus()
     End Sub
 
@@ -715,7 +715,7 @@ Public Class VB6MaskEdBox
     <Browsable(False)> _
     <VB6Annotation(WarningID:=VB6WarningID.DataBindings)> _
     <Obsolete("A propriedade DataBindings não é suportada e sempre retorna Nothing.")> _
-    Public ReadOnly Property DataBindings() As VB6DataBindings Implements IVB6BoundControl.DataBindings
+    Public ReadOnly Property DataBindings() As VB6DataBindings
         Get
             Return Nothing
         End Get
@@ -796,7 +796,7 @@ Public Class VB6MaskEdBox
 
     <DefaultValue(GetType(Icon), Nothing)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon() As Bitmap Implements IVB6Control.DragIcon
+    Public Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -806,7 +806,7 @@ Public Class VB6MaskEdBox
     End Property
 
     <DefaultValue(VBRUN.DragModeConstants.vbManual)> _
-    Public Property DragMode() As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -817,7 +817,7 @@ Public Class VB6MaskEdBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property FontBold() As Boolean Implements IVB6Control.FontBold
+    Public Shadows Property FontBold() As Boolean
         Get
             Return Font.Bold
         End Get
@@ -828,7 +828,7 @@ Public Class VB6MaskEdBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property FontItalic() As Boolean Implements IVB6Control.FontItalic
+    Public Shadows Property FontItalic() As Boolean
         Get
             Return Font.Italic
         End Get
@@ -839,7 +839,7 @@ Public Class VB6MaskEdBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property FontName() As String Implements IVB6Control.FontName
+    Public Shadows Property FontName() As String
         Get
             Return MyBase.Font.Name
         End Get
@@ -852,7 +852,7 @@ Public Class VB6MaskEdBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property FontSize() As Single Implements IVB6Control.FontSize
+    Public Shadows Property FontSize() As Single
         Get
             Return MyBase.Font.Size
         End Get
@@ -863,7 +863,7 @@ Public Class VB6MaskEdBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property FontStrikethru() As Boolean Implements IVB6Control.FontStrikethru
+    Public Shadows Property FontStrikethru() As Boolean
         Get
             Return Font.Strikeout
         End Get
@@ -874,7 +874,7 @@ Public Class VB6MaskEdBox
 
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property FontUnderline() As Boolean Implements IVB6Control.FontUnderline
+    Public Shadows Property FontUnderline() As Boolean
         Get
             Return Font.Underline
         End Get
@@ -1030,7 +1030,7 @@ Public Class VB6MaskEdBox
     <Browsable(False)> _
     <DefaultValue(GetType(Icon), Nothing)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray1, -1, -1)> _
-    Public Property MouseIcon() As Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon() As Icon
         Get
             Return _mouseIcon
         End Get
@@ -1042,7 +1042,7 @@ Public Class VB6MaskEdBox
 
     <Browsable(False)> _
     <DefaultValue(GetType(MSMask.MousePointerConstants), "0")> _
-    Public Property MousePointer() As MSMask.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer() As MSMask.MousePointerConstants
         Get
             Return _mousePointer
         End Get

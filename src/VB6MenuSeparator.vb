@@ -36,7 +36,7 @@ Imports VBLibrary.Events
 		End Get
 	End Property
 
-	Public Shadows Property Name() As String
+	Public Shadows Property Name() As String Implements IVB6Component.Name
 		Get
 			Return MyBase.Name
 		End Get

@@ -66,29 +66,29 @@ Public Class VB6MonthView
     Private WithEvents _timer As New System.Windows.Forms.Timer
 
     ' events
-    Public Event Click As VB6EventHandler Implements IVB6Control.Click
+    Public Event Click As VB6EventHandler
     Public Event DateClick As VB6DateClickEventHandler
     Public Event DateDblClick As VB6DateClickEventHandler
     Public Event DblClick As VB6EventHandler
-    Public Event DragDrop As VB6DragDropEventHandler
-    Public Event DragOver As VB6DragOverEventHandler Implements IVB6Control.DragOver
+    Public Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Event GetDayBold As VB6GetDayBoldEventHandler
-    Public Event GotFocus As VB6EventHandler Implements IVB6Control.GotFocus
-    Public Event KeyDown As VB6KeyEventHandler Implements IVB6Control.KeyDown
-    Public Event KeyPress As VB6KeyPressEventHandler Implements IVB6Control.KeyPress
-    Public Event KeyUp As VB6KeyEventHandler Implements IVB6Control.KeyUp
-    Public Event LostFocus As VB6EventHandler Implements IVB6Control.LostFocus
-    Public Event MouseDown As VB6MouseEventHandler Implements IVB6Control.MouseDown
-    Public Event MouseMove As VB6MouseEventHandler Implements IVB6Control.MouseMove
-    Public Event MouseUp As VB6MouseEventHandler Implements IVB6Control.MouseUp
-    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler Implements IVB6Control.OLECompleteDrag
-    Public Event OLEDragDrop As VB6OLEDragDropEventHandler Implements IVB6Control.OLEDragDrop
-    Public Event OLEDragOver As VB6OLEDragOverEventHandler Implements IVB6Control.OLEDragOver
-    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler Implements IVB6Control.OLEGiveFeedback
-    Public Event OLESetData As VB6OLESetDataEventHandler Implements IVB6Control.OLESetData
-    Public Event OLEStartDrag As VB6OLEStartDragEventHandler Implements IVB6Control.OLEStartDrag
+    Public Event GotFocus As VB6EventHandler
+    Public Event KeyDown As VB6KeyEventHandler
+    Public Event KeyPress As VB6KeyPressEventHandler
+    Public Event KeyUp As VB6KeyEventHandler
+    Public Event LostFocus As VB6EventHandler
+    Public Event MouseDown As VB6MouseEventHandler
+    Public Event MouseMove As VB6MouseEventHandler
+    Public Event MouseUp As VB6MouseEventHandler
+    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler
+    Public Event OLEDragDrop As VB6OLEDragDropEventHandler
+    Public Event OLEDragOver As VB6OLEDragOverEventHandler
+    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler
+    Public Event OLESetData As VB6OLESetDataEventHandler
+    Public Event OLEStartDrag As VB6OLEStartDragEventHandler
     Public Event SelChange As VB6SelChangeEventHandler
-    Public Event Validate As VB6CancelEventHandler Implements IVB6Control.Validate
+    Public Event Validate As VB6CancelEventHandler
 
     Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         ' do nothing
@@ -166,8 +166,7 @@ Public Class VB6MonthView
 
     Public Sub ComputeControlSize(
                              ByVal rows As Short, ByVal columns As Short,
-                             ByRef width As Short, ByRef height As Short) _
-                             Implements IVB6Control.ComputeControlSize
+                             ByRef width As Short, ByRef height As Short)
         ' Redraw is turned off because the calendar grid is resized only to measure it. The
         ' original dimensions are restored before drawing resumes.
         SetRedraw(False)
@@ -256,7 +255,7 @@ Public Class VB6MonthView
         VB6Utils.Move(Me, Left, Top, Width, Height)
     End Sub
 
-    Public Sub OLEDrag() Implements IVB6Control.OLEDrag
+    Public Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
@@ -461,7 +460,7 @@ Public Class VB6MonthView
         VB6Utils.DispatchOLEDragOverEvent(Me, e, state)
     End Sub
 
-    Public Sub SetFocus() Implements IVB6Control.SetFocus
+    Public Sub SetFocus()
         MyBase.Focus()
     End Sub
 
@@ -490,7 +489,7 @@ Public Class VB6MonthView
     <Obsolete("A propriedade Appearance não é suportada e sempre retorna 1-cc23D. Atribuir um valor diferente dispara uma exceção.")>
     <VB6Annotation(WarningID:=VB6WarningID.MonthView_Appearance)>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property Appearance() As MSComCtl2.AppearanceConstants Implements IVB6Control.Appearance
+    Public Property Appearance() As MSComCtl2.AppearanceConstants
         Get
             Return MSComCtl2.AppearanceConstants.cc23D
         End Get
@@ -518,7 +517,7 @@ Public Class VB6MonthView
     <Obsolete("A propriedade BorderStyle não é suportada e sempre retorna 0-cc2None. Atribuir um valor diferente dispara uma exceção.")>
     <VB6Annotation(WarningID:=VB6WarningID.MonthView_BorderStyle)>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property BorderStyle() As MSComCtl2.BorderStyle Implements IVB6Control.BorderStyle
+    Public Shadows Property BorderStyle() As MSComCtl2.BorderStyle
         Get
             Return MSComCtl2.BorderStyle.cc2None
         End Get
@@ -568,7 +567,7 @@ Public Class VB6MonthView
     <Obsolete("A propriedade DataBindings não é suportada e sempre retorna Nothing.")>
     <VB6Annotation(WarningID:=VB6WarningID.DataBindings)>
     <Browsable(False)>
-    Public ReadOnly Property DataBindings() As VB6DataBindings Implements IVB6Control.DataBindings
+    Public ReadOnly Property DataBindings() As VB6DataBindings
         Get
             Return Nothing
         End Get
@@ -596,7 +595,7 @@ Public Class VB6MonthView
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property DataFormat() As VB6StdDataFormat
+    Public Property DataFormat() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' Created on first read, so the getter never returns Nothing unless Nothing was
             ' assigned.
@@ -708,7 +707,7 @@ Public Class VB6MonthView
     End Property
 
     <Category("DragDrop"), DefaultValue(GetType(Icon), CStr(Nothing)), VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-    Public Overloads Property DragIcon() As Bitmap Implements IVB6Control.DragIcon
+    Public Overloads Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return Me._dragIcon
         End Get
@@ -718,7 +717,7 @@ Public Class VB6MonthView
     End Property
 
     <Category("DragDrop"), DefaultValue(DragModeConstants.vbManual)>
-    Public Overloads Property DragMode() As DragModeConstants Implements IVB6Control.DragMode
+    Public Overloads Property DragMode() As DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return Me._dragMode
         End Get
@@ -841,7 +840,7 @@ Public Class VB6MonthView
     End Property
 
     <Browsable(False), DefaultValue(GetType(Icon), CStr(Nothing)), VB6BinaryProperty(VB6BinaryFormat.ByteArray1, -1, -1)>
-    Public Overloads Property MouseIcon() As Icon Implements IVB6Control.MouseIcon
+    Public Overloads Property MouseIcon() As Icon
         Get
             Return Me._mouseIcon
         End Get
@@ -852,7 +851,7 @@ Public Class VB6MonthView
     End Property
 
     <Browsable(False), DefaultValue(MSComCtl2.MousePointerConstants.cc2Default)>
-    Public Overloads Property MousePointer() As MSComCtl2.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Overloads Property MousePointer() As MSComCtl2.MousePointerConstants
         Get
             Return Me._mousePointer
         End Get
@@ -885,7 +884,7 @@ Public Class VB6MonthView
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property NetObject() As MonthCalendar Implements IVB6Control.NetObject
+    Public ReadOnly Property NetObject() As MonthCalendar
         Get
             Return Me
         End Get
@@ -894,14 +893,14 @@ Public Class VB6MonthView
     <Obsolete("A propriedade Object não é suportada e sempre retorna uma referência ao próprio controle.")>
     <VB6Annotation(WarningID:=VB6WarningID.Object)>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property [Object]() As Object Implements IVB6Control.Object
+    Public ReadOnly Property [Object]() As Object
         Get
             Return Me
         End Get
     End Property
 
     <Category("Behavior"), DefaultValue(OLEDropConstants.vbOLEDropNone), Localizable(True)> _
-    Public Property OLEDropMode() As OLEDropConstants Implements IVB6Control.OLEDropMode
+    Public Property OLEDropMode() As OLEDropConstants
         Get
             Return Me._oleDropMode
         End Get

@@ -13,8 +13,8 @@ Imports System.Windows.Forms
 
     Public Event Click As VB6EventHandler
     Public Event DblClick As VB6EventHandler
-    Public Event DragDrop As VB6DragDropEventHandler
-    Public Event DragOver As VB6DragOverEventHandler
+    Public Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Event GotFocus As VB6EventHandler
     Public Event KeyDown As VB6KeyEventHandler
     Public Event KeyPress As VB6KeyPressEventHandler
@@ -23,12 +23,12 @@ Imports System.Windows.Forms
     Public Event MouseDown As VB6MouseEventHandler
     Public Event MouseMove As VB6MouseEventHandler
     Public Event MouseUp As VB6MouseEventHandler
-    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler Implements IClassicDragDrop.OLECompleteDrag
-    Public Event OLEDragDrop As VB6OLEDragDropEventHandler Implements IClassicDragDrop.OLEDragDrop
-    Public Event OLEDragOver As VB6OLEDragOverEventHandler Implements IClassicDragDrop.OLEDragOver
-    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler Implements IClassicDragDrop.OLEGiveFeedback
-    Public Event OLESetData As VB6OLESetDataEventHandler Implements IClassicDragDrop.OLESetData
-    Public Event OLEStartDrag As VB6OLEStartDragEventHandler Implements IClassicDragDrop.OLEStartDrag
+    Public Event OLECompleteDrag As VB6OLECompleteDragEventHandler
+    Public Event OLEDragDrop As VB6OLEDragDropEventHandler
+    Public Event OLEDragOver As VB6OLEDragOverEventHandler
+    Public Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler
+    Public Event OLESetData As VB6OLESetDataEventHandler
+    Public Event OLEStartDrag As VB6OLEStartDragEventHandler
     Public Event Validate As VB6CancelEventHandler
 
     ''' <summary>
@@ -45,7 +45,7 @@ Imports System.Windows.Forms
 
     <DefaultValue(GetType(Icon), Nothing), _
      VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Property DragIcon() As Bitmap
+    Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -55,7 +55,7 @@ Imports System.Windows.Forms
     End Property
 
     <Category("Help"), DefaultValue(0), Localizable(True)> _
-    Property HelpContextID() As Integer
+    Property HelpContextID() As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -65,7 +65,7 @@ Imports System.Windows.Forms
     End Property
 
     <Category("Help"), DefaultValue(0), Localizable(True)> _
-    Property WhatsThisHelpID() As Integer
+    Property WhatsThisHelpID() As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get
@@ -111,7 +111,7 @@ Imports System.Windows.Forms
         VB6Utils.CheckAutomaticDrag(Me, e, Nothing)
     End Sub
 
-    Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -140,7 +140,7 @@ Imports System.Windows.Forms
         End If
     End Sub
 
-    Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+    Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -389,11 +389,11 @@ Imports System.Windows.Forms
         Return Not _maskColor.Equals(VB6Utils.Transparent_Color)
     End Function
 
-    Sub ShowWhatsThis()
+    Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
-    Sub ZOrder(Optional ByVal position As Integer = 0)
+    Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -465,7 +465,7 @@ Imports System.Windows.Forms
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-    Overloads Property Container() As Object
+    Overloads Property Container() As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -580,7 +580,7 @@ Imports System.Windows.Forms
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-    Overloads Property Height() As Single
+    Overloads Property Height() As Single Implements IVB6Control.Height
         Get
             Return VB6Utils.GetHeight(Me)
         End Get
@@ -590,21 +590,21 @@ Imports System.Windows.Forms
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-    ReadOnly Property hWnd() As Integer
+    ReadOnly Property hWnd() As Integer Implements IVB6Control.hWnd
         Get
             Return VB6Utils.GetControlHandle(Me)
         End Get
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-    ReadOnly Property Index() As Short
+    ReadOnly Property Index() As Short Implements IVB6Control.Index
         Get
             Return VB6Utils.GetControlIndex(Me)
         End Get
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-    Overloads Property Left() As Single
+    Overloads Property Left() As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -652,7 +652,7 @@ Imports System.Windows.Forms
         End Set
     End Property
 
-    Shadows Property Name() As String
+    Shadows Property Name() As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -672,7 +672,7 @@ Imports System.Windows.Forms
     <Category("Behavior"), _
      DefaultValue(VBRUN.OLEDropConstants.vbOLEDropNone), _
      Localizable(True)> _
-    Overloads Property OLEDropMode() As VBRUN.OLEDropConstants Implements IClassicDragDrop.OLEDropMode
+    Overloads Property OLEDropMode() As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get
@@ -686,7 +686,7 @@ Imports System.Windows.Forms
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-    Overloads ReadOnly Property Parent() As Object
+    Overloads ReadOnly Property Parent() As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -757,7 +757,7 @@ Imports System.Windows.Forms
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-    Property ToolTipText() As String
+    Property ToolTipText() As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get
@@ -767,7 +767,7 @@ Imports System.Windows.Forms
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-    Overloads Property Top() As Single
+    Overloads Property Top() As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Me)
         End Get
@@ -813,7 +813,7 @@ Imports System.Windows.Forms
     End Property
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
-    Overloads Property Width() As Single
+    Overloads Property Width() As Single Implements IVB6Control.Width
         Get
             Return VB6Utils.GetWidth(Me)
         End Get

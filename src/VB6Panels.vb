@@ -222,7 +222,7 @@ Public Class VB6Panel
                 ' True if being set by designer-generated code. This may be in twips
                 ' or in pixels, depending on the application's scaling mode, so we need
                 ' to calculate the equivalent pixels using 1:1 scaling.
-                Dim oneInchPixels As Integer = CInt(Me.SupportMethods.PixelsToTwipsX(1))
+                Dim oneInchPixels As Integer = CInt(SupportMethods.PixelsToTwipsX(1))
                 _minWidth = CInt(Value / oneInchPixels)
             Else
                 _minWidth = VB6Utils.ToPixelX(Me.Collection.ParentControl, Value, True)
@@ -433,7 +433,7 @@ Public Class VB6Panels
 
         ' Detach each panel's events before the base clears the list. Afterwards ItemList no
         ' longer holds the panels to detach.
-        For Each item In Me.ItemList
+        For Each item As VB6Panel In Me.ItemList
             Me.ParentControl.RegisterItemEvents(item, False)
         Next
 
@@ -449,7 +449,7 @@ Public Class VB6Panels
     End Operator
 
     Private Sub RefreshPanelWidths()
-        For Each item In Me.ItemList
+        For Each item As VB6Panel In Me.ItemList
             item.SetPanelWidth()
         Next
     End Sub

@@ -42,34 +42,34 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     '   clip graphic situation. Since I can't model DPI readjustments api,
     '   I'll have to live with the fact that this happens in .NET
 
-    Public Shadows Event Change As VB6EventHandler Implements IVB6ControlContainer.Change
-    Public Shadows Event Click As VB6EventHandler Implements IVB6Control.Click
-    Public Shadows Event DblClick As VB6EventHandler Implements IVB6Control.DblClick
-    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IVB6DragDropSource.DragDrop
-    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IVB6DragDropSource.DragOver
-    Public Shadows Event GotFocus As VB6EventHandler Implements IVB6Control.GotFocus
-    Public Shadows Event KeyDown As VB6KeyEventHandler Implements IVB6Component.KeyDown
-    Public Shadows Event KeyPress As VB6KeyPressEventHandler Implements IVB6Component.KeyPress
-    Public Shadows Event KeyUp As VB6KeyEventHandler Implements IVB6Component.KeyUp
-    Public Shadows Event LinkClose As VB6EventHandler Implements IVB6ControlContainer.LinkClose
+    Public Shadows Event Change As VB6EventHandler
+    Public Shadows Event Click As VB6EventHandler
+    Public Shadows Event DblClick As VB6EventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
+    Public Shadows Event GotFocus As VB6EventHandler
+    Public Shadows Event KeyDown As VB6KeyEventHandler
+    Public Shadows Event KeyPress As VB6KeyPressEventHandler
+    Public Shadows Event KeyUp As VB6KeyEventHandler
+    Public Shadows Event LinkClose As VB6EventHandler
     <Obsolete("O evento LinkError não é suportado e nunca é disparado.")> _
     <VB6Annotation(WarningID:=VB6WarningID.LinkError)> _
-    Public Shadows Event LinkError As VB6ByrefShortEventHandler Implements IVB6ControlContainer.LinkError
-    Public Shadows Event LinkNotify As VB6EventHandler Implements IVB6ControlContainer.LinkNotify
-    Public Shadows Event LinkOpen As VB6ByrefShortEventHandler Implements IVB6ControlContainer.LinkOpen
-    Public Shadows Event LostFocus As VB6EventHandler Implements IVB6Control.LostFocus
-    Public Shadows Event MouseDown As VB6MouseEventHandler Implements IVB6Control.MouseDown
-    Public Shadows Event MouseMove As VB6MouseEventHandler Implements IVB6Control.MouseMove
-    Public Shadows Event MouseUp As VB6MouseEventHandler Implements IVB6Control.MouseUp
+    Public Shadows Event LinkError As VB6ByrefShortEventHandler
+    Public Shadows Event LinkNotify As VB6EventHandler
+    Public Shadows Event LinkOpen As VB6ByrefShortEventHandler
+    Public Shadows Event LostFocus As VB6EventHandler
+    Public Shadows Event MouseDown As VB6MouseEventHandler
+    Public Shadows Event MouseMove As VB6MouseEventHandler
+    Public Shadows Event MouseUp As VB6MouseEventHandler
     Public Shadows Event OLECompleteDrag As VB6OLECompleteDragEventHandler
-    Public Shadows Event OLEDragDrop As VB6OLEDragDropEventHandler Implements IVB6DragDropSource.OLEDragDrop
-    Public Shadows Event OLEDragOver As VB6OLEDragOverEventHandler Implements IVB6DragDropSource.OLEDragOver
+    Public Shadows Event OLEDragDrop As VB6OLEDragDropEventHandler
+    Public Shadows Event OLEDragOver As VB6OLEDragOverEventHandler
     Public Shadows Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler
-    Public Shadows Event OLESetData As VB6OLESetDataEventHandler Implements IVB6DragDropSource.OLESetData
-    Public Shadows Event OLEStartDrag As VB6OLEStartDragEventHandler Implements IVB6DragDropSource.OLEStartDrag
-    Public Shadows Event Paint As VB6EventHandler Implements IVB6ControlContainer.Paint
-    Public Shadows Event Resize As VB6EventHandler Implements IVB6ControlContainer.Resize
-    Public Shadows Event Validate As VB6CancelEventHandler Implements IVB6Control.Validate
+    Public Shadows Event OLESetData As VB6OLESetDataEventHandler
+    Public Shadows Event OLEStartDrag As VB6OLEStartDragEventHandler
+    Public Shadows Event Paint As VB6EventHandler
+    Public Shadows Event Resize As VB6EventHandler
+    Public Shadows Event Validate As VB6CancelEventHandler
 
 #Region "Fields"
     Private _DragIcon As Bitmap
@@ -411,7 +411,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     End Sub
 
 
-    Public Shadows Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Shadows Sub Drag(Optional action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         'start a drag-and-drop operation
         VB6Utils.StartDragDrop(Me, action)
     End Sub
@@ -505,7 +505,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         If Not isSize Then FromPixelsX += ScaleLeft
     End Function
 
-    Private Function IVB6ControlContainer_FromPixelsX(x As Integer, isSize As Boolean) As Single Implements IVB6ControlContainer.FromPixelsX
+    Private Function IVB6ControlContainer_FromPixelsX(x As Integer, Optional isSize As Boolean = False) As Single Implements IVB6ControlContainer.FromPixelsX
         Return Me.FromPixelsX(x, isSize)
     End Function
 
@@ -515,7 +515,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         If Not isSize Then FromPixelsY += ScaleTop
     End Function
 
-    Private Function IVB6ControlContainer_FromPixelsY(y As Integer, isSize As Boolean, ignoreMenu As Boolean) As Single Implements IVB6ControlContainer.FromPixelsY
+    Private Function IVB6ControlContainer_FromPixelsY(y As Integer, Optional isSize As Boolean = False, Optional ignoreMenu As Boolean = False) As Single Implements IVB6ControlContainer.FromPixelsY
         Return Me.FromPixelsY(y, isSize, ignoreMenu)
     End Function
 
@@ -720,7 +720,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Shadows Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
+    Public Shadows Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
@@ -992,7 +992,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     End Function
 
     <VB6Annotation(GraphicMethod:=True)> _
-    Public Shadows Sub Print(ParamArray arguments() As Object)
+    Public Shadows Sub Print(ParamArray arguments() As Object) Implements IVB6GraphicsSupport.Print
         VB6Utils.DrawText(Me, Me, arguments)
     End Sub
 
@@ -1134,7 +1134,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     ''' arguments the mode returns to twips, and any other argument count throws.
     ''' </summary>
     <VB6Annotation(GraphicMethod:=True)> _
-    Public Shadows Sub Scale(ParamArray args() As Single)
+    Public Shadows Sub Scale(ParamArray args() As Single) Implements IVB6GraphicsSupport.Scale
         If args.Length = 0 Then
             SetUserScaleMode(VBRUN.ScaleModeConstants.vbTwips)
         ElseIf args.Length <> 4 Then
@@ -1277,11 +1277,11 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         Return ScaleMode = VBRUN.ScaleModeConstants.vbUser
     End Function
 
-    Public Overloads Sub ShowWhatsThis() Implements IVB6ControlContainer.ShowWhatsThis
+    Public Overloads Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Me.Handle, Me.HelpContextID, Me.WhatsThisHelpID)
     End Sub
 
-    Public Shadows Function TextHeight(text As String) As Single
+    Public Shadows Function TextHeight(text As String) As Single Implements IVB6GraphicsSupport.TextHeight
         Dim gr As Graphics = AllocateGraphics()
         'measure text
         Dim pixels As Integer = VB6Utils.TextHeight(text, gr, If(PrintFont IsNot Nothing, PrintFont, Font))
@@ -1295,7 +1295,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     ''' The text is measured in pixels and converted as a size, so ScaleLeft does not shift the
     ''' result. With a negative ScaleWidth the width comes back negative.
     ''' </summary>
-    Public Shadows Function TextWidth(text As String) As Single
+    Public Shadows Function TextWidth(text As String) As Single Implements IVB6GraphicsSupport.TextWidth
         Dim gr As Graphics = AllocateGraphics()
         'measure text
         Dim pixels As Integer = VB6Utils.TextWidth(text, gr, If(PrintFont IsNot Nothing, PrintFont, Font))
@@ -1315,7 +1315,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         Return CInt(x / _ratioX)
     End Function
 
-    Private Function IVB6ControlContainer_ToPixelsX(x As Single, isSize As Boolean) As Integer Implements IVB6ControlContainer.ToPixelsX
+    Private Function IVB6ControlContainer_ToPixelsX(x As Single, Optional isSize As Boolean = False) As Integer Implements IVB6ControlContainer.ToPixelsX
         Return Me.ToPixelsX(x, isSize)
     End Function
 
@@ -1330,7 +1330,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         If Not isSize AndAlso Not ignoreMenu Then ToPixelsY += VB6Utils.GetMainMenuHeight(Me)
     End Function
 
-    Private Function IVB6ControlContainer_ToPixelsY(y As Single, isSize As Boolean, ignoreMenu As Boolean) As Integer Implements IVB6ControlContainer.ToPixelsY
+    Private Function IVB6ControlContainer_ToPixelsY(y As Single, Optional isSize As Boolean = False, Optional ignoreMenu As Boolean = False) As Integer Implements IVB6ControlContainer.ToPixelsY
         Return Me.ToPixelsY(y, isSize, ignoreMenu)
     End Function
 
@@ -1384,7 +1384,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Align As VBRUN.AlignConstants Implements IVB6Control.Align
+    Public Shadows Property Align As VBRUN.AlignConstants
         Get
             Return VB6Utils.AlignGet(Me)
         End Get
@@ -1396,7 +1396,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     <Category("Appearance"), _
      DefaultValue(VB6AppearanceConstants.ThreeD), _
      Localizable(True)> _
-    Public Property Appearance As VB6AppearanceConstants Implements IVB6Control.Appearance
+    Public Property Appearance As VB6AppearanceConstants
         Get
             Return _appearance
         End Get
@@ -1411,7 +1411,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 
     <Category("Behavior"), _
      DefaultValue(False)> _
-    Public Property AutoRedraw As Boolean Implements IVB6Control.AutoRedraw
+    Public Property AutoRedraw As Boolean
         Get
             Return _AutoRedraw
         End Get
@@ -1452,7 +1452,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         End Set
     End Property
 
-    Public Overrides Property BackColor As Color Implements IVB6Control.BackColor
+    Public Overrides Property BackColor As Color Implements IVB6GraphicsSupport.BackColor
         Get
             Return MyBase.BackColor
         End Get
@@ -1485,7 +1485,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 
     <Category("Appearance"), _
      Localizable(True)> _
-    Public Property BorderStyle As VB6BorderStyleConstants Implements IVB6Control.BorderStyle
+    Public Property BorderStyle As VB6BorderStyleConstants
         Get
             Return _borderStyle
         End Get
@@ -1572,7 +1572,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property DataChanged As Boolean Implements IVB6Control.DataChanged
+    Public Property DataChanged As Boolean Implements IVB6BoundControl.DataChanged
         Get
             Return _DataChanged
         End Get
@@ -1583,7 +1583,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 
     <Category("Data"), _
      DefaultValue("")> _
-    Public Property DataField As String Implements IVB6Control.DataField
+    Public Property DataField As String Implements IVB6BoundControl.DataField
         Get
             Return _dataField
         End Get
@@ -1598,7 +1598,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Property DataFormat As VB6StdDataFormat Implements IVB6Control.DataFormat
+    Public Property DataFormat As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             If _dataFormat Is Nothing Then _dataFormat = New VB6StdDataFormat
             Return _dataFormat
@@ -1613,7 +1613,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DefaultValue("")> _
-    Public Property DataFormatValues As String Implements IVB6Control.DataFormatValues
+    Public Property DataFormatValues As String Implements IVB6BoundControl.DataFormatValues
         Get
             Return _dataFormatValues
         End Get
@@ -1627,7 +1627,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Category("Data"), _
      DefaultValue("")> _
-    Public Property DataMember As String Implements IVB6Control.DataMember
+    Public Property DataMember As String Implements IVB6BoundControl.DataMember
         Get
             Return _dataMember
         End Get
@@ -1644,7 +1644,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
      DefaultValue(GetType(Object), Nothing), _
      Editor(GetType(DataSourceEditor), GetType(UITypeEditor)), _
      TypeConverter(GetType(DataSourceConverter))> _
-    Public Property DataSource As Object Implements IVB6Control.DataSource
+    Public Property DataSource As Object Implements IVB6BoundControl.DataSource
         Get
             Return _dataSource
         End Get
@@ -1678,7 +1678,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <DefaultValue(GetType(Icon), Nothing), _
      VB6BinaryProperty(VB6BinaryFormat.ByteArray0)> _
-   Public Property DragIcon As Bitmap Implements IVB6Control.DragIcon
+   Public Property DragIcon As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -1691,7 +1691,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     ''' <include path='_ctlmembers/*[@name="DragMode"]/*' file="CtlMembers.Xml" />
 #Enable Warning BC42102 ' XML comment is not well-formed
     <DefaultValue(VBRUN.DragModeConstants.vbManual)> _
-    Public Property DragMode As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -1774,7 +1774,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         End Set
     End Property
 
-    Public Overrides Property Font As Font Implements IVB6Control.Font
+    Public Overrides Property Font As Font Implements IVB6GraphicsSupport.Font
         Get
             Return MyBase.Font
         End Get
@@ -1788,7 +1788,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontBold As Boolean Implements IVB6Control.FontBold
+    Public Property FontBold As Boolean
         Get
             Return Font.Bold
         End Get
@@ -1802,7 +1802,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontItalic As Boolean Implements IVB6Control.FontItalic
+    Public Property FontItalic As Boolean
         Get
             Return Font.Italic
         End Get
@@ -1813,7 +1813,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 
     <Browsable(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontName As String Implements IVB6Control.FontName
+    Public Property FontName As String
         Get
             Return MyBase.Font.Name
         End Get
@@ -1829,7 +1829,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontSize As Single Implements IVB6Control.FontSize
+    Public Property FontSize As Single
         Get
             Return MyBase.Font.Size
         End Get
@@ -1843,7 +1843,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontStrikethru As Boolean Implements IVB6Control.FontStrikethru
+    Public Property FontStrikethru As Boolean
         Get
             Return Font.Strikeout
         End Get
@@ -1856,7 +1856,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden), _
      Obsolete("A propriedade FontTransparent não é suportada e sempre retorna True. Atribuir um valor diferente dispara uma exceção."), _
      VB6Annotation(WarningID:=VB6WarningID.FontTransparent)> _
-    Public Property FontTransparent As Boolean Implements IVB6Control.FontTransparent
+    Public Property FontTransparent As Boolean
         Get
             Return True
         End Get
@@ -1870,7 +1870,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontUnderline As Boolean Implements IVB6Control.FontUnderline
+    Public Property FontUnderline As Boolean
         Get
             Return Font.Underline
         End Get
@@ -1879,7 +1879,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         End Set
     End Property
 
-    Public Overrides Property ForeColor As Color Implements IVB6Control.ForeColor
+    Public Overrides Property ForeColor As Color Implements IVB6GraphicsSupport.ForeColor
         Get
             Return _foreColor
         End Get
@@ -1931,7 +1931,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     <Category("Help"), _
      DefaultValue(0), _
      Localizable(True)> _
-    Public Property HelpContextID As Integer Implements IVB6ControlContainer.HelpContextID
+    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -2003,7 +2003,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Category("DDE"), _
      DefaultValue("")> _
-    Public Property LinkItem As String Implements IVB6ControlContainer.LinkItem
+    Public Property LinkItem As String
         Get
             Return DDEHelper.LinkItem
         End Get
@@ -2017,7 +2017,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Category("DDE"), _
      DefaultValue(0S)> _
-    Public Property LinkMode As Short Implements IVB6ControlContainer.LinkMode
+    Public Property LinkMode As Short
         Get
             Return DDEHelper.LinkMode
         End Get
@@ -2031,7 +2031,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Category("DDE"), _
      DefaultValue(50S)> _
-    Public Property LinkTimeout As Short Implements IVB6ControlContainer.LinkTimeout
+    Public Property LinkTimeout As Short
         Get
             Return DDEHelper.LinkTimeout
         End Get
@@ -2045,7 +2045,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Category("DDE"), _
      DefaultValue("")> _
-    Public Property LinkTopic As String Implements IVB6ControlContainer.LinkTopic
+    Public Property LinkTopic As String
         Get
             Return DDEHelper.LinkTopic
         End Get
@@ -2060,7 +2060,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     <Browsable(False), _
      DefaultValue(GetType(Icon), Nothing), _
      VB6BinaryProperty(VB6BinaryFormat.ByteArray0)> _
-    Public Property MouseIcon As Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon As Icon
         Get
             Return _mouseIcon
         End Get
@@ -2078,7 +2078,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DefaultValue(VBRUN.MousePointerConstants.vbDefault)> _
-    Public Property MousePointer As VBRUN.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer As VBRUN.MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -2089,7 +2089,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         End Set
     End Property
 
-    Public Shadows Property Name As String
+    Public Shadows Property Name As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -2101,7 +2101,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     '(used by some internal library code)
     <Browsable(False), _
      DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property NetObject As UserControl Implements IVB6Control.NetObject
+    Public ReadOnly Property NetObject As UserControl
         Get
             Return Me
         End Get
@@ -2112,7 +2112,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Category("Behavior"), DefaultValue(VBRUN.OLEDragConstants.vbOLEDragManual)> _
     <Localizable(True)> _
-    Public Property OLEDragMode As VBRUN.OLEDragConstants Implements IVB6Control.OLEDragMode
+    Public Property OLEDragMode As VBRUN.OLEDragConstants
         Get
             Return _oleDragMode
         End Get
@@ -2126,7 +2126,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Category("Behavior"), DefaultValue(VBRUN.OLEDropConstants.vbOLEDropNone)> _
     <Localizable(True)> _
-    Public Property OLEDropMode As VBRUN.OLEDropConstants Implements IVB6DragDropSource.OLEDropMode
+    Public Property OLEDropMode As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get
@@ -2140,7 +2140,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Parent As Object Implements IVB6ControlContainer.Parent
+    Public ReadOnly Property Parent As Object Implements IVB6Component.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -2152,7 +2152,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), _
      VB6BinaryProperty(VB6BinaryFormat.ByteArray0)> _
-    Public Overloads Property Picture As Drawing.Image
+    Public Overloads Property Picture As Drawing.Image Implements IVB6GraphicsSupport.Picture
         Get
             Return BackgroundImage
         End Get
@@ -2178,7 +2178,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 #Enable Warning BC42102 ' XML comment is not well-formed
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property PrintFont As Font Implements IVB6ControlContainer.PrintFont
+    Public Property PrintFont As Font
         Get
             Return If(_printFont Is Nothing, Font, _printFont)
         End Get
@@ -2249,7 +2249,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
 
     <Category("Scale"), _
          DefaultValue(VBRUN.ScaleModeConstants.vbTwips)> _
-    Public Property ScaleMode As VBRUN.ScaleModeConstants
+    Public Property ScaleMode As VBRUN.ScaleModeConstants Implements IVB6ControlContainer.ScaleMode
         Get
             Return _scaleMode
         End Get
@@ -2321,7 +2321,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     ''' <summary>
     ''' Return all transparent controls
     ''' </summary>
-    Protected Friend Property TransparentControls As List(Of IVB6TransparentControl)
+    Protected Friend Property TransparentControls As List(Of IVB6TransparentControl) Implements IVB6ControlContainer.TransparentControls
         Get
             Return VB6Utils.GetTransparentControls(_transparentControls, Controls)
         End Get
@@ -2333,7 +2333,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     <Category("Help"), _
      DefaultValue(0), _
      Localizable(True)> _
-    Public Property WhatsThisHelpID As Integer Implements IVB6ControlContainer.WhatsThisHelpID
+    Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get

@@ -253,7 +253,7 @@ Public Class VB6PictureClip
     ''' The property exists only to satisfy IVB6Control and always returns this control.
     ''' </summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Obsolete("A propriedade Object não é suportada e sempre retorna uma referência ao próprio controle."), VB6Annotation(WarningID:=VB6WarningID.[Object])>
-    Public ReadOnly Property [Object] As Object Implements IVB6Control.Object
+    Public ReadOnly Property [Object] As Object
         Get
             Return Me
         End Get
@@ -337,5 +337,57 @@ Public Class VB6PictureClip
             VB6Utils.SetTop(Of VB6PictureClip)(Me, value)
         End Set
     End Property
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Overloads Property Height As Single Implements IVB6Control.Height
+        Get
+            Return VB6Utils.GetHeight(Of VB6PictureClip)(Me)
+        End Get
+        Set(ByVal value As Single)
+            VB6Utils.SetHeight(Of VB6PictureClip)(Me, value)
+        End Set
+    End Property
+
+    <Category("Help"), DefaultValue(0)>
+    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Property ToolTipText As String Implements IVB6Control.ToolTipText
+        Get
+            Return VB6Utils.GetTooltip(Me)
+        End Get
+        Set(ByVal value As String)
+            VB6Utils.SetTooltip(Me, value)
+        End Set
+    End Property
+
+    <Category("Help"), DefaultValue(0)>
+    Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Overloads Property Width As Single Implements IVB6Control.Width
+        Get
+            Return VB6Utils.GetWidth(Of VB6PictureClip)(Me)
+        End Get
+        Set(ByVal value As Single)
+            VB6Utils.SetWidth(Of VB6PictureClip)(Me, value)
+        End Set
+    End Property
+
+    ''' <summary>The control is never shown and is no IClassicDragDrop, so there is nothing to drag.</summary>
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
+    End Sub
+
+    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
+        VB6Utils.Move(Me, left, top, width, height)
+    End Sub
+
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
+        VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
+    End Sub
+
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
+        VB6Utils.ZOrder(Me, position)
+    End Sub
 
 End Class

@@ -55,4 +55,83 @@ Public Class VB6Placeholder
         End Get
     End Property
 
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
+        Get
+            Return VB6Utils.GetControlHandle(Me)
+        End Get
+    End Property
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Overloads Property Left As Single Implements IVB6Control.Left
+        Get
+            Return VB6Utils.GetLeft(Of VB6Placeholder)(Me)
+        End Get
+        Set(ByVal value As Single)
+            VB6Utils.SetLeft(Of VB6Placeholder)(Me, value)
+        End Set
+    End Property
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Overloads Property Top As Single Implements IVB6Control.Top
+        Get
+            Return VB6Utils.GetTop(Of VB6Placeholder)(Me)
+        End Get
+        Set(ByVal value As Single)
+            VB6Utils.SetTop(Of VB6Placeholder)(Me, value)
+        End Set
+    End Property
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Overloads Property Height As Single Implements IVB6Control.Height
+        Get
+            Return VB6Utils.GetHeight(Of VB6Placeholder)(Me)
+        End Get
+        Set(ByVal value As Single)
+            VB6Utils.SetHeight(Of VB6Placeholder)(Me, value)
+        End Set
+    End Property
+
+    <Category("Help"), DefaultValue(0)>
+    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Property ToolTipText As String Implements IVB6Control.ToolTipText
+        Get
+            Return VB6Utils.GetTooltip(Me)
+        End Get
+        Set(ByVal value As String)
+            VB6Utils.SetTooltip(Me, value)
+        End Set
+    End Property
+
+    <Category("Help"), DefaultValue(0)>
+    Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
+
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Public Overloads Property Width As Single Implements IVB6Control.Width
+        Get
+            Return VB6Utils.GetWidth(Of VB6Placeholder)(Me)
+        End Get
+        Set(ByVal value As Single)
+            VB6Utils.SetWidth(Of VB6Placeholder)(Me, value)
+        End Set
+    End Property
+
+    ''' <summary>The placeholder is no IClassicDragDrop, so there is nothing to drag.</summary>
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
+    End Sub
+
+    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
+        VB6Utils.Move(Me, left, top, width, height)
+    End Sub
+
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
+        VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
+    End Sub
+
+    Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
+        VB6Utils.ZOrder(Me, position)
+    End Sub
+
 End Class

@@ -53,15 +53,15 @@ Public Class VB6ProgressBar
     ''' <summary>
     ''' Raised from OnMouseDown after the base handler.
     ''' </summary>
-    Public Shadows Event MouseDown As VB6MouseEventHandler Implements IClassicDragDrop.MouseDown
-    Public Shadows Event MouseMove As VB6MouseEventHandler Implements IClassicDragDrop.MouseMove
-    Public Shadows Event MouseUp As VB6MouseEventHandler Implements IClassicDragDrop.MouseUp
-    Public Shadows Event OLECompleteDrag As VB6OLECompleteDragEventHandler Implements IClassicDragDrop.OLECompleteDrag
-    Public Shadows Event OLEDragDrop As VB6OLEDragDropEventHandler Implements IClassicDragDrop.OLEDragDrop
-    Public Shadows Event OLEDragOver As VB6OLEDragOverEventHandler Implements IClassicDragDrop.OLEDragOver
-    Public Shadows Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler Implements IClassicDragDrop.OLEGiveFeedback
-    Public Shadows Event OLESetData As VB6OLESetDataEventHandler Implements IClassicDragDrop.OLESetData
-    Public Shadows Event OLEStartDrag As VB6OLEStartDragEventHandler Implements IClassicDragDrop.OLEStartDrag
+    Public Shadows Event MouseDown As VB6MouseEventHandler
+    Public Shadows Event MouseMove As VB6MouseEventHandler
+    Public Shadows Event MouseUp As VB6MouseEventHandler
+    Public Shadows Event OLECompleteDrag As VB6OLECompleteDragEventHandler
+    Public Shadows Event OLEDragDrop As VB6OLEDragDropEventHandler
+    Public Shadows Event OLEDragOver As VB6OLEDragOverEventHandler
+    Public Shadows Event OLEGiveFeedback As VB6OLEGiveFeedbackEventHandler
+    Public Shadows Event OLESetData As VB6OLESetDataEventHandler
+    Public Shadows Event OLEStartDrag As VB6OLEStartDragEventHandler
 #End Region
 
 #Region "Support for Visual Basic 6.0 DragDrop"
@@ -79,7 +79,7 @@ Public Class VB6ProgressBar
     ''' <summary>
     ''' Called with no argument, this begins a drag.
     ''' </summary>
-    Public Overloads Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IClassicDragDrop.Drag
+    Public Overloads Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         StartDragDrop(Me, action)
     End Sub
 
@@ -88,7 +88,7 @@ Public Class VB6ProgressBar
     ''' receives for a missing argument.
     ''' </summary>
     Public Overloads Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, _
-     Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+     Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -175,7 +175,7 @@ Public Class VB6ProgressBar
         DispatchOLEDragOverEvent(Me, e, state)
     End Sub
 
-    Public Overloads Sub ShowWhatsThis()
+    Public Overloads Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         ' Uses the same help file and IDs as the F1 path in OnHelpRequested. Both read
         ' HelpContextID and WhatsThisHelpID at the moment help is shown.
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
@@ -184,7 +184,7 @@ Public Class VB6ProgressBar
     ''' <summary>
     ''' Position defaults to 0 when omitted.
     ''' </summary>
-    Public Overloads Sub ZOrder(Optional ByVal position As Integer = 0) Implements IClassicDragDrop.ZOrder
+    Public Overloads Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 #End Region
@@ -253,7 +253,7 @@ Public Class VB6ProgressBar
     ''' </summary>
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property Container() As Object
+    Public Overloads Property Container() As Object Implements IVB6Control.Container
         Get
             Return GetControlContainer(Me)
         End Get
@@ -269,7 +269,7 @@ Public Class VB6ProgressBar
     <Category("DragDrop")> _
     <DefaultValue(GetType(System.Drawing.Icon), CStr(Nothing))> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Overloads Property DragIcon() As Bitmap
+    Public Overloads Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -302,7 +302,7 @@ Public Class VB6ProgressBar
     ''' </summary>
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property Height() As Single Implements IVB6Control.Height, IVB6ContainerControl.Height
+    Public Overloads Property Height() As Single Implements IVB6Control.Height
         Get
             Return GetHeight(Me)
         End Get
@@ -347,7 +347,7 @@ Public Class VB6ProgressBar
     ''' </summary>
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Index() As Short Implements IVB6Component.Index, IVB6Control.Index
+    Public ReadOnly Property Index() As Short Implements IVB6Component.Index
         Get
             ' Comes from the control array membership, not from a field stored here.
             Return GetControlIndex(Me)
@@ -360,7 +360,7 @@ Public Class VB6ProgressBar
     ''' </summary>
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property Left() As Single Implements IVB6Control.Left, IVB6ContainerControl.Left
+    Public Overloads Property Left() As Single Implements IVB6Control.Left
         Get
             Return GetLeft(Me)
         End Get
@@ -510,7 +510,7 @@ Public Class VB6ProgressBar
     <Category("Behavior")> _
     <DefaultValue(VBRUN.OLEDropConstants.vbOLEDropNone)> _
     <Localizable(True)> _
-    Public Overloads Property OLEDropMode() As VBRUN.OLEDropConstants Implements IClassicDragDrop.OLEDropMode
+    Public Overloads Property OLEDropMode() As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get
@@ -548,7 +548,7 @@ Public Class VB6ProgressBar
     ''' </summary>
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads ReadOnly Property Parent() As Object
+    Public Overloads ReadOnly Property Parent() As Object Implements IVB6Control.Parent
         Get
             Return GetControlParent(Me)
         End Get
@@ -604,7 +604,7 @@ Public Class VB6ProgressBar
     ''' </summary>
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property Top() As Single Implements IVB6Control.Top, IVB6ContainerControl.Top
+    Public Overloads Property Top() As Single Implements IVB6Control.Top
         Get
             Return GetTop(Me)
         End Get
@@ -653,7 +653,7 @@ Public Class VB6ProgressBar
     ''' </summary>
     <Browsable(False)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property Width() As Single Implements IVB6Control.Width, IVB6ContainerControl.Width
+    Public Overloads Property Width() As Single Implements IVB6Control.Width
         Get
             Return GetWidth(Me)
         End Get

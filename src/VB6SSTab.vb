@@ -14,8 +14,8 @@ Public Class VB6SSTab
 
     Public Shadows Event Click As VB6ByrefShortEventHandler
     Public Shadows Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Shadows Event GotFocus As VB6EventHandler
     Public Shadows Event KeyDown As VB6KeyEventHandler
     Public Shadows Event KeyPress As VB6KeyPressEventHandler
@@ -303,7 +303,7 @@ Public Class VB6SSTab
 
 #Region "IClassicDragDrop"
 
-    Public Sub OLEDrag() Implements IClassicDragDrop.OLEDrag
+    Public Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
@@ -644,11 +644,11 @@ Public Class VB6SSTab
         Return VB6Utils.ScaleY(Me.DesignMode, Me.ScaleMode, height, fromScale, toScale)
     End Function
 
-    Public Sub SetFocus() Implements IVB6Control.SetFocus
+    Public Sub SetFocus()
         Me.Focus()
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Me.Handle, Me.HelpContextID, Me.WhatsThisHelpID)
     End Sub
 
@@ -676,7 +676,7 @@ Public Class VB6SSTab
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property Caption() As String Implements IVB6Control.Caption
+    Public Property Caption() As String
         Get
             ' The caption goes through the default TabCaption property, using SelectedIndex as the
             ' index.
@@ -701,7 +701,7 @@ Public Class VB6SSTab
     <Browsable(False), _
         Obsolete("A propriedade DataBindings não é suportada e sempre retorna Nothing."), _
         VB6Annotation(WarningID:=VB6WarningID.DataBindings)> _
-    Public ReadOnly Property DataBindings() As VB6DataBindings Implements IVB6Control.DataBindings
+    Public ReadOnly Property DataBindings() As VB6DataBindings
         Get
             Return Nothing
         End Get
@@ -722,7 +722,7 @@ Public Class VB6SSTab
 
     <DefaultValue(GetType(Icon), Nothing)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Shadows Property DragIcon() As Bitmap
+    Public Shadows Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return Me._DragIcon
         End Get
@@ -732,7 +732,7 @@ Public Class VB6SSTab
     End Property
 
     <DefaultValue(VBRUN.DragModeConstants.vbManual)> _
-    Public Property DragMode() As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -741,7 +741,7 @@ Public Class VB6SSTab
         End Set
     End Property
 
-    Public Shadows Property Enabled() As Boolean Implements IVB6Control.Enabled
+    Public Shadows Property Enabled() As Boolean
         Get
             Return MyBase.Enabled
         End Get
@@ -774,7 +774,7 @@ Public Class VB6SSTab
     End Property
 
     <Category("Help"), DefaultValue(0), Localizable(True)> _
-    Public Property HelpContextID() As Integer
+    Public Property HelpContextID() As Integer Implements IVB6Control.HelpContextID
         Get
             Return Me._HelpContextID
         End Get
@@ -784,14 +784,14 @@ Public Class VB6SSTab
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property hWnd As Integer
+    Public ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
         Get
             Return VB6Utils.GetControlHandle(Me)
         End Get
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property Index As Short
+    Public ReadOnly Property Index As Short Implements IVB6Control.Index
         Get
             Return VB6Utils.GetControlIndex(Me)
         End Get
@@ -810,7 +810,7 @@ Public Class VB6SSTab
     <Browsable(False), _
     DefaultValue(GetType(Icon), Nothing), _
     VB6BinaryProperty(VB6BinaryFormat.ByteArray1, -1, -1)> _
-    Public Shadows Property MouseIcon() As Icon Implements IVB6Control.MouseIcon
+    Public Shadows Property MouseIcon() As Icon
         Get
             Return Me._mouseIcon
         End Get
@@ -843,7 +843,7 @@ Public Class VB6SSTab
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property NetObject As TabControl Implements IVB6Control.NetObject
+    Public ReadOnly Property NetObject As TabControl
         Get
             Return Me
         End Get
@@ -1237,7 +1237,7 @@ Public Class VB6SSTab
         End Set
     End Property
 
-    Protected Friend Property TransparentControls As List(Of IVB6TransparentControl)
+    Protected Friend Property TransparentControls As List(Of IVB6TransparentControl) Implements IVB6ControlContainer.TransparentControls
         Get
             Return VB6Utils.GetTransparentControls(_transparentControls, Me.Controls)
         End Get
@@ -1247,7 +1247,7 @@ Public Class VB6SSTab
     End Property
 
     <Category("Help"), DefaultValue(0), Localizable(True)> _
-    Public Property WhatsThisHelpID() As Integer
+    Public Property WhatsThisHelpID() As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return Me._WhatsThisHelpID
         End Get

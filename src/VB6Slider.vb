@@ -21,8 +21,8 @@ Public Class VB6Slider
     ''' </summary>
     Public Shadows Event Click As VB6EventHandler
     Public Shadows Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Shadows Event GotFocus As VB6EventHandler
     Public Shadows Event KeyDown As VB6KeyEventHandler
     Public Shadows Event KeyPress As VB6KeyPressEventHandler
@@ -85,16 +85,16 @@ Public Class VB6Slider
         VB6Utils.CheckAutomaticDrag(Me, e, Nothing)
     End Sub
 
-    Sub Drag(Optional action As DragConstants = DragConstants.vbBeginDrag)
+    Sub Drag(Optional action As DragConstants = DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
 
-    Public Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As [Single] = Single.MinValue)
+    Public Sub Move(left As Single, Optional top As Single = Single.MinValue, Optional width As Single = Single.MinValue, Optional height As [Single] = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Sub OLEDrag() Implements IClassicDragDrop.OLEDrag
+    Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
@@ -253,12 +253,12 @@ Public Class VB6Slider
     End Sub
 
 
-    Sub ShowWhatsThis()
+    Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
 
-    Sub ZOrder(Optional position As Integer = 0)
+    Sub ZOrder(Optional position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -307,11 +307,11 @@ Public Class VB6Slider
 
 
     <Category("DragDrop"), DefaultValue(GetType(Icon), Nothing), VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-    Public Property DragIcon As Bitmap Implements IVB6Control.DragIcon
+    Public Property DragIcon As Bitmap Implements IClassicDragDrop.DragIcon
 
 
     <Category("DragDrop"), DefaultValue(0)>
-    Public Property DragMode() As DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode() As DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -413,7 +413,7 @@ Public Class VB6Slider
 
 
     <Browsable(False), DefaultValue(GetType(Icon), Nothing), VB6BinaryProperty(VB6BinaryFormat.ByteArray1, -1, -1)>
-    Public Property MouseIcon() As Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon() As Icon
         Get
             Return _mouseIcon
         End Get
@@ -427,7 +427,7 @@ Public Class VB6Slider
 
 
     <Browsable(False), DefaultValue(0)>
-    Public Property MousePointer() As MSComctlLib.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer() As MSComctlLib.MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -459,7 +459,7 @@ Public Class VB6Slider
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden),
      Obsolete("A propriedade Object não é suportada e sempre retorna uma referência ao próprio controle."), VB6Annotation(WarningID:=VB6WarningID.Object)>
-    Public ReadOnly Shadows Property [Object]() As Object Implements IVB6Control.Object
+    Public ReadOnly Shadows Property [Object]() As Object
         Get
             ' Returns the control itself, as the obsolete message states.
             Return Me
@@ -468,7 +468,7 @@ Public Class VB6Slider
 
 
     <Category("Behavior"), DefaultValue(0), Localizable(True)>
-    Public Property OLEDropMode As VBRUN.OLEDropConstants Implements IVB6Control.OLEDropMode
+    Public Property OLEDropMode As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get

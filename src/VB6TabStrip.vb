@@ -39,8 +39,8 @@ Public Class VB6TabStrip
     Public Event BeforeClick As VB6ByrefShortEventHandler
     Public Shadows Event Click As VB6EventHandler
     Public Shadows Event DblClick As VB6EventHandler
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Shadows Event GotFocus As VB6EventHandler
     Public Shadows Event KeyDown As VB6KeyEventHandler
     Public Shadows Event KeyPress As VB6KeyPressEventHandler
@@ -112,7 +112,7 @@ Public Class VB6TabStrip
         VB6Errors.UnsupportedMember(Me, "O método DeselectAll não é suportado e sua utilização não resulta em nenhum efeito.")
     End Sub
 
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -148,7 +148,7 @@ Public Class VB6TabStrip
         Return ScaleY(y, VBRUN.ScaleModeConstants.vbPixels, -1)
     End Function
 
-    Public Overloads Sub Invalidate()
+    Public Overloads Sub Invalidate() Implements IVB6ControlContainer.Invalidate
         MyBase.Invalidate()
     End Sub
 
@@ -156,7 +156,7 @@ Public Class VB6TabStrip
     ''' Optional sizes default to Single.MinValue, so an omitted argument can be told apart from any
     ''' real coordinate, including 0.
     ''' </summary>
-    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = -3.4028235E+38!, Optional ByVal width As Single = -3.4028235E+38!, Optional ByVal height As Single = -3.4028235E+38!)
+    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = -3.4028235E+38!, Optional ByVal width As Single = -3.4028235E+38!, Optional ByVal height As Single = -3.4028235E+38!) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -335,11 +335,11 @@ Public Class VB6TabStrip
         Return VB6Utils.ScaleY(Me.DesignMode, IVB6ControlContainer_ScaleMode, height, fromScale, toScale)
     End Function
 
-    Public Sub SetFocus() Implements VBLibrary.IVB6Control.SetFocus
+    Public Sub SetFocus()
         Me.Focus()
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Me.Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
@@ -358,7 +358,7 @@ Public Class VB6TabStrip
     End Sub
 
     <Browsable(False), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property ClientHeight() As Single Implements VBLibrary.IVB6Control.ClientHeight
+    Public Overloads Property ClientHeight() As Single
         Get
             Return VB6Utils.FromPixelY(Me, Me.DisplayRectangle.Height, True, False)
         End Get
@@ -368,7 +368,7 @@ Public Class VB6TabStrip
     End Property
 
     <Browsable(False), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property ClientLeft() As Single Implements VBLibrary.IVB6Control.ClientLeft
+    Public Overloads Property ClientLeft() As Single
         Get
             ' Client offset is added to Left, giving container coordinates. ClientWidth and
             ' ClientHeight are sizes only.
@@ -380,7 +380,7 @@ Public Class VB6TabStrip
     End Property
 
     <Browsable(False), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property ClientTop() As Single Implements IVB6Control.ClientTop
+    Public Overloads Property ClientTop() As Single
         Get
             Return Top + VB6Utils.FromPixelY(Me, Me.DisplayRectangle.Top, True, False)
         End Get
@@ -390,7 +390,7 @@ Public Class VB6TabStrip
     End Property
 
     <Browsable(False), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Overloads Property ClientWidth() As Single Implements VBLibrary.IVB6Control.ClientWidth
+    Public Overloads Property ClientWidth() As Single
         Get
             Return VB6Utils.FromPixelX(Me, Me.DisplayRectangle.Width, True)
         End Get
@@ -422,7 +422,7 @@ Public Class VB6TabStrip
     <CategoryAttribute("DragDrop"), _
         DefaultValueAttribute(GetType(Icon), Nothing), _
         VB6BinaryPropertyAttribute(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon() As System.Drawing.Bitmap Implements VBLibrary.IVB6Control.DragIcon
+    Public Property DragIcon() As System.Drawing.Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -433,7 +433,7 @@ Public Class VB6TabStrip
 
     Private _dragMode As VBRUN.DragModeConstants
     <CategoryAttribute("DragDrop"), DefaultValueAttribute(0)> _
-    Public Property DragMode() As VBRUN.DragModeConstants Implements VBLibrary.IVB6Control.DragMode
+    Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -522,7 +522,7 @@ Public Class VB6TabStrip
     <BrowsableAttribute(False), _
     DefaultValueAttribute(GetType(Icon), Nothing), _
     VB6BinaryPropertyAttribute(VB6BinaryFormat.ByteArray1, -1, -1)> _
-    Public Property MouseIcon() As Icon Implements VBLibrary.IVB6Control.MouseIcon
+    Public Property MouseIcon() As Icon
         Get
             Return _mouseIcon
         End Get
@@ -537,7 +537,7 @@ Public Class VB6TabStrip
     Private _mousePointer As MSComctlLib.MousePointerConstants
     <BrowsableAttribute(False), _
         DefaultValueAttribute(0)> _
-    Public Property MousePointer() As MSComctlLib.MousePointerConstants Implements VBLibrary.IVB6Control.MousePointer
+    Public Property MousePointer() As MSComctlLib.MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -573,7 +573,7 @@ Public Class VB6TabStrip
         End Set
     End Property
 
-    Public Shadows Property Name() As String Implements VBLibrary.IVB6Control.Name, VBLibrary.IVB6Component.Name
+    Public Shadows Property Name() As String Implements VBLibrary.IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -583,7 +583,7 @@ Public Class VB6TabStrip
     End Property
 
     <Browsable(False), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property NetObject() As TabControl Implements VBLibrary.IVB6Control.NetObject
+    Public ReadOnly Property NetObject() As TabControl
         Get
             ' The control is its own underlying TabControl.
             Return Me
@@ -593,7 +593,7 @@ Public Class VB6TabStrip
     <Browsable(False), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden), _
     ObsoleteAttribute("A propriedade Object não é suportada e sempre retorna uma referência ao próprio controle."), _
     VB6Annotation(WarningID:=VB6WarningID.Object)> _
-    Public ReadOnly Property [Object]() As Object Implements IVB6Control.Object, IVB6Component.Object
+    Public ReadOnly Property [Object]() As Object
         Get
             Return Me
         End Get
@@ -602,7 +602,7 @@ Public Class VB6TabStrip
     Private _oleDropMode As VBRUN.OLEDropConstants
     <CategoryAttribute("Behavior"), DefaultValueAttribute(0), _
     LocalizableAttribute(True)> _
-    Public Property OLEDropMode() As VBRUN.OLEDropConstants Implements VBLibrary.IVB6Control.OLEDropMode
+    Public Property OLEDropMode() As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get
@@ -856,7 +856,7 @@ Public Class VB6TabStrip
     End Property
 
     <Browsable(False), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Public Property ToolTipText() As String
+    Public Property ToolTipText() As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get
@@ -882,7 +882,7 @@ Public Class VB6TabStrip
     Private _transparentControls As List(Of IVB6TransparentControl)
     <EditorBrowsableAttribute(EditorBrowsableState.Never), _
     Browsable(False), DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Hidden)> _
-    Protected Friend Property TransparentControls() As List(Of IVB6TransparentControl) Implements IVB6Control.TransparentControls
+    Protected Friend Property TransparentControls() As List(Of IVB6TransparentControl) Implements IVB6ControlContainer.TransparentControls
         Get
             Return VB6Utils.GetTransparentControls(_transparentControls, Me.Controls)
         End Get

@@ -21,7 +21,7 @@ Public Class VB6TextBox
 
 #Region "Design"
 
-    Public Shadows Sub ZOrder(Optional ByVal position As Integer = 0)
+    Public Shadows Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(Me, position)
     End Sub
 
@@ -30,23 +30,23 @@ Public Class VB6TextBox
 #Region "Públicos"
 
     'Métodos
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IClassicDragDrop.Drag
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
-    Public Sub LinkExecute(ByVal command As String) Implements IVB6Control.LinkExecute
+    Public Sub LinkExecute(ByVal command As String)
         DDEHelper.LinkExecute(command)
     End Sub
 
-    Public Sub LinkPoke() Implements IVB6Control.LinkPoke
+    Public Sub LinkPoke()
         DDEHelper.LinkPoke()
     End Sub
 
-    Public Sub LinkRequest() Implements IVB6Control.LinkRequest
+    Public Sub LinkRequest()
         DDEHelper.LinkRequest()
     End Sub
 
-    Public Sub LinkSend() Implements IVB6Control.LinkSend
+    Public Sub LinkSend()
         DDEHelper.LinkSend()
     End Sub
 
@@ -58,11 +58,11 @@ Public Class VB6TextBox
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
+    Public Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
-    Public Sub SetFocus() Implements IVB6Control.SetFocus
+    Public Sub SetFocus()
         ' The Boolean result of Focus is discarded, so a failed focus goes unnoticed by the
         ' caller.
         Focus()
@@ -76,7 +76,7 @@ Public Class VB6TextBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property Alignment() As VBRUN.AlignmentConstants Implements IVB6Control.Alignment
+    Public Property Alignment() As VBRUN.AlignmentConstants
         Get
             Select Case TextAlign
                 Case HorizontalAlignment.Right : Return VBRUN.AlignmentConstants.vbRightJustify
@@ -122,7 +122,7 @@ Public Class VB6TextBox
     <Category("Appearance"), _
      DefaultValue(VB6BorderStyleConstants.FixedSingle), _
      Localizable(True)> _
-    Public Property BorderStyle() As VB6BorderStyleConstants Implements IVB6Control.BorderStyle
+    Public Property BorderStyle() As VB6BorderStyleConstants
         Get
             Return _borderStyle
         End Get
@@ -184,7 +184,7 @@ Public Class VB6TextBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-     Public Property DataFormat() As VB6StdDataFormat
+     Public Property DataFormat() As VB6StdDataFormat Implements IVB6BoundControl.DataFormat
         Get
             ' The getter never returns Nothing. Assigning Nothing makes the next read create a
             ' fresh default format.
@@ -280,7 +280,7 @@ Public Class VB6TextBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontBold() As Boolean Implements IVB6Control.FontBold
+    Public Property FontBold() As Boolean
         Get
             Return Font.Bold
         End Get
@@ -291,7 +291,7 @@ Public Class VB6TextBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontItalic() As Boolean Implements IVB6Control.FontItalic
+    Public Property FontItalic() As Boolean
         Get
             Return Font.Italic
         End Get
@@ -302,7 +302,7 @@ Public Class VB6TextBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontName() As String Implements IVB6Control.FontName
+    Public Property FontName() As String
         Get
             Return MyBase.Font.Name
         End Get
@@ -315,7 +315,7 @@ Public Class VB6TextBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontSize() As Single Implements IVB6Control.FontSize
+    Public Property FontSize() As Single
         Get
             Return MyBase.Font.Size
         End Get
@@ -328,7 +328,7 @@ Public Class VB6TextBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontStrikethru() As Boolean Implements IVB6Control.FontStrikethru
+    Public Property FontStrikethru() As Boolean
         Get
             Return Font.Strikeout
         End Get
@@ -339,7 +339,7 @@ Public Class VB6TextBox
 
     <Browsable(False), _
      DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontUnderline() As Boolean Implements IVB6Control.FontUnderline
+    Public Property FontUnderline() As Boolean
         Get
             Return Font.Underline
         End Get
@@ -402,7 +402,7 @@ Public Class VB6TextBox
 
     <Category("DDE"), _
      DefaultValue("")> _
-    Public Property LinkItem() As String Implements IVB6Control.LinkItem
+    Public Property LinkItem() As String
         Get
             Return DDEHelper.LinkItem
         End Get
@@ -413,7 +413,7 @@ Public Class VB6TextBox
 
     <Category("DDE"), _
      DefaultValue(0S)> _
-    Public Property LinkMode() As Short Implements IVB6Control.LinkMode
+    Public Property LinkMode() As Short
         Get
             Return CShort(DDEHelper.LinkMode)
         End Get
@@ -425,7 +425,7 @@ Public Class VB6TextBox
 
     <Category("DDE"), _
      DefaultValue(50S)> _
-    Public Property LinkTimeout() As Short Implements IVB6Control.LinkTimeout
+    Public Property LinkTimeout() As Short
         Get
             Return DDEHelper.LinkTimeout
         End Get
@@ -436,7 +436,7 @@ Public Class VB6TextBox
 
     <Category("DDE"), _
      DefaultValue("")> _
-    Public Property LinkTopic() As String Implements IVB6Control.LinkTopic
+    Public Property LinkTopic() As String
         Get
             Return DDEHelper.LinkTopic
         End Get
@@ -460,7 +460,7 @@ Public Class VB6TextBox
     <Browsable(False), _
      DefaultValue(GetType(Icon), Nothing), _
      VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property MouseIcon() As Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon() As Icon
         Get
             Return _mouseIcon
         End Get
@@ -475,7 +475,7 @@ Public Class VB6TextBox
 
     <Browsable(False), _
      DefaultValue(VBRUN.MousePointerConstants.vbDefault)> _
-    Public Property MousePointer() As VBRUN.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer() As VBRUN.MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -509,7 +509,7 @@ Public Class VB6TextBox
     <Category("Behavior"), _
      DefaultValue(VBRUN.OLEDropConstants.vbOLEDropNone), _
      Localizable(True)> _
-    Public Property OLEDragMode() As VBRUN.OLEDragConstants Implements IVB6DragDropSource.OLEDragMode
+    Public Property OLEDragMode() As VBRUN.OLEDragConstants
         Get
             Return _oleDragMode
         End Get
@@ -524,7 +524,7 @@ Public Class VB6TextBox
     <Category("Behavior"), _
      DefaultValue(VBRUN.OLEDropConstants.vbOLEDropNone), _
      Localizable(True)> _
-    Public Property OLEDropMode() As VBRUN.OLEDropConstants Implements IVB6DragDropSource.OLEDropMode
+    Public Property OLEDropMode() As VBRUN.OLEDropConstants
         Get
             Return _oleDropMode
         End Get
@@ -598,7 +598,7 @@ Public Class VB6TextBox
      DesignerSerializationVisibility(DesignerSerializationVisibility.Visible), _
      Localizable(True), _
      Category("Appearance")> _
-     Public Shadows Property RightToLeft() As Boolean Implements IVB6Control.RightToLeft
+     Public Shadows Property RightToLeft() As Boolean
         Get
             Return VB6Utils.GetRightToLeft(Me)
         End Get
@@ -673,7 +673,7 @@ Public Class VB6TextBox
     End Property
 
     'O texto não pode conter CHR$(0) porque é terminado com este caracter.
-    Public Overrides Property Text() As String Implements IVB6Control.Text
+    Public Overrides Property Text() As String
         Get
             Return MyBase.Text
         End Get

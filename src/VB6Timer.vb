@@ -201,7 +201,7 @@ Public Class VB6Timer
     ''' <value>Default value: "Form", "MDIForm", "Form1", "Form2", and so on.</value>
     ''' <returns>String</returns>
     <ParenthesizePropertyName(True)> _
-    Public Property Name6 As String Implements IVB6Component.Name6
+    Public Property Name6 As String Implements IVB6HasParentForm.Name6
         Get
             ' Name and Name6 share _name, so setting either one changes both.
             Return Name
@@ -222,7 +222,7 @@ Public Class VB6Timer
     ''' <returns>Object</returns>
     <Browsable(False), _
     DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property NetObject As Timer Implements IVB6Component.NetObject
+    Public ReadOnly Property NetObject As Timer
         Get
             ' The class inherits Timer directly, so the underlying .NET object is this
             ' instance.

@@ -106,7 +106,7 @@ Public Class VB6Toolbar
 		If ctl IsNot Nothing Then
 			Me.ToolStrip = New ToolStrip()
 			Me.ToolStrip.Size = ctl.ToolStrip.Size
-			ctl.Parent.Controls.Add(Me.ToolStrip)
+			DirectCast(ctl, Control).Parent.Controls.Add(Me.ToolStrip)
 			' ImageList and TextAlignment only reach the strip when ObjectIsInitializing() is
 			' False, so the base EndInit runs before the properties are copied.
 			MyBase.EndInit()
@@ -161,7 +161,7 @@ Public Class VB6Toolbar
 				Me.ToolStrip.Name = String.Format("{0}_{1:000}_Control", Me.Name, Me.Index)
 				' The strip is added to this control's parent rather than to this control, so
 				' Parent must already be set.
-				Me.Parent.Controls.Add(Me.ToolStrip)
+				DirectCast(Me, Control).Parent.Controls.Add(Me.ToolStrip)
 				Me.ToolStrip.ShowItemToolTips = True
 			End If
 			' Buttons are built from the strip's existing items only when the collection is

@@ -15,8 +15,8 @@ Public Class VB6TreeView
     Event Click As VB6EventHandler
     Event Collapse As VB6TreeNodeEventHandler
     Event DblClick As VB6EventHandler
-    Event DragDrop As VB6DragDropEventHandler
-    Event DragOver As VB6DragOverEventHandler
+    Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Event Expand As VB6TreeNodeEventHandler
     Event GotFocus As VB6EventHandler
     Event KeyDown As VB6KeyEventHandler
@@ -152,7 +152,7 @@ Public Class VB6TreeView
 
     End Sub
 
-    Public Sub Drag(Optional action As DragConstants = DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional action As DragConstants = DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -206,7 +206,7 @@ Public Class VB6TreeView
     End Sub
 
     Public Sub Move(left As Single, Optional top As Single = Single.MinValue,
-                    Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue)
+                    Optional width As Single = Single.MinValue, Optional height As Single = Single.MinValue) Implements IVB6Control.Move
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
@@ -555,7 +555,7 @@ Public Class VB6TreeView
 
     End Sub
 
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
@@ -578,7 +578,7 @@ Public Class VB6TreeView
 
     End Sub
 
-    Public Sub ZOrder(Optional position As Integer = 0)
+    Public Sub ZOrder(Optional position As Integer = 0) Implements IVB6Control.ZOrder
         VB6Utils.ZOrder(CType(Me, Control), position)
     End Sub
 
@@ -620,7 +620,7 @@ Public Class VB6TreeView
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Container As Object
+    Public Shadows Property Container As Object Implements IVB6Control.Container
         Get
             Return VB6Utils.GetControlContainer(Me)
         End Get
@@ -655,7 +655,7 @@ Public Class VB6TreeView
 
     <Category("DragDrop"), DefaultValue(GetType(Icon), Nothing),
      VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-    Public Property DragIcon As Bitmap
+    Public Property DragIcon As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -665,7 +665,7 @@ Public Class VB6TreeView
     End Property
 
     <Category("DragDrop"), DefaultValue(0)>
-    Public Property DragMode As DragModeConstants
+    Public Property DragMode As DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -704,7 +704,7 @@ Public Class VB6TreeView
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Height As Single
+    Public Shadows Property Height As Single Implements IVB6Control.Height
         Get
             Return VB6Utils.GetHeight(Me)
         End Get
@@ -714,7 +714,7 @@ Public Class VB6TreeView
     End Property
 
     <Category("Help"), Localizable(True), DefaultValue(0)>
-    Public Property HelpContextID As Integer
+    Public Property HelpContextID As Integer Implements IVB6Control.HelpContextID
         Get
             Return _HelpContextID
         End Get
@@ -724,7 +724,7 @@ Public Class VB6TreeView
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public ReadOnly Property hWnd() As Integer
+    Public ReadOnly Property hWnd() As Integer Implements IVB6Control.hWnd
         Get
             Return VB6Utils.GetControlHandle(Me)
         End Get
@@ -783,7 +783,7 @@ Public Class VB6TreeView
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Left As Single
+    Public Shadows Property Left As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -837,7 +837,7 @@ Public Class VB6TreeView
         End Set
     End Property
 
-    Public Shadows Property Name As String
+    Public Shadows Property Name As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -903,7 +903,7 @@ Public Class VB6TreeView
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows ReadOnly Property Parent As Object
+    Public Shadows ReadOnly Property Parent As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -990,7 +990,7 @@ Public Class VB6TreeView
     ''' </summary>
     ''' <remarks></remarks>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Property ToolTipText As String
+    Public Property ToolTipText As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get
@@ -1000,7 +1000,7 @@ Public Class VB6TreeView
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Shadows Property Top As Single
+    Public Shadows Property Top As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Me)
         End Get
@@ -1012,7 +1012,7 @@ Public Class VB6TreeView
 #End Region
 
     <Category("Help"), Localizable(True), DefaultValue(0)>
-    Public Property WhatsThisHelpID() As Integer
+    Public Property WhatsThisHelpID() As Integer Implements IVB6Control.WhatsThisHelpID
         Get
             Return _WhatsThisHelpID
         End Get
@@ -1022,7 +1022,7 @@ Public Class VB6TreeView
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overloads Property Width As Single
+    Public Overloads Property Width As Single Implements IVB6Control.Width
         Get
             Return VB6Utils.GetWidth(Me)
         End Get

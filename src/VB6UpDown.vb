@@ -233,7 +233,7 @@ Public Class VB6UpDown
 
 #Region "Public methods"
 
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IClassicDragDrop.Drag
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, CInt(action))
     End Sub
 
@@ -243,7 +243,7 @@ Public Class VB6UpDown
     End Sub
 
 
-    Public Sub OLEDrag() Implements IVB6Control.OLEDrag
+    Public Sub OLEDrag()
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 
@@ -353,7 +353,7 @@ Public Class VB6UpDown
         VB6Utils.DispatchOLEDragOverEvent(Me, e, state)
     End Sub
 
-    Public Sub SetFocus() Implements IVB6Control.SetFocus
+    Public Sub SetFocus()
         Me.Focus()
     End Sub
 
@@ -532,9 +532,9 @@ Public Class VB6UpDown
     End Property
 
     <Category("DragDrop"), DefaultValue(GetType(Icon), Nothing), VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon() As Bitmap
+    Public Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
     <Category("DragDrop"), DefaultValue(0)> _
-     Public Property DragMode() As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+     Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return Me._dragMode
         End Get
@@ -579,7 +579,7 @@ Public Class VB6UpDown
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Index() As Short
+    Public ReadOnly Property Index() As Short Implements IVB6Control.Index
         Get
             Return VB6Utils.GetControlIndex(Me)
         End Get
@@ -618,7 +618,7 @@ Public Class VB6UpDown
         End Set
     End Property
 
-    Public Shadows Property Name() As String Implements IVB6Control.Name, IVB6Component.Name
+    Public Shadows Property Name() As String Implements IVB6Control.Name
         Get
             Return MyBase.Name
         End Get
@@ -664,7 +664,7 @@ Public Class VB6UpDown
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Parent() As Object
+    Public ReadOnly Property Parent() As Object Implements IVB6Control.Parent
         Get
             Return VB6Utils.GetControlParent(Me)
         End Get
@@ -672,8 +672,8 @@ Public Class VB6UpDown
 
     Public Event Change As VB6EventHandler
     Public Event DownClick As VB6EventHandler
-    Public Event DragDrop As VB6DragDropEventHandler
-    Public Event DragOver As VB6DragOverEventHandler
+    Public Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Public Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Public Event GotFocus As VB6EventHandler
 
     Public Event LostFocus As VB6EventHandler
@@ -693,7 +693,7 @@ Public Class VB6UpDown
     <Category("Behavior"), DefaultValue(False)> _
     Public Property SyncBuddy() As Boolean
     <Category("Misc"), DefaultValue(""), Localizable(True)> _
-    Public Shadows Property ToolTipText() As String
+    Public Shadows Property ToolTipText() As String Implements IVB6Control.ToolTipText
         Get
             Return VB6Utils.GetTooltip(Me)
         End Get

@@ -83,13 +83,13 @@ Partial Public Class VB6UserControl
     ''' <summary>
     ''' The DragDrop event occurs when a drag-and-drop operation is completed.
     ''' </summary>
-    Public Shadows Event DragDrop As VB6DragDropEventHandler
+    Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
 
     ''' <summary>
     ''' The DragOver event occurs when a drag-and-drop operation is in
     ''' progress.
     ''' </summary>
-    Public Shadows Event DragOver As VB6DragOverEventHandler
+    Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
 
     ''' <summary>
     ''' The EnterFocus event occurs just before the control receives the focus. 
@@ -745,7 +745,7 @@ Partial Public Class VB6UserControl
     ''' </summary>
     ''' <param name="action">Determines whether the drag operation is started, 
     ''' completed, or canceled.</param>
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -889,7 +889,7 @@ Partial Public Class VB6UserControl
     ''' </summary>
     ''' <returns>true in design mode, when the control is being
     ''' initialized, or when the application is exiting</returns>
-    Public Function EventsAreDisabled() As Boolean
+    Public Function EventsAreDisabled() As Boolean Implements IVB6ComponentContainer.EventsAreDisabled
         Return VB6Utils.IsDesignMode OrElse ObjectIsInitializing OrElse VB6Methods.internal_ApplicationIsExiting
     End Function
 
@@ -1194,7 +1194,7 @@ Partial Public Class VB6UserControl
     ByVal left As Single, _
     Optional ByVal top As Single = Single.MinValue, _
     Optional ByVal width As Single = Single.MinValue, _
-    Optional ByVal height As Single = Single.MinValue)
+    Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
 
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
@@ -1881,7 +1881,7 @@ Partial Public Class VB6UserControl
     ''' If the method has four arguments, they represent the coordinates
     ''' of the upper-left and lower-right corners of the object.</param>
     <VB6Annotation(GraphicMethod:=True)> _
-    Public Overloads Sub Scale(ByVal ParamArray args() As Single)
+    Public Overloads Sub Scale(ByVal ParamArray args() As Single) Implements IVB6GraphicsSupport.Scale
         ' Any count other than 0 or 4 is rejected with an ArgumentException.
         If args.Length = 0 Then
             SetUserScaleMode(VBRUN.ScaleModeConstants.vbTwips)
@@ -1941,7 +1941,7 @@ Partial Public Class VB6UserControl
     ''' <param name="toScale">The scale mode to convert to.</param>
     Public Function ScaleX(ByVal width As Single, _
         Optional ByVal fromScale As Integer = -1, _
-        Optional ByVal toScale As Integer = -1) As Single
+        Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleX
         Return ScaleXY(width, fromScale, toScale, True)
     End Function
 
@@ -1957,7 +1957,7 @@ Partial Public Class VB6UserControl
     ''' <param name="height">The number of units to convert</param>
     ''' <param name="fromScale">The scale mode to convert from.</param>
     ''' <param name="toScale">The scale mode to convert to.</param>
-    Public Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single
+    Public Function ScaleY(ByVal height As Single, Optional ByVal fromScale As Integer = -1, Optional ByVal toScale As Integer = -1) As Single Implements IVB6ControlContainer.ScaleY
         Return ScaleXY(height, fromScale, toScale, False)
     End Function
 
@@ -2085,7 +2085,7 @@ Partial Public Class VB6UserControl
     ''' <summary>
     ''' Display the WhatsThis help for this control
     ''' </summary>
-    Public Sub ShowWhatsThis()
+    Public Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
         VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, HelpContextID, WhatsThisHelpID)
     End Sub
 
@@ -2107,7 +2107,7 @@ Partial Public Class VB6UserControl
     ''' </summary>
     ''' <param name="text">The string whose height is being determined.</param>
     ''' <returns>The height of the text string, in the current scale.</returns>
-    Public Function TextHeight(ByVal text As String) As Single
+    Public Function TextHeight(ByVal text As String) As Single Implements IVB6GraphicsSupport.TextHeight
         Dim gr As Graphics = AllocateGraphics()
         ' use PrintFont if any
         Dim workingFont As System.Drawing.Font = If(PrintFont IsNot Nothing, PrintFont, Font)
@@ -2122,7 +2122,7 @@ Partial Public Class VB6UserControl
     ''' </summary>
     ''' <param name="text">The string whose width is being determined.</param>
     ''' <returns>The width of the text string, in the current scale</returns>
-    Public Function TextWidth(ByVal text As String) As Single
+    Public Function TextWidth(ByVal text As String) As Single Implements IVB6GraphicsSupport.TextWidth
         Dim gr As Graphics = AllocateGraphics()
         ' use PrintFont if any
         Dim workingFont As System.Drawing.Font = If(PrintFont IsNot Nothing, PrintFont, Font)
@@ -2311,7 +2311,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows ReadOnly Property ActiveControl() As Object Implements IVB6Control.ActiveControl
+    Public Shadows ReadOnly Property ActiveControl() As Object
         Get
             ' return the active control within this container
             Return MyBase.ActiveControl
@@ -2381,7 +2381,7 @@ Partial Public Class VB6UserControl
         End Set
     End Property
 
-    Public Overrides Property BackColor() As Color
+    Public Overrides Property BackColor() As Color Implements IVB6GraphicsSupport.BackColor
         Get
             Return _backColor
         End Get
@@ -2440,7 +2440,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property BoundControls() As List(Of IVB6BoundControl)
+    Public ReadOnly Property BoundControls() As List(Of IVB6BoundControl) Implements IVB6UserControl.BoundControls
         Get
             Return _boundControls
         End Get
@@ -2504,7 +2504,7 @@ Partial Public Class VB6UserControl
     ''' Gets the collection of all components on the UserControl.
     ''' </summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Components6() As List(Of Component)
+    Public ReadOnly Property Components6() As List(Of Component) Implements IVB6ComponentContainer.Components6
         Get
             Return _components6
         End Get
@@ -2524,7 +2524,7 @@ Partial Public Class VB6UserControl
     ''' Gets the collection of contained components.
     ''' </summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property ContainedComponents() As IContainer Implements IVB6ComponentContainer.ContainedComponents
+    Public ReadOnly Property ContainedComponents() As IContainer Implements IVB6ComponentContainer.ComponentsNET
         Get
             Return components
         End Get
@@ -2561,7 +2561,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Controls6() As VB6ControlCollection Implements IVB6HasChildControls.Controls6
+    Public ReadOnly Property Controls6() As VB6ControlCollection Implements IVB6ComponentContainer.Controls6
         Get
             Return New VB6ControlCollection(Me)
         End Get
@@ -2633,7 +2633,7 @@ Partial Public Class VB6UserControl
 
     <DefaultValue(GetType(Icon), Nothing)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon() As Bitmap
+    Public Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -2647,7 +2647,7 @@ Partial Public Class VB6UserControl
     ''' used for a control.
     ''' </summary>
     <DefaultValue(VBRUN.DragModeConstants.vbManual)> _
-    Public Property DragMode() As VBRUN.DragModeConstants Implements IVB6Control.DragMode
+    Public Property DragMode() As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
         Get
             Return _dragMode
         End Get
@@ -2682,7 +2682,7 @@ Partial Public Class VB6UserControl
 
     <DefaultValue(VBRUN.DrawModeConstants.vbCopyPen)> _
     <VB6Annotation(WarningID:=VB6WarningID.DrawMode)> _
-    Public Property DrawMode() As VBRUN.DrawModeConstants
+    Public Property DrawMode() As VBRUN.DrawModeConstants Implements IVB6GraphicsSupport.DrawMode
         Get
             Return _DrawMode
         End Get
@@ -2692,7 +2692,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Category("Behavior"), DefaultValue(VBRUN.DrawStyleConstants.vbSolid)> _
-    Public Property DrawStyle() As VBRUN.DrawStyleConstants
+    Public Property DrawStyle() As VBRUN.DrawStyleConstants Implements IVB6GraphicsSupport.DrawStyle
         Get
             Return _DrawStyle
         End Get
@@ -2702,7 +2702,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Category("Behavior"), DefaultValue(1S)> _
-    Public Property DrawWidth() As Short
+    Public Property DrawWidth() As Short Implements IVB6GraphicsSupport.DrawWidth
         Get
             Return _drawWidth
         End Get
@@ -2720,14 +2720,14 @@ Partial Public Class VB6UserControl
 
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
     <VB6Annotation(WarningID:=VB6WarningID.UserControl_Extender)> _
-    Public ReadOnly Property Extender() As Object Implements IVB6Control.Extender
+    Public ReadOnly Property Extender() As Object
         Get
             Return Me
         End Get
     End Property
 
     <Category("Behavior"), DefaultValue(GetType(Color), "Black")> _
-    Public Property FillColor() As Color
+    Public Property FillColor() As Color Implements IVB6GraphicsSupport.FillColor
         Get
             Return _FillColor
         End Get
@@ -2737,7 +2737,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Category("Behavior"), DefaultValue(VBRUN.FillStyleConstants.vbFSTransparent)> _
-    Public Property FillStyle() As VBRUN.FillStyleConstants
+    Public Property FillStyle() As VBRUN.FillStyleConstants Implements IVB6GraphicsSupport.FillStyle
         Get
             Return _FillStyle
         End Get
@@ -2746,7 +2746,7 @@ Partial Public Class VB6UserControl
         End Set
     End Property
 
-    Public Overrides Property Font() As System.Drawing.Font Implements IVB6Control.Font
+    Public Overrides Property Font() As System.Drawing.Font Implements IVB6GraphicsSupport.Font
         Get
             Return MyBase.Font
         End Get
@@ -2756,7 +2756,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontBold() As Boolean Implements IVB6Control.FontBold
+    Public Property FontBold() As Boolean
         Get
             Return Font.Bold
         End Get
@@ -2766,7 +2766,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontItalic() As Boolean Implements IVB6Control.FontItalic
+    Public Property FontItalic() As Boolean
         Get
             Return Font.Italic
         End Get
@@ -2776,7 +2776,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontName() As String Implements IVB6Control.FontName
+    Public Property FontName() As String
         Get
             Return Me.Font.Name
         End Get
@@ -2786,7 +2786,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontSize() As Single Implements IVB6Control.FontSize
+    Public Property FontSize() As Single
         Get
             Return Font.Size
         End Get
@@ -2796,7 +2796,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontStrikethru() As Boolean Implements IVB6Control.FontStrikethru
+    Public Property FontStrikethru() As Boolean
         Get
             Return Me.Font.Strikeout
         End Get
@@ -2819,7 +2819,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property FontUnderline() As Boolean Implements IVB6Control.FontUnderline
+    Public Property FontUnderline() As Boolean
         Get
             Return Me.Font.Underline
         End Get
@@ -2829,7 +2829,7 @@ Partial Public Class VB6UserControl
     End Property
 
     ' The ForeColor is used as the default color by the drawing methods
-    Public Overrides Property ForeColor() As Color
+    Public Overrides Property ForeColor() As Color Implements IVB6GraphicsSupport.ForeColor
         Get
             Return _foreColor
         End Get
@@ -2852,7 +2852,7 @@ Partial Public Class VB6UserControl
     ''' </summary>
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     <VB6Annotation(WarningID:=VB6WarningID.hDC)> _
-    Public ReadOnly Property hDC() As Integer Implements IVB6HasDC.hDC
+    Public ReadOnly Property hDC() As Integer
         Get
             ' The HDC is taken once and stays held on _hDCGraphics until ReleaseHdc. In the
             ' meantime, code that needs that Graphics has to release and reacquire the HDC, as
@@ -2912,7 +2912,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property hWnd() As Integer
+    Public ReadOnly Property hWnd() As Integer Implements IVB6Control.hWnd
         Get
             Return VB6Utils.GetControlHandle(Me)
         End Get
@@ -2927,7 +2927,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property Image() As System.Drawing.Image Implements IVB6Control.Image
+    Public ReadOnly Property Image() As System.Drawing.Image Implements IVB6GraphicsSupport.Image
         Get
             ' temporarily switch to AutoRedraw mode
             Dim autoredrawSave As Boolean = AutoRedraw
@@ -2991,7 +2991,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Left() As Single
+    Public Shadows Property Left() As Single Implements IVB6Control.Left
         Get
             Return VB6Utils.GetLeft(Me)
         End Get
@@ -3000,7 +3000,7 @@ Partial Public Class VB6UserControl
         End Set
     End Property
 
-    Friend Property LightweightControls() As List(Of VB6LightweightControl)
+    Friend Property LightweightControls() As List(Of VB6LightweightControl) Implements IVB6ComponentContainer.LightweightControls
         Get
             ' Built on first read and then kept. This class replaces it only through the
             ' setter.
@@ -3043,7 +3043,7 @@ Partial Public Class VB6UserControl
     <Browsable(False)> _
     <DefaultValue(GetType(Icon), Nothing)> _
     <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property MouseIcon() As Icon Implements IVB6Control.MouseIcon
+    Public Property MouseIcon() As Icon
         Get
             Return _mouseIcon
         End Get
@@ -3085,14 +3085,14 @@ Partial Public Class VB6UserControl
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     <Obsolete("A propriedade Object não é suportada e sempre retorna uma referência ao próprio controle.")> _
     <VB6Annotation(WarningID:=VB6WarningID.Object)> _
-    Public ReadOnly Property [Object]() As Object Implements IVB6Control.Object
+    Public ReadOnly Property [Object]() As Object
         Get
             Return Me
         End Get
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Property ObjectIsInitializing() As Boolean
+    Public Property ObjectIsInitializing() As Boolean Implements IVB6UserControl.ObjectIsInitializing
         Get
             Return _ObjectIsInitializing
         End Get
@@ -3264,7 +3264,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Category("Scale"), DefaultValue(VBRUN.ScaleModeConstants.vbTwips)> _
-    Public Property ScaleMode() As VBRUN.ScaleModeConstants
+    Public Property ScaleMode() As VBRUN.ScaleModeConstants Implements IVB6ControlContainer.ScaleMode
         Get
             Return _scaleMode
         End Get
@@ -3328,7 +3328,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Shadows Property Top() As Single
+    Public Shadows Property Top() As Single Implements IVB6Control.Top
         Get
             Return VB6Utils.GetTop(Me)
         End Get
@@ -3339,7 +3339,7 @@ Partial Public Class VB6UserControl
 
     ' The list of transparent child controls (VB6Label and VB6Image); the list
     ' is computed once and reset when such a control is added or removed
-    Protected Friend Property TransparentControls() As List(Of IVB6TransparentControl) Implements IVB6UserControl.TransparentControls
+    Protected Friend Property TransparentControls() As List(Of IVB6TransparentControl) Implements IVB6ControlContainer.TransparentControls
         Get
             Return VB6Utils.GetTransparentControls(_transparentControls, Me.Controls)
         End Get
@@ -3349,7 +3349,7 @@ Partial Public Class VB6UserControl
     End Property
 
     <Category("Appearance"), DefaultValue(True), Localizable(True)> _
-    Public Shadows Property Visible() As Boolean Implements IVB6Control.Visible
+    Public Shadows Property Visible() As Boolean
         Get
             CheckVisibleIsSupported()
             Return MyBase.Visible

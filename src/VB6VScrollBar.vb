@@ -17,8 +17,8 @@ Public Class VB6VScrollBar
 
     ' declare the events specific to VB6 compatibility
     Shadows Event Change As VBLibrary.Events.VB6EventHandler
-    Shadows Event DragDrop As VBLibrary.Events.VB6DragDropEventHandler
-    Shadows Event DragOver As VBLibrary.Events.VB6DragOverEventHandler
+    Shadows Event DragDrop As VBLibrary.Events.VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
+    Shadows Event DragOver As VBLibrary.Events.VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
     Shadows Event GotFocus As VBLibrary.Events.VB6EventHandler
     Shadows Event KeyDown As VBLibrary.Events.VB6KeyEventHandler
     Shadows Event KeyPress As VBLibrary.Events.VB6KeyPressEventHandler
@@ -53,7 +53,7 @@ Public Class VB6VScrollBar
         End If
     End Sub
 
-    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IClassicDragDrop.Drag
+    Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
         VB6Utils.StartDragDrop(Me, action)
     End Sub
 
@@ -172,7 +172,7 @@ Public Class VB6VScrollBar
     ' the OnChange implementation
     Private _ignoreChangeEvent As Boolean
 
-    Public Sub SetFocus() Implements IVB6Control.SetFocus
+    Public Sub SetFocus()
         Focus()
     End Sub
 
@@ -197,7 +197,7 @@ Public Class VB6VScrollBar
 
     <DefaultValue(GetType(Icon), Nothing), _
         VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)> _
-    Public Property DragIcon() As Bitmap Implements IVB6Control.DragIcon
+    Public Property DragIcon() As Bitmap Implements IClassicDragDrop.DragIcon
         Get
             Return _DragIcon
         End Get
@@ -354,7 +354,7 @@ Public Class VB6VScrollBar
 
     <Browsable(False), _
         DefaultValue(VBRUN.MousePointerConstants.vbDefault)> _
-    Public Property MousePointer() As VBRUN.MousePointerConstants Implements IVB6Control.MousePointer
+    Public Property MousePointer() As VBRUN.MousePointerConstants
         Get
             Return _mousePointer
         End Get
@@ -379,7 +379,7 @@ Public Class VB6VScrollBar
 
     <Browsable(False), _
             DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public ReadOnly Property NetObject() As System.Windows.Forms.VScrollBar Implements IVB6Control.NetObject
+    Public ReadOnly Property NetObject() As System.Windows.Forms.VScrollBar
         Get
             Return Me
         End Get
@@ -423,6 +423,17 @@ Public Class VB6VScrollBar
             ' The compatible SmallChange is stored separately and also applied to the base
             ' control.
             MyBase.SmallChange = value
+        End Set
+    End Property
+
+    <Browsable(False), _
+        DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
+    Public Property ToolTipText() As String Implements IVB6Control.ToolTipText
+        Get
+            Return VB6Utils.GetTooltip(Me)
+        End Get
+        Set(ByVal value As String)
+            VB6Utils.SetTooltip(Me, value)
         End Set
     End Property
 

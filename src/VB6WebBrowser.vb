@@ -38,9 +38,9 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
    <Obsolete("O evento DownloadComplete não é suportado. Você deve usar o evento FileDownload em seu lugar.")> _
    Public Shadows Event DownloadComplete As VB6EventHandler
 
-   Public Shadows Event DragDrop As VB6DragDropEventHandler
+   Public Shadows Event DragDrop As VB6DragDropEventHandler Implements IClassicDragDrop.DragDrop
 
-   Public Shadows Event DragOver As VB6DragOverEventHandler
+   Public Shadows Event DragOver As VB6DragOverEventHandler Implements IClassicDragDrop.DragOver
 
    <VB6Annotation(WarningID:=VB6WarningID.WebBrowser_FileDownload)> _
    Public Shadows Event FileDownload As VB6FileDownloadEventHandler
@@ -156,7 +156,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
       VB6Utils.CheckAutomaticDrag(Me, e, Nothing)
    End Sub
 
-   Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+   Public Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag) Implements IVB6Control.Drag
       VB6Utils.StartDragDrop(Me, action)
    End Sub
 
@@ -175,7 +175,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
 
    Public Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue,
                                Optional ByVal width As Single = Single.MinValue,
-                               Optional ByVal height As Single = Single.MinValue)
+                               Optional ByVal height As Single = Single.MinValue) Implements IVB6Control.Move
       VB6Utils.Move(Me, left, top, width, height)
    End Sub
 
@@ -320,12 +320,12 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
       Functions.InvokeMethod(ActiveXInstance, "ShowBrowserBar", pvaClsid, pvarShow, pvarSize)
    End Sub
 
-   Public Overloads Sub ShowWhatsThis()
+   Public Overloads Sub ShowWhatsThis() Implements IVB6Control.ShowWhatsThis
       ' Uses the same help file and IDs as F1 help in OnHelpRequested.
       VB6Utils.ShowWhatsThisHelp(Me, VB6Methods.App6.HelpFile, Handle, Me.HelpContextID, Me.WhatsThisHelpID)
    End Sub
 
-   Public Sub ZOrder(Optional ByVal position As Integer = 0)
+   Public Sub ZOrder(Optional ByVal position As Integer = 0) Implements IVB6Control.ZOrder
      VB6Utils.ZOrder(Me, position)
    End Sub
 
@@ -376,7 +376,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
 
    <Browsable(False)> _
    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-   Public Overloads Property Container As Object
+   Public Overloads Property Container As Object Implements IVB6Control.Container
       Get
          Return VB6Utils.GetControlContainer(Me)
       End Get
@@ -416,10 +416,10 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
 
    <DefaultValue(GetType(Icon), Nothing)>
    <VB6BinaryProperty(VB6BinaryFormat.ByteArray0, -1, -1)>
-   Public Shadows Property DragIcon As Bitmap
+   Public Shadows Property DragIcon As Bitmap Implements IClassicDragDrop.DragIcon
 
    <DefaultValue(VBRUN.DragModeConstants.vbManual)> _
-   Public Shadows Property DragMode As VBRUN.DragModeConstants
+   Public Shadows Property DragMode As VBRUN.DragModeConstants Implements IClassicDragDrop.DragMode
       Get
          Return _dragMode
       End Get
@@ -458,7 +458,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
 
    <Browsable(False)> _
    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-      Public Overloads Property Height As Single
+      Public Overloads Property Height As Single Implements IVB6Control.Height
       Get
          Return VB6Utils.GetHeight(Me)
       End Get
@@ -468,7 +468,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
    End Property
 
    <Category("Help")> <DefaultValue(0)> <Localizable(True)> _
-      Public Overloads Property HelpContextID As Integer
+      Public Overloads Property HelpContextID As Integer Implements IVB6Control.HelpContextID
       Get
          Return _HelpContextID
       End Get
@@ -480,13 +480,13 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
    End Property
    Private _HelpContextID As Integer
 
-   ReadOnly Property hWnd As Integer
+   ReadOnly Property hWnd As Integer Implements IVB6Control.hWnd
       Get
          Return VB6Utils.GetControlHandle(Me)
       End Get
    End Property
 
-   ReadOnly Property Index As Short
+   ReadOnly Property Index As Short Implements IVB6Control.Index
       Get
          Return VB6Utils.GetControlIndex(Me)
       End Get
@@ -494,7 +494,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
 
    <Browsable(False)> _
    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-      Public Overloads Property Left As Single
+      Public Overloads Property Left As Single Implements IVB6Control.Left
       Get
          Return VB6Utils.GetLeft(Me)
       End Get
@@ -535,7 +535,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
    ''' </summary>
    Private _menuBar As Boolean = True
 
-   Public Overloads Property Name() As String
+   Public Overloads Property Name() As String Implements IVB6Control.Name
       Get
          Return MyBase.Name
       End Get
@@ -567,7 +567,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
 
    <Browsable(False)> _
    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-   ReadOnly Property Parent As Object
+   ReadOnly Property Parent As Object Implements IVB6Control.Parent
       Get
          Return VB6Utils.GetControlParent(Me)
       End Get
@@ -686,7 +686,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
 
    <Browsable(False)> _
    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-   Public Property ToolTipText As String
+   Public Property ToolTipText As String Implements IVB6Control.ToolTipText
       Get
          Return VB6Utils.GetTooltip(Me)
       End Get
@@ -697,7 +697,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
 
    <Browsable(False)> _
    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-      Public Overloads Property Top As Single
+      Public Overloads Property Top As Single Implements IVB6Control.Top
       Get
          Return VB6Utils.GetTop(Me)
       End Get
@@ -719,7 +719,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
    End Property
 
    <Category("Help")> <DefaultValue(0)> <Localizable(True)> _
-   Public Property WhatsThisHelpID As Integer
+   Public Property WhatsThisHelpID As Integer Implements IVB6Control.WhatsThisHelpID
       Get
          Return _WhatsThisHelpID
       End Get
@@ -731,7 +731,7 @@ Public Class VB6WebBrowser : Inherits Forms.WebBrowser : Implements IVB6Control,
 
    <Browsable(False)> _
    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-      Public Overloads Property Width As Single
+      Public Overloads Property Width As Single Implements IVB6Control.Width
       Get
          Return VB6Utils.GetWidth(Me)
       End Get

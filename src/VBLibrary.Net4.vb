@@ -63,6 +63,7 @@ Public Interface IVB6BoundControl
     Property DataChanged As Boolean
     Property DataField As String
     Property DataFormat As VB6StdDataFormat
+    Property DataFormatValues As String
     Property DataMember As String
     Property DataSource As Object
     Property RealDataSource As IVB6DataSource
@@ -89,11 +90,24 @@ Public Interface IVB6ComponentContainer
     ReadOnly Property ComponentsNET As System.ComponentModel.IContainer
     ReadOnly Property Controls6 As VB6ControlCollection
     ReadOnly Property TooltipControl As System.Windows.Forms.ToolTip
+    Property LightweightControls As System.Collections.Generic.List(Of VB6LightweightControl)
 End Interface
 
 Public Interface IVB6Control
     Inherits IVB6Component
+    Sub Drag(Optional ByVal action As VBRUN.DragConstants = VBRUN.DragConstants.vbBeginDrag)
+    Sub Move(ByVal left As Single, Optional ByVal top As Single = Single.MinValue, Optional ByVal width As Single = Single.MinValue, Optional ByVal height As Single = Single.MinValue)
+    Sub ShowWhatsThis()
+    Sub ZOrder(Optional ByVal position As Integer = 0)
     Property Container As Object
+    Property Height As Single
+    Property HelpContextID As Integer
+    ReadOnly Property hWnd As Integer
+    Property Left As Single
+    Property ToolTipText As String
+    Property Top As Single
+    Property WhatsThisHelpID As Integer
+    Property Width As Single
 End Interface
 
 Public Interface IVB6ControlContainer
@@ -107,6 +121,7 @@ Public Interface IVB6ControlContainer
     Function ToPixelsX(ByVal x As Single, Optional ByVal isSize As Boolean = False) As Integer
     Function ToPixelsY(ByVal y As Single, Optional ByVal isSize As Boolean = False, Optional ByVal ignoreMenu As Boolean = False) As Integer
     Property ScaleMode As VBRUN.ScaleModeConstants
+    Property TransparentControls As System.Collections.Generic.List(Of IVB6TransparentControl)
 End Interface
 
 Public Interface IVB6CopyProperties
@@ -126,6 +141,8 @@ Public Interface IVB6DataSource
     Event DataSourceOpen As System.EventHandler
     Sub UpdateBoundControl(ByVal ctrl As IVB6BoundControl)
     Sub UpdateDataSource(ByVal ctrl As IVB6BoundControl)
+    ReadOnly Property BoundControls As System.Collections.Generic.List(Of IVB6BoundControl)
+    Property UnderlyingRecordset As Object
 End Interface
 
 Public Interface IVB6DataSourceClass
@@ -197,6 +214,8 @@ Public Interface IVB6GraphicsSupport
     ''' numeric value.
     ''' </summary>
     Sub Line(ByVal options As VBRUN.GraphicsOptions, ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single, Optional ByVal color As Object = Nothing)
+    Sub PaintPicture(ByVal picture As System.Drawing.Image, ByVal x1 As Single, ByVal y1 As Single, Optional ByVal width1 As Single = Single.MinValue, Optional ByVal height1 As Single = Single.MinValue, Optional ByVal x2 As Single = 0, Optional ByVal y2 As Single = 0, Optional ByVal width2 As Single = -1, Optional ByVal height2 As Single = -1, Optional ByVal opcode As VBRUN.DrawModeConstants = VBRUN.DrawModeConstants.vbNop)
+    Function Point(ByVal x As Single, ByVal y As Single) As Integer
     Sub Print(ByVal ParamArray arguments As Object())
     Sub PSet(ByVal options As VBRUN.GraphicsOptions, ByVal x As Single, ByVal y As Single, Optional ByVal color As Object = Nothing)
     Sub Scale(ByVal ParamArray args As Single())
@@ -205,9 +224,15 @@ Public Interface IVB6GraphicsSupport
     Property BackColor As System.Drawing.Color
     Property CurrentX As Single
     Property CurrentY As Single
+    Property DrawMode As VBRUN.DrawModeConstants
     Property DrawStyle As VBRUN.DrawStyleConstants
+    Property DrawWidth As Short
+    Property FillColor As System.Drawing.Color
+    Property FillStyle As VBRUN.FillStyleConstants
     Property Font As System.Drawing.Font
     Property ForeColor As System.Drawing.Color
+    ReadOnly Property Image As System.Drawing.Image
+    Property Picture As System.Drawing.Image
 End Interface
 
 Public Interface IVB6HasChildControls
@@ -235,6 +260,10 @@ End Interface
 Public Interface IVB6UserControl
     ReadOnly Property BoundControls As System.Collections.Generic.List(Of IVB6BoundControl)
     Property ObjectIsInitializing As Boolean
+    Property AcceptButton As System.Windows.Forms.IButtonControl
+    Property AutoRedraw As Boolean
+    Property CancelButton As System.Windows.Forms.IButtonControl
+    Sub UpdateDataSource(ByVal ctrl As Object)
 End Interface
 
 ''' <summary>

@@ -19,10 +19,10 @@ Friend NotInheritable Class SupportMethods
     Private Shared ReadOnly s_iidIPictureDisp As New Guid("7BF80981-BF32-101A-8BBB-00AA00300CAB")
     Private Shared s_dpiX, s_dpiY As Single
     ''' <summary>
-    ''' Set when the OLE picture calls are missing (Mono has no oleaut32/user32). From then on a picture
-    ''' is kept as the managed object itself, which the reverse conversions hand back unchanged.
+    ''' OLE (oleaut32, user32) is there on Windows only. Elsewhere (Mono on Linux) a picture or font is
+    ''' kept as the managed object itself, which the reverse conversions hand back unchanged.
     ''' </summary>
-    Private Shared s_noOle As Boolean
+    Private Shared ReadOnly s_noOle As Boolean = Environment.OSVersion.Platform <> PlatformID.Win32NT
 
     Private Shared Sub ReadScreenDpi()
         If s_dpiX = 0 Then
@@ -92,12 +92,7 @@ Friend NotInheritable Class SupportMethods
     ''' </summary>
     Public Shared Function FontToIFont(ByVal font As Font) As Object
         If s_noOle Then Return font
-        Try
-            Return AxHostSupport.GetIFontDispFromFont(font)
-        Catch ex As NotImplementedException
-            s_noOle = True
-            Return font
-        End Try
+        Return AxHostSupport.GetIFontDispFromFont(font)
     End Function
 
     Public Shared Function IFontToFont(ByVal font As Object) As Font
@@ -109,18 +104,9 @@ Friend NotInheritable Class SupportMethods
 
 #Region " Pictures "
 
-    ''' <summary>
-    ''' Makes an OLE picture from a descriptor (see NativeMethods). Where the OLE calls do not exist
-    ''' the managed picture given is returned instead.
-    ''' </summary>
-    Private Shared Function CreatePicture(ByVal makeDesc As Func(Of Object), ByVal iid As Guid, ByVal managed As Object) As Object
-        If s_noOle Then Return managed
-        Try
-            Return SafeNativeMethods.OleCreateIPictureIndirect(makeDesc(), iid, True)
-        Catch ex As TypeLoadException ' DllNotFoundException, EntryPointNotFoundException
-            s_noOle = True
-            Return managed
-        End Try
+    ''' <summary>An OLE picture that owns the handle in the descriptor (see NativeMethods).</summary>
+    Private Shared Function CreatePicture(ByVal desc As Object, ByVal iid As Guid) As Object
+        Return SafeNativeMethods.OleCreateIPictureIndirect(desc, iid, True)
     End Function
 
     Private Shared Function ImageDesc(ByVal image As Image) As Object
@@ -129,30 +115,32 @@ Friend NotInheritable Class SupportMethods
     End Function
 
     Public Shared Function ImageToIPicture(ByVal image As Image) As Object
-        If image Is Nothing Then Return Nothing
-        Return CreatePicture(Function() ImageDesc(image), s_iidIPicture, image)
+        If image Is Nothing OrElse s_noOle Then Return image
+        Return CreatePicture(ImageDesc(image), s_iidIPicture)
     End Function
 
     Public Shared Function ImageToIPictureDisp(ByVal image As Image) As Object
-        If image Is Nothing Then Return Nothing
-        Return CreatePicture(Function() ImageDesc(image), s_iidIPictureDisp, image)
+        If image Is Nothing OrElse s_noOle Then Return image
+        Return CreatePicture(ImageDesc(image), s_iidIPictureDisp)
     End Function
 
     Public Shared Function IconToIPicture(ByVal icon As Icon) As Object
-        If icon Is Nothing Then Return Nothing
-        Return CreatePicture(Function() New NativeMethods.PICTDESCicon(icon), s_iidIPicture, icon)
+        If icon Is Nothing OrElse s_noOle Then Return icon
+        Return CreatePicture(New NativeMethods.PICTDESCicon(icon), s_iidIPicture)
     End Function
 
     ''' <summary>
-    ''' A cursor handle is an icon handle to OLE. The managed stand-in is the cursor drawn on a bitmap.
+    ''' A cursor handle is an icon handle to OLE. Without OLE the cursor is drawn on a bitmap.
     ''' </summary>
     Public Shared Function CursorToIPicture(ByVal cursor As Cursor) As Object
         If cursor Is Nothing Then Return Nothing
-        Dim bmp As New Bitmap(cursor.Size.Width, cursor.Size.Height)
+        If Not s_noOle Then Return CreatePicture(New NativeMethods.PICTDESCicon(Icon.FromHandle(cursor.Handle)), s_iidIPicture)
+        Dim size As Size = If(cursor.Size.IsEmpty, SystemInformation.CursorSize, cursor.Size)
+        Dim bmp As New Bitmap(size.Width, size.Height)
         Using g As Graphics = Graphics.FromImage(bmp)
-            cursor.Draw(g, New Rectangle(Point.Empty, cursor.Size))
+            cursor.Draw(g, New Rectangle(Point.Empty, size))
         End Using
-        Return CreatePicture(Function() New NativeMethods.PICTDESCicon(Icon.FromHandle(cursor.Handle)), s_iidIPicture, bmp)
+        Return bmp
     End Function
 
     ''' <summary>

@@ -55,8 +55,8 @@ Friend Class FsoHelpers
     ' file name can be empty
     Public Shared Sub ExtractPathAndFileName(ByVal source As String, _
         ByRef path As String, ByRef fileName As String)
-        Dim pos As Integer = source.LastIndexOf("\")
-        ' The path keeps its trailing backslash. With no backslash, pos is -1, so the path is ""
+        Dim pos As Integer = source.LastIndexOfAny({"\"c, IO.Path.DirectorySeparatorChar})
+        ' The path keeps its trailing separator. With no separator, pos is -1, so the path is ""
         ' and the file name is the whole source. For example, "C:\dir\" yields the file name "".
         path = source.Substring(0, pos + 1)
         fileName = source.Substring(pos + 1)

@@ -167,9 +167,7 @@ Public Class VB6TextStream
 
         _fileStream = File.Open(fileName, IOMode2FileMode(ioMode, False), IOMode2FileAccess(ioMode), IOMode2FileShare(ioMode))
 
-        ' The format argument does not reach here, so the stream always uses the default ANSI
-        ' encoding.
-        CreateStreamReaderAndWriter(ioMode, False)
+        CreateStreamReaderAndWriter(ioMode, format = TriState.True)
         
 
     End Sub
@@ -185,7 +183,7 @@ Public Class VB6TextStream
         Dim mode As FileMode = IOMode2FileMode(ioMode, create), access As FileAccess = IOMode2FileAccess(ioMode), share As FileShare = IOMode2FileShare(ioMode)
         _fileStream = File.Open(fileName, mode, access, share)
 
-        CreateStreamReaderAndWriter(ioMode, False)
+        CreateStreamReaderAndWriter(ioMode, format = TriState.True)
 
     End Sub
 

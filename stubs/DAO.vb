@@ -301,7 +301,7 @@ Namespace DAO
         ''' <summary>Opens a table, a saved query or the SQL text "SELECT * FROM table [WHERE ...] [ORDER BY ...]".</summary>
         Public Function OpenRecordset(name As String, Optional type As Object = Nothing, Optional options As Object = Nothing, Optional lockEdit As Object = Nothing) As Recordset
             Dim q = QueryDefs.Named(name)
-            Dim src = If(q Is Nothing, name, q.SQL)
+            Dim src = If(q Is Nothing, name, q.Resolved())
             Dim m = Regex.Match(src, "^\s*SELECT\s+\*\s+FROM\s+\[?([^\]\s;]+)\]?(?:\s+WHERE\s+(.+?))?(?:\s+ORDER\s+BY\s+(.+?))?\s*;?\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim def = TableDefs.Named(If(m.Success, m.Groups(1).Value, src))
             If def Is Nothing Then Throw New NotSupportedException("The stand-in DAO engine opens tables and SELECT * FROM a table only: " & src)
@@ -644,7 +644,19 @@ Namespace DAO
         End Sub
 
         Public Function OpenRecordset(Optional type As Object = Nothing, Optional options As Object = Nothing, Optional lockEdit As Object = Nothing) As Recordset
-            Return Db.OpenRecordset(SQL, type, options, lockEdit)
+            Return Db.OpenRecordset(Resolved(), type, options, lockEdit)
+        End Function
+
+        ''' <summary>The SQL less its PARAMETERS clause, each parameter name replaced by its value as a literal.</summary>
+        Friend Function Resolved() As String
+            Dim s = Regex.Replace(_sql, "^\s*PARAMETERS\s+[^;]*;", "", RegexOptions.IgnoreCase)
+            For Each p In Parameters.List
+                Dim v = p.Value, inv = Globalization.CultureInfo.InvariantCulture
+                Dim lit = If(v Is Nothing OrElse IsDBNull(v), "NULL", If(TypeOf v Is String, "'" & CStr(v).Replace("'", "''") & "'",
+                    If(TypeOf v Is Date, CDate(v).ToString("\#MM\/dd\/yyyy HH:mm:ss\#", inv), Convert.ToString(v, inv))))
+                s = Regex.Replace(s, "\[" & Regex.Escape(p.Name) & "\]|\b" & Regex.Escape(p.Name) & "\b", Function(m) lit, RegexOptions.IgnoreCase)
+            Next
+            Return s
         End Function
     End Class
 
@@ -942,8 +954,15 @@ Namespace DAO
 
         Private Shared Function KeyCompare(r As DataRow, cols() As String, keys() As Object) As Integer
             For i = 0 To keys.Length - 1
-                If r(cols(i)) < keys(i) Then Return -1
-                If r(cols(i)) > keys(i) Then Return 1
+                ' A null key sorts below every value, as in an index.
+                Dim a = r(cols(i)), b = keys(i)
+                If IsDBNull(a) OrElse IsDBNull(b) Then
+                    If IsDBNull(a) <> IsDBNull(b) Then Return If(IsDBNull(a), -1, 1)
+                ElseIf a < b Then
+                    Return -1
+                ElseIf a > b Then
+                    Return 1
+                End If
             Next
             Return 0
         End Function

@@ -1,0 +1,233 @@
+Imports System.IO
+Imports System.Reflection
+Imports DT = VBLibrary.DAOEnums.DataTypeEnum
+
+Public Class PrintingAndDaoTests
+
+    ' A ported program's project class: PrintForm finds the program's printer through it.
+    Friend Class VB6Project
+        Public Shared ReadOnly Property Printer6 As VB6Printer
+            Get
+                Return VB6Helpers.Printer
+            End Get
+        End Property
+    End Class
+
+    Private Shared Function ErrNumber(ByVal body As Action) As Integer
+        Try
+            body()
+        Catch ex As Exception
+            Return Err.Number
+        End Try
+        Return 0
+    End Function
+
+    Private Shared Function CupsJobs() As Integer
+        Dim p = Process.Start(New ProcessStartInfo("lpstat", "-W all -o VBLibraryTest") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim lines = p.StandardOutput.ReadToEnd().Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+        p.WaitForExit()
+        Return lines.Length
+    End Function
+
+    <Fact>
+    Public Sub PrinterDrawsPagesAndPrintsToTheDefaultPrinter()
+        Dim prn = VB6Helpers.Printer
+        Assert.Equal("VBLibraryTest", prn.DeviceName)
+        Dim jobs = CupsJobs()
+        prn.CurrentX = 1440 : prn.CurrentY = 720
+        prn.Print("Hello")
+        Assert.Equal(1440 + prn.TextWidth("Hello"), prn.CurrentX, 1)
+        prn.PrintLine(" world")
+        Assert.Equal(0, prn.CurrentX, 1)
+        Assert.Equal(720 + prn.TextHeight("Hello"), prn.CurrentY, 1)
+        prn.Line(VBRUN.GraphicsOptions.None, 0, 2000, 2880, 2000)
+        prn.Line(VBRUN.GraphicsOptions.Step Or VBRUN.GraphicsOptions.Box, 100, 100)
+        Assert.Equal(2980, prn.CurrentX, 1)
+        Assert.Equal(2100, prn.CurrentY, 1)
+        prn.Circle(VBRUN.GraphicsOptions.None, 3000, 4000, 500)
+        Assert.Equal(3000, prn.CurrentX, 1)
+        Assert.Equal(1, prn.Page)
+        prn.NewPage()
+        Assert.Equal(2, prn.Page)
+        Assert.Equal(0, prn.CurrentY, 1)
+        prn.PrintLine("Page two")
+        prn.EndDoc()
+        Assert.Equal(1, prn.Page)
+        Assert.Equal(jobs + 1, CupsJobs())
+    End Sub
+
+    <Fact>
+    Public Sub PrintersCollectionListsInstalledPrinters()
+        Dim printers = VB6Helpers.Printers
+        Assert.True(printers.Count >= 1)
+        Dim test = printers("VBLibraryTest")
+        Assert.Equal("VBLibraryTest", test.DeviceName)
+        Assert.Contains(test, printers)
+        VB6Helpers.Printer = test
+        Assert.Same(test, VB6Helpers.Printer)
+    End Sub
+
+    <Fact>
+    Public Sub PrinterScaleModesConvertBetweenUnits()
+        Dim prn As New VB6Printer()
+        Assert.Equal(1S, prn.ScaleMode)
+        Dim widthTwips = prn.ScaleWidth
+        prn.CurrentX = 2880
+        prn.ScaleMode = 5 ' inches: the position stays on the page
+        Assert.Equal(2, prn.CurrentX, 3)
+        Assert.Equal(widthTwips / 1440, prn.ScaleWidth, 3)
+        Assert.Equal(prn.TextWidth("Sample") * 1440, (New VB6Printer()).TextWidth("Sample"), 1)
+        Assert.Equal(1440, prn.ScaleX(1, 5, 1), 2)
+        Assert.Equal(25.4, prn.ScaleX(1440, 1, 6), 2)
+        Assert.Equal(1, prn.ScaleY(2540), 3) ' himetric by default, to the current mode
+        prn.Scale(0, 0, 100, 50)
+        Assert.Equal(0S, prn.ScaleMode)
+        Assert.Equal(100, prn.ScaleWidth, 3)
+        prn.CurrentX = 50
+        prn.ScaleMode = 1
+        Assert.Equal(widthTwips / 2, prn.CurrentX, 0)
+        prn.Scale()
+        Assert.Equal(1S, prn.ScaleMode)
+        Assert.Equal(2 * prn.TextHeight("A"), prn.TextHeight("A" & vbCrLf & "B"), 2)
+        Assert.Equal(380, ErrNumber(Sub() prn.ScaleMode = 9))
+        Assert.Equal(380, ErrNumber(Sub() prn.Scale(0, 0, 0, 10)))
+        Assert.Equal(5, ErrNumber(Sub() prn.ScaleX(1, 0, 1)))
+        Assert.Equal(380, ErrNumber(Sub() prn.Orientation = 3))
+        Dim w = prn.Width, h = prn.Height
+        prn.Orientation = 2
+        Assert.Equal(h, prn.Width)
+        Assert.Equal(w, prn.Height)
+    End Sub
+
+    <Fact>
+    Public Sub KillDocDiscardsThePagesAndEndDocWithoutDrawingPrintsNothing()
+        Dim prn As New VB6Printer()
+        Dim jobs = CupsJobs()
+        prn.EndDoc()
+        prn.PrintLine("first")
+        prn.NewPage()
+        prn.NewPage()
+        Assert.Equal(3, prn.Page)
+        prn.CurrentX = 500
+        prn.KillDoc()
+        Assert.Equal(1, prn.Page)
+        Assert.Equal(0, prn.CurrentX, 1)
+        prn.EndDoc()
+        Assert.Equal(jobs, CupsJobs())
+    End Sub
+
+    <Fact>
+    Public Sub PrintFormPrintsTheFormOnTheProgramsPrinter()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    form.Controls.Add(New VB6CommandButton With {.Caption = "OK"})
+                    form.Show()
+                    Dim jobs = CupsJobs()
+                    form.PrintForm()
+                    Assert.Equal(jobs + 1, CupsJobs())
+                    Assert.Equal(1, VB6Helpers.Printer.Page)
+                    form.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    ' The public constructor and DBEngine6 look the engine up by CLSID, which aborts Mono; the
+    ' constructor over a DAO engine is Friend, so it is reached by reflection.
+    Private Shared Function NewEngine() As DAODBEngine
+        Return DirectCast(Activator.CreateInstance(GetType(DAODBEngine), BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Object() {New DAO.DBEngine()}, Nothing), DAODBEngine)
+    End Function
+
+    Private Shared Function NewDatabase() As DAODatabase
+        Dim db = NewEngine().Workspaces(0).CreateDatabase(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".mdb"), ";LANGID=0x0409")
+        Dim td = db.CreateTableDef("People")
+        td.Fields.Append(td.CreateField("Id", DT.dbLong))
+        td.Fields.Append(td.CreateField("Name", DT.dbText, 50))
+        td.Fields.Append(td.CreateField("Age", DT.dbInteger))
+        db.TableDefs.Append(td)
+        Dim rs = db.OpenRecordset("People")
+        For Each row In {New Object() {1, "Ann", 30}, New Object() {2, "Bob", 25}, New Object() {3, "Cid", 40}}
+            rs.AddNew()
+            rs("Id").Value = row(0) : rs("Name").Value = row(1) : rs("Age").Value = row(2)
+            rs.Update()
+        Next
+        rs.Close()
+        Return db
+    End Function
+
+    Private Shared Function Names(ByVal rs As DAORecordset) As String
+        Dim s = ""
+        rs.MoveFirst()
+        Do Until rs.EOF
+            s &= rs("Name").Value & ";"
+            rs.MoveNext()
+        Loop
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub DaoDatabaseTablesRecordsetsAndQueries()
+        Dim engine = NewEngine()
+        Dim db = NewDatabase()
+        Assert.Equal(1, db.TableDefs.Count)
+        Assert.Equal(3, db.TableDefs("People").Fields.Count)
+        Dim rs = db.OpenRecordset("People", DAOEnums.RecordsetTypeEnum.dbOpenDynaset)
+        Assert.Equal(3, rs.RecordCount)
+        Assert.Equal("Ann;Bob;Cid;", Names(rs))
+        rs.FindFirst("Name = 'Bob'")
+        Assert.False(rs.NoMatch)
+        rs.Edit()
+        rs("Name").Value = "Rob"
+        rs.Update()
+        rs.FindFirst("Age > 35")
+        rs.Delete()
+        Assert.Equal("Ann;Rob;", Names(rs))
+        Dim qd = db.CreateQueryDef("Older", "PARAMETERS [MinAge] Short; SELECT * FROM People WHERE Age >= [MinAge] ORDER BY Age")
+        Assert.Equal("MinAge", qd.Parameters(0).Name)
+        qd("MinAge").Value = 26
+        Assert.Equal("Ann;", Names(qd.OpenRecordset()))
+        qd.Parameters("MinAge").Value = 0
+        Assert.Equal("Rob;Ann;", Names(db.QueryDefs("Older").OpenRecordset()))
+        Assert.Equal(0, engine.Errors.Count)
+        db.Close()
+    End Sub
+
+    <Fact>
+    Public Sub DaoNullsNoMatchSeekAndRelations()
+        Dim db = NewDatabase()
+        Dim rs = db.OpenRecordset("People")
+        rs.AddNew()
+        rs("Id").Value = 4
+        rs.Update()
+        rs.FindFirst("Id = 4")
+        Assert.True(VB6Helpers.IsNull(rs("Name").Value))
+        Assert.True(VB6Helpers.IsNull(rs("Age").Value))
+        Assert.Equal("", Convert.ToString(rs("Name").Value))
+        Assert.Equal(0, Convert.ToInt32(rs("Age").Value))
+        rs.FindFirst("Name = 'Nobody'")
+        Assert.True(rs.NoMatch)
+        rs.FindFirst("Id > 1")
+        Assert.False(rs.NoMatch)
+
+        Dim td = db.TableDefs("People")
+        Dim ix = td.CreateIndex("ByAge")
+        ix.Fields = "Age"
+        td.Indexes.Append(ix)
+        Dim t = db.OpenRecordset("People", DAOEnums.RecordsetTypeEnum.dbOpenTable)
+        t.Index = "ByAge"
+        t.Seek(">=", 26)
+        Assert.False(t.NoMatch)
+        Assert.Equal("Ann", t("Name").Value)
+        t.Seek("=", 99)
+        Assert.True(t.NoMatch)
+
+        Dim rel = db.CreateRelation("PeopleFriends", "People", "Friends", 0)
+        Dim f = rel.CreateField("Id")
+        f.ForeignName = "PersonId"
+        rel.Fields.Append(f)
+        db.Relations.Append(rel)
+        Assert.Equal("Friends", db.Relations("PeopleFriends").ForeignTable)
+        Assert.Equal("PersonId", db.Relations("PeopleFriends")("Id").ForeignName)
+    End Sub
+
+End Class

@@ -208,7 +208,7 @@ Public Class VB6Array(Of T)
     ' implements the VB6 LBound() function
     Public Function LBound(Optional rank As Integer = 1) As Integer Implements IVB6Array.LBound
         ' A rank argument of 3 falls through to LBound3.
-        If rank < 0 OrElse rank > Me.Rank Then
+        If rank < 1 OrElse rank > Me.Rank Then
             ' error 9: Subscript out of range
             VB6Errors.SubscriptOutOfRange(Nothing)
         ElseIf rank = 1 Then
@@ -231,7 +231,7 @@ Public Class VB6Array(Of T)
     ' implements the VB6 UBound() function
     Public Function UBound(Optional rank As Integer = 1) As Integer Implements IVB6Array.UBound
         ' A rank argument of 3 falls through to UBound3.
-        If rank < 0 OrElse rank > Me.Rank Then
+        If rank < 1 OrElse rank > Me.Rank Then
             ' error 9: Subscript out of range
             VB6Errors.SubscriptOutOfRange(Nothing)
         ElseIf rank = 1 Then

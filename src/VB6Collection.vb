@@ -254,9 +254,9 @@ Public Class VB6Collection(Of T)
         _values.RemoveAt(index - 1)
         _keys.RemoveAt(index - 1)
 
-        ' if we have removed the last element, there are no invalid indices anymore
-        ' otherwise, just update the first invalid index
-        If index > _values.Count Then
+        ' if we have removed the last element and no earlier index is stale, there are no invalid
+        ' indices anymore; otherwise, just update the first invalid index
+        If index > _values.Count AndAlso _firstInvalidIndex > index Then
             _firstInvalidIndex = Integer.MaxValue
         ElseIf _firstInvalidIndex > index Then
             _firstInvalidIndex = index

@@ -306,9 +306,7 @@ Partial Public Class VB6Helpers
     ''' Returns a String created by joining a number of substrings contained in an  array.
     ''' </summary>
     ''' <param name="sourceArray">Required. One-dimensional array containing substrings to be joined.</param><param name="delimiter">Optional. String character used to separate joined substrings in the returned string.</param><returns>Returns a String.</returns><remarks>Note If the sourceArray parameter is Nothing, an exception is thrown.</remarks>
-    Public Shared Function Join(ByVal sourceArray() As String, Optional ByVal delimiter As String = Nothing) As String
-      ' A delimiter of Nothing is passed on as Nothing, not as the single space Strings.Join uses
-      ' by default.
+    Public Shared Function Join(ByVal sourceArray() As String, Optional ByVal delimiter As String = " ") As String
       Return Microsoft.VisualBasic.Strings.Join(sourceArray, delimiter)
     End Function
 

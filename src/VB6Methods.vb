@@ -1798,8 +1798,8 @@ Public Module VB6Methods
     '******************************************************************************
     Public Sub LSet6(ByRef var As String, ByVal value As String)
         ' The current length of var sets the width; for example, var "xxxxx" with value "ab"
-        ' becomes "ab   ". var must not be Nothing, since its length is read.
-        var = value.PadRight(var.Length)
+        ' becomes "ab   " and a longer value is cut. var must not be Nothing, since its length is read.
+        var = Strings.LSet(value, var.Length)
     End Sub
 
     '******************************************************************************
@@ -2269,8 +2269,8 @@ Public Module VB6Methods
     '******************************************************************************
     Public Sub RSet6(ByRef var As String, ByVal value As String)
         ' The current length of var sets the width; for example, var "xxxxx" with value "ab"
-        ' becomes "   ab". var must not be Nothing.
-        var = value.PadLeft(var.Length)
+        ' becomes "   ab" and a longer value keeps its leftmost characters. var must not be Nothing.
+        var = Strings.RSet(value, var.Length)
     End Sub
 
     '******************************************************************************
@@ -2632,6 +2632,8 @@ Public Module VB6Methods
                     Return "Long"
                 Case "System.DateTime"
                     Return "Date"
+                Case "System.DBNull"
+                    Return "Null"
                 Case "System.Decimal"
                     ' Decimal reports "Decimal" or "Currency" depending on the shared setting.
                     Return If(VB6Variant.TreatCurrencyAsDecimal, _

@@ -9,6 +9,11 @@ Public Class VB6ObjectContext
 
 	#Region "Methods"
 
+	Public Sub New()
+		' Reading the context throws outside COM+, so GetObjectContext returns Nothing there.
+		Dim id As Guid = ContextUtil.ContextId
+	End Sub
+
 	Public Function CreateInstance(progID As String) As Object
 		Return VB6Methods.CreateObject6(progID, "")
 	End Function

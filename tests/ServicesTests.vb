@@ -1,0 +1,211 @@
+Imports System.IO
+Imports System.Runtime.CompilerServices
+
+''' <summary>Persistence, tracing, script control and transaction-context services (jobs 14-17).</summary>
+Public Class ServicesTests
+
+    ' ---- 14. Persistence ----
+
+    <Fact>
+    Public Sub PropertyBagKeepsWrittenValuesAndRoundTripsThroughContents()
+        Dim bag As New VB6PropertyBag
+        bag.WriteProperty("Caption", "Hello", "")
+        bag.WriteProperty("BackColor", 255, 0)
+        Dim copy As New VB6PropertyBag
+        copy.Contents = bag.Contents
+        Assert.Equal("Hello", copy.ReadProperty("caption", "x"))
+        Assert.Equal(255, copy.ReadProperty("BackColor", 0))
+        Assert.Equal("dflt", copy.ReadProperty("Missing", "dflt"))
+    End Sub
+
+    <Fact>
+    Public Sub PropertyBagDropsValuesEqualToTheirDefaultAndRejectsNonByteContents()
+        Dim bag As New VB6PropertyBag
+        bag.WriteProperty("Width", 100, 50)
+        bag.WriteProperty("Width", 50, 50)      ' back to the default: not stored
+        bag.WriteProperty("Tag", Nothing)       ' Nothing with no default: not stored
+        Assert.Equal(7, bag.ReadProperty("Width", 7))
+        Assert.Equal("none", bag.ReadProperty("Tag", "none"))
+        Assert.ThrowsAny(Of Exception)(Sub() bag.Contents = "not bytes")
+        Assert.Equal(13, Information.Err.Number)
+    End Sub
+
+    Private Class AsyncCtl
+        Inherits VB6UserControl
+        Public Got As VB6AsyncProperty
+#Disable Warning BC40000
+        Public Sub Read(ByVal target As String, ByVal asyncType As Integer)
+            AsyncRead(target, asyncType, "Data")
+        End Sub
+        Private Sub Done(ByRef prop As VB6AsyncProperty) Handles MyBase.AsyncReadComplete
+            Got = prop
+        End Sub
+#Enable Warning BC40000
+    End Class
+
+    <Fact>
+    Public Sub AsyncReadRaisesCompleteWithTheFileBytesOrAnError()
+        Dim path As String = IO.Path.GetTempFileName()
+        Try
+            File.WriteAllBytes(path, New Byte() {1, 2, 3})
+            Using ctl As New AsyncCtl
+                ctl.Read(path, VBRUN.AsyncTypeConstants.vbAsyncTypeByteArray)
+                Assert.Equal(New Byte() {1, 2, 3}, CType(ctl.Got.Value, Byte()))
+                Assert.Equal("Data", ctl.Got.PropertyName)
+                Assert.Equal(3, ctl.Got.BytesMax)
+                Assert.Equal(VBRUN.AsyncStatusCodeConstants.vbAsyncStatusCodeEndSyncOperation, ctl.Got.StatusCode)
+                ctl.Read(path & ".missing", VBRUN.AsyncTypeConstants.vbAsyncTypeByteArray)
+                Assert.Null(ctl.Got.Value)
+                Assert.Equal(0, ctl.Got.BytesMax)
+                Assert.Equal(VBRUN.AsyncStatusCodeConstants.vbAsyncStatusCodeError, ctl.Got.StatusCode)
+            End Using
+        Finally
+            File.Delete(path)
+        End Try
+    End Sub
+
+    ' ---- 15. Tracing and debugging ----
+
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Private Sub TracedOuter(ByVal t As VB6AppTrace)
+        Dim mt As VB6MethodTrace = t.EnterMethod("Mod.Outer", 1, "a")
+        TracedInner(t, "Mod.Inner", True)
+        TracedInner(t, "Mod.Silent", False)  ' returns without ExitMethod
+        TracedInner(t, "Mod.Next", True)     ' pops Mod.Silent as an implicit exit
+        t.ExitMethod(mt)
+    End Sub
+
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Private Sub TracedInner(ByVal t As VB6AppTrace, ByVal name As String, ByVal callExit As Boolean)
+        Dim mt As VB6MethodTrace = t.EnterMethod(name)
+        mt.Trace("hi")
+        If callExit Then t.ExitMethod(mt, 2)
+    End Sub
+
+    Private Const NoOutputDebugString As String = "VB6AppTrace.SendToTrace calls kernel32 OutputDebugStringA: EntryPointNotFoundException on Mono"
+
+    <Fact(Skip:=NoOutputDebugString)>
+    Public Sub AppTraceWritesIndentedEnterExitLinesToTheFile()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "tsvc_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            Dim t As New VB6AppTrace
+            t.Init(AppTraceOptions.IndentTrace Or AppTraceOptions.IncludeImplicit, "", Path.Combine(dir, "VB6trace.txt"))
+            TracedOuter(t)
+            t.Dispose()
+            Dim lines() As String = File.ReadAllLines(Path.Combine(dir, "NETtrace.txt"))
+            Assert.Equal(New String() {
+                "--- START -------------------------",
+                "Enter Mod.Outer 1, ""a""",
+                "  Enter Mod.Inner ",
+                "    Mod.Inner: hi",
+                "  Exit  Mod.Inner 2",
+                "  Enter Mod.Silent ",
+                "    Mod.Silent: hi",
+                "  Exit  Mod.Silent",
+                "  Enter Mod.Next ",
+                "    Mod.Next: hi",
+                "  Exit  Mod.Next 2",
+                "Exit  Mod.Outer ",
+                "--- END   -------------------------"}, lines)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact(Skip:=NoOutputDebugString)>
+    Public Sub AppTraceExcludePatternSilencesMatchingMethodsAndTheirCallees()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "tsvc_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Try
+            Dim t As New VB6AppTrace
+            t.Init(AppTraceOptions.None, "Inner$", Path.Combine(dir, "t.txt"))
+            TracedOuter(t)
+            t.Dispose()
+            Dim text As String = File.ReadAllText(Path.Combine(dir, "t.txt"))
+            Assert.DoesNotContain("Mod.Inner", text)
+            Assert.Contains("Enter Mod.Next", text)
+            Assert.Contains("Exit  Mod.Outer", text)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DebugPrintWritesToTraceListenersWithTabAndSpcColumns()
+        Dim sw As New StringWriter
+        Dim listener As New TextWriterTraceListener(sw)
+        Trace.Listeners.Add(listener)
+        Try
+            VB6Helpers.DebugPrintLine()
+            sw.GetStringBuilder().Clear()
+            VB6Helpers.DebugPrint("ab", TAB(), "c", SPC(2), 5)
+            VB6Helpers.DebugPrintLine("x")
+            listener.Flush()
+            Assert.Equal("ab      c   5 x" & vbCrLf, sw.ToString())
+        Finally
+            Trace.Listeners.Remove(listener)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub IgnoreErrorRecordsFailuresAndGoesOnUnlessResumeNextIsOff()
+        Dim ran As Boolean = False
+        VB6Helpers.IgnoreError(Sub() Err.Raise(5), Sub() ran = True)
+        Assert.True(ran)
+        Assert.Equal(5, Information.Err.Number)
+        Assert.True(VB6Helpers.IgnoreErrorBool(Function() CInt("x") = 0))
+        Assert.Equal(-1, VB6Helpers.IgnoreErrorExpr(Of Integer)(Function() CInt("x"), -1))
+        VB6Helpers.OnErrorResumeNext = False
+        Try
+            Assert.ThrowsAny(Of Exception)(Sub() VB6Helpers.IgnoreError(Sub() Err.Raise(6)))
+        Finally
+            VB6Helpers.OnErrorResumeNext = True
+        End Try
+    End Sub
+
+    ' ---- 16. Script control and encoder ----
+
+    <Fact>
+    Public Sub ScriptControlKeepsLanguageAndSettingsUntilReset()
+        Dim sc As New VB6ScriptControl
+        sc.Language = "VBScript"
+        sc.Timeout = 500
+        sc.AllowUI = False
+        sc.AddObject("Form1", New Object, True)
+        sc.AddCode("Function F() : F = 1 : End Function")
+        Assert.Equal("VBScript", sc.Language)
+        Assert.Equal(500, sc.Timeout)
+        Assert.False(sc.AllowUI)
+        sc.Reset()
+        Assert.Equal("", sc.Language)
+        Assert.Equal(MSScriptControl.ScriptControlStates.Initialized, sc.State)
+    End Sub
+
+    <Fact>
+    Public Sub ScriptEncoderRaisesUnsupportedMemberWhenConfiguredToThrow()
+        Dim enc As New VB6ScriptEncoder
+        Dim saved As Boolean = VB6Config.ThrowOnUnsupportedMembers
+        VB6Config.ThrowOnUnsupportedMembers = True
+        Try
+#Disable Warning BC40000
+            Assert.ThrowsAny(Of Exception)(Sub() enc.EncodeScriptFile(".vbs", "MsgBox 1", 0, "VBScript"))
+#Enable Warning BC40000
+            Assert.Equal(999, Information.Err.Number)
+        Finally
+            VB6Config.ThrowOnUnsupportedMembers = saved
+        End Try
+    End Sub
+
+    ' ---- 17. Transaction server context ----
+
+    <Fact>
+    Public Sub OutsideComPlusGetObjectContextIsNothingAndContextReadsFail()
+        ' A ported program checks "If Not GetObjectContext() Is Nothing" before SetComplete/SetAbort.
+        Assert.Null(VB6MtsMethods.GetObjectContext())
+        Assert.ThrowsAny(Of Exception)(Function() VB6MtsMethods.GetObjectContext("Response"))
+        Assert.ThrowsAny(Of Exception)(Function() New VB6SecurityProperty().GetDirectCallerName())
+        Assert.ThrowsAny(Of Exception)(Function() New VB6ContextInfo().IsInTransaction())
+    End Sub
+
+End Class

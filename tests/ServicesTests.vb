@@ -82,9 +82,7 @@ Public Class ServicesTests
         If callExit Then t.ExitMethod(mt, 2)
     End Sub
 
-    Private Const NoOutputDebugString As String = "VB6AppTrace.SendToTrace calls kernel32 OutputDebugStringA: EntryPointNotFoundException on Mono"
-
-    <Fact(Skip:=NoOutputDebugString)>
+    <Fact>
     Public Sub AppTraceWritesIndentedEnterExitLinesToTheFile()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "tsvc_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
@@ -113,7 +111,7 @@ Public Class ServicesTests
         End Try
     End Sub
 
-    <Fact(Skip:=NoOutputDebugString)>
+    <Fact>
     Public Sub AppTraceExcludePatternSilencesMatchingMethodsAndTheirCallees()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "tsvc_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)

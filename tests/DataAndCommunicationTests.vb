@@ -1,0 +1,328 @@
+Imports System.Data
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Text
+Imports System.Threading
+
+' Jobs 19 (data controls and binding) and 20 (communication controls).
+Public Class DataAndCommunicationTests
+
+    ' Pumps messages until done() or 10 s pass, so events posted by the socket threads arrive.
+    Private Shared Function WaitFor(done As Func(Of Boolean)) As Boolean
+        Dim until As Date = Now.AddSeconds(10)
+        Do Until done() OrElse Now > until
+            Application.DoEvents()
+            Thread.Sleep(5)
+        Loop
+        Return done()
+    End Function
+
+    ' A ported form's designer code hands each component its form, as the events go through it.
+    Private Shared Sub Sited(form As VB6Form, ParamArray components() As VB6Component)
+        For Each c In components
+            c.ParentForm = form
+        Next
+    End Sub
+
+    Private Shared Function ErrNumber(body As Action) As Integer
+        Try
+            body()
+        Catch
+            Return Err.Number
+        End Try
+        Return 0
+    End Function
+
+    Private Shared Function FreePort() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+    End Function
+
+    Private Shared Function NewRecordset() As ADODB.Recordset
+        Dim rs As New ADODB.Recordset
+        rs.Fields.Append("Name", 200)
+        rs.Fields.Append("Price", 5)
+        rs.Open()
+        For Each row In {New Object() {"Pen", 1.5}, New Object() {"Ink", 2.25}}
+            rs.AddNew()
+            rs.Fields("Name").Value = row(0)
+            rs.Fields("Price").Value = row(1)
+            rs.Update()
+        Next
+        rs.MoveFirst()
+        Return rs
+    End Function
+
+    <Fact>
+    Public Sub BoundTextBoxesFollowAdoRecordsetAndWriteBack()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    Dim name As New VB6TextBox, price As New VB6TextBox
+                    form.Controls.Add(name)
+                    form.Controls.Add(price)
+                    form.Show()
+                    Dim rs As ADODB.Recordset = NewRecordset()
+                    name.DataField = "Name"
+                    name.DataSource = rs
+                    price.DataFormat = New VB6StdDataFormat With {.Type = StdFormat.FormatType.fmtCustom, .Format = "0.00"}
+                    price.DataField = "Price"
+                    price.DataSource = rs
+                    Assert.Equal("Pen", name.Text)
+                    Assert.Equal("1.50", price.Text)
+                    rs.MoveNext()
+                    Assert.Equal("Ink", name.Text)
+                    Assert.Equal("2.25", price.Text)
+                    name.Text = "Ink2"
+                    rs.MovePrevious()
+                    Assert.Equal("Pen", name.Text)
+                    rs.MoveNext()
+                    Assert.Equal("Ink2", rs.Fields("Name").Value)
+                    Assert.Equal("Ink2", name.Text)
+                    form.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StdDataFormatFormatsAndUnformatsBooleans()
+        Dim f As New VB6StdDataFormat With {.Type = StdFormat.FormatType.fmtBoolean, .TrueValue = "Yes", .FalseValue = "No", .NullValue = "-"}
+        Assert.Equal("Yes", f.FormatValue(Nothing, True))
+        Assert.Equal("No", f.FormatValue(Nothing, 0))
+        Assert.Equal("-", f.FormatValue(Nothing, DBNull.Value))
+        Assert.Equal(False, f.UnformatValue(Nothing, "No"))
+        Assert.Equal(DBNull.Value, f.UnformatValue(Nothing, "-"))
+        f.Type = StdFormat.FormatType.fmtCheckbox
+        Assert.Equal(VBRUN.CheckBoxConstants.vbGrayed, f.FormatValue(Nothing, Nothing))
+        Assert.Equal(True, f.UnformatValue(Nothing, VBRUN.CheckBoxConstants.vbChecked))
+        Assert.ThrowsAny(Of Exception)(Sub() f.Type = StdFormat.FormatType.fmtPicture)
+    End Sub
+
+    ' VB6Data's own open path makes New DAODBEngine(), whose COM class lookup ends the Mono process;
+    ' the engine over the DAO stand-in is made through its Friend constructor (no public path).
+    <Fact>
+    Public Sub DataControlMovesBoundTextBoxThroughDaoRecordset()
+        Dim engine = CType(GetType(DAODBEngine).GetConstructor(BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(DAO.DBEngine)}, Nothing).Invoke({New DAO.DBEngine}), DAODBEngine)
+        Dim db As DAODatabase = engine.CreateDatabase("datactl" & Guid.NewGuid().ToString("N") & ".mdb", ";LANGID=0x0409")
+        Dim td As DAOTableDef = db.CreateTableDef("Items")
+        td.Fields.Append(td.CreateField("Name", DAOEnums.DataTypeEnum.dbText, 20))
+        db.TableDefs.Append(td)
+        Dim rs As DAORecordset = db.OpenRecordset("Items", DAOEnums.RecordsetTypeEnum.dbOpenDynaset)
+        For Each n In {"A", "B", "C"}
+            rs.AddNew()
+            rs.Fields("Name").Value = n
+            rs.Update()
+        Next
+        rs.MoveFirst()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    Dim data1 As New VB6Data, text1 As New VB6TextBox
+                    form.Controls.Add(data1)
+                    form.Controls.Add(text1)
+                    form.Show()
+                    Dim moves As Integer
+                    AddHandler data1.Reposition, Sub() moves += 1
+                    data1.Recordset = rs
+                    text1.DataField = "Name"
+                    text1.DataSource = data1
+                    Assert.Equal("A", text1.Text)
+                    data1.Recordset_MoveNext()
+                    Assert.Equal("B", text1.Text)
+                    data1.Recordset_MoveLast()
+                    Assert.Equal("C", text1.Text)
+                    Assert.True(moves >= 2)
+                    form.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RemoteDataControlLoadsAndWritesBackBoundTextBox()
+        Dim table As New DataTable("Items")
+        table.Columns.Add("Name")
+        table.Rows.Add("X")
+        table.Rows.Add("Y")
+        Dim rs As New RDO.rdoResultset(table) With {.LockType = RDO.LockTypeConstants.rdConcurValues}
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    Dim rd As New VB6RemoteData, text1 As New VB6TextBox
+                    form.Controls.Add(rd)
+                    form.Controls.Add(text1)
+                    form.Show()
+                    rd.Resultset = rs
+                    text1.DataField = "Name"
+                    text1.DataSource = rd
+                    Assert.Equal("X", text1.Text)
+                    text1.Text = "X2"
+                    rd.Resultset_MoveNext()
+                    Assert.Equal("Y", text1.Text)
+                    Assert.Equal("X2", table.Rows(0)("Name"))
+                    form.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WinsockClientAndServerExchangeDataOverTcp()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form, listener As New VB6Winsock, server As New VB6Winsock, client As New VB6Winsock
+                    form.Show()
+                    Sited(form, listener, server, client)
+                    Dim received As String = "", reply As String = "", connected As Boolean
+                    AddHandler listener.ConnectionRequest, Sub(id) server.Accept(id)
+                    AddHandler server.DataArrival,
+                        Sub(bytes)
+                            Dim s As Object = ""
+                            server.GetData(s)
+                            received &= CStr(s)
+                            server.SendData("re:" & CStr(s))
+                        End Sub
+                    AddHandler client.ConnectEvent6, Sub() connected = True
+                    AddHandler client.DataArrival,
+                        Sub(bytes)
+                            Dim s As Object = ""
+                            client.GetData(s)
+                            reply &= CStr(s)
+                        End Sub
+                    listener.LocalPort = 0
+                    listener.Listen()
+                    Assert.Equal(2S, listener.State)
+                    client.Connect("127.0.0.1", listener.LocalPort)
+                    Assert.True(WaitFor(Function() connected))
+                    Assert.Equal(7S, client.State)
+                    client.SendData("hello")
+                    Assert.True(WaitFor(Function() reply = "re:hello"), reply)
+                    Assert.Equal("hello", received)
+                    Assert.Equal("127.0.0.1", server.RemoteHostIP)
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WinsockRaisesErrorOnRefusedConnectAndSendsUdpDatagrams()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form, client As New VB6Winsock, a As New VB6Winsock, b As New VB6Winsock
+                    form.Show()
+                    Sited(form, client, a, b)
+                    Dim number As Integer
+                    AddHandler client.Error, Sub(n, ByRef d, sc, src, hf, hc, ByRef cancel) number = n
+                    client.Connect("127.0.0.1", FreePort())
+                    Assert.True(WaitFor(Function() number <> 0))
+                    Assert.Equal(10061, number)
+                    Assert.Equal(9S, client.State)
+
+                    Dim got As String = ""
+                    AddHandler b.DataArrival,
+                        Sub(bytes)
+                            Dim s As Object = ""
+                            b.GetData(s)
+                            got = CStr(s)
+                        End Sub
+                    a.Protocol = MSWinsockLib.ProtocolConstants.sckUDPProtocol
+                    b.Protocol = MSWinsockLib.ProtocolConstants.sckUDPProtocol
+                    b.Bind(0)
+                    a.RemoteHost = "127.0.0.1"
+                    a.RemotePort = b.LocalPort
+                    a.SendData("datagram")
+                    Assert.True(WaitFor(Function() got <> ""))
+                    Assert.Equal("datagram", got)
+                End Using
+            End Sub)
+    End Sub
+
+    ' A one-shot HTTP server on 127.0.0.1 answering count requests, then stopping.
+    Private Shared Function ServeHttp(count As Integer, ByRef port As Integer) As Thread
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        port = CType(l.LocalEndpoint, IPEndPoint).Port
+        Dim t As New Thread(
+            Sub()
+                Try
+                    For i As Integer = 1 To count
+                        Using c As TcpClient = l.AcceptTcpClient()
+                            c.ReceiveTimeout = 5000
+                            Dim st As NetworkStream = c.GetStream(), buf(4095) As Byte, req As String = ""
+                            Do Until req.Contains(vbCrLf & vbCrLf)
+                                Dim n As Integer = st.Read(buf, 0, buf.Length)
+                                If n = 0 Then Exit Do
+                                req &= Encoding.ASCII.GetString(buf, 0, n)
+                            Loop
+                            Dim path As String = req.Split(" "c)(1)
+                            Dim status As String = If(path = "/missing", "404 Not Found", "200 OK")
+                            Dim body As String = "body of " & path
+                            Dim answer() As Byte = Encoding.ASCII.GetBytes("HTTP/1.0 " & status & vbCrLf & "Content-Type: text/plain" & vbCrLf &
+                                "X-Test: yes" & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & body)
+                            st.Write(answer, 0, answer.Length)
+                        End Using
+                    Next
+                Catch
+                Finally
+                    l.Stop()
+                End Try
+            End Sub)
+        t.IsBackground = True
+        t.Start()
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub InetOpenUrlAndExecuteFetchFromLocalServer()
+        Dim port As Integer
+        Dim server As Thread = ServeHttp(2, port)
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form, inet As New VB6Inet
+                    form.Show()
+                    Sited(form, inet)
+                    Dim url As String = "http://127.0.0.1:" & port
+                    Assert.Equal("body of /hello", inet.OpenURL(url & "/hello"))
+                    Assert.Equal(200, inet.ResponseCode)
+                    Assert.Equal("yes", inet.GetHeader("X-Test"))
+                    Dim state As Short
+                    AddHandler inet.StateChanged, Sub(s) state = s
+                    inet.Execute(url & "/missing", "GET")
+                    Assert.True(WaitFor(Function() state <> 0))
+                    Assert.Equal(12S, state)
+                    Assert.Equal(404, inet.ResponseCode)
+                    Assert.Equal("body of /missing", inet.GetChunk(1024))
+                End Using
+            End Sub)
+        Assert.True(server.Join(5000))
+    End Sub
+
+    <Fact>
+    Public Sub CommMapiAndDdeKeepStateAndRaiseErrors()
+        Using comm As New VB6MSComm
+            comm.CommPort = 3
+            comm.Settings = "19200,e,7,2"
+            comm.RThreshold = 1
+            comm.PortOpen = True
+            Assert.Equal("3 19200,e,7,2 1 True", comm.CommPort & " " & comm.Settings & " " & comm.RThreshold & " " & comm.PortOpen)
+        End Using
+        Using session As New VB6MAPISession, messages As New VB6MAPIMessages
+            session.UserName = "tester"
+            session.SignOn()
+            Assert.NotEqual(0, session.SessionID)
+            messages.SessionID = session.SessionID
+            messages.MsgSubject = "Subject"
+            Assert.Equal(session.SessionID, messages.SessionID)
+            Assert.Equal("Subject", messages.MsgSubject)
+            session.SignOff()
+            Assert.Equal(0, session.SessionID)
+        End Using
+        Using form As New VB6Form
+            Dim text1 As New VB6TextBox
+            form.Controls.Add(text1)
+            Assert.Equal(380, ErrNumber(Sub() text1.LinkTopic = "NoPipe"))
+            Assert.Equal(293, ErrNumber(Sub() text1.LinkExecute("[cmd]")))
+        End Using
+    End Sub
+
+End Class

@@ -70,7 +70,12 @@ Public Module VB6FileMethods
         ' of one record stay contiguous.
         CheckFileNumber(fileNumber)
 
-        ' this function is relevant only for random files
+        ' a Binary byte position is taken here, so that the callers' end-of-file checks look at it
+        If recordNumber > 0 AndAlso _openFileInfos(fileNumber).Mode = OpenMode.Binary AndAlso _structureNestLevel = 0 Then
+            FileSeek6(fileNumber, recordNumber)
+            recordNumber = -1
+        End If
+        ' the rest is relevant only for random files
         If _openFileInfos(fileNumber).Mode <> OpenMode.Random OrElse _structureNestLevel > 0 Then
             Exit Sub
         End If
@@ -315,7 +320,7 @@ Public Module VB6FileMethods
         ElseIf t Is GetType(String) Then
             ' implement string, with fixed-length or variable-length attribute
             Dim temp As String = If(value Is Nothing, "", CStr(value))
-            FileGet(fileNumber, temp, recordNumber, If(arrayIsDynamic, True, stringIsFixedLength))
+            FileGet6(fileNumber, temp, recordNumber, If(arrayIsDynamic OrElse stringIsFixedLength, CObj(True), Nothing))
             value = temp
 
         ElseIf t Is GetType(Object) Then
@@ -1097,7 +1102,12 @@ Public Module VB6FileMethods
             FilePut(fileNumber, DateToDouble6(objValue), recordNumber)
         ElseIf t Is GetType(String) Then
             ' implement string, with fixed-length or variable-length attribute
-            FilePut(fileNumber, FixNullString(objValue), recordNumber, If(isDynamic, True, stringIsFixedLength))
+            If isDynamic OrElse stringIsFixedLength OrElse IsFixedLengthString(fileNumber, Nothing) Then
+                FilePut(fileNumber, FixNullString(objValue), recordNumber, If(isDynamic, True, stringIsFixedLength))
+            Else
+                ' a variable-length string in a Random record or a structure carries its 2-byte length
+                FilePut6(fileNumber, CStr(FixNullString(objValue)), recordNumber, False)
+            End If
 
         ElseIf t Is GetType(Object) Then
             ' implement object

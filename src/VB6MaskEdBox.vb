@@ -299,12 +299,13 @@ Public Class VB6MaskEdBox
             ' than cleared, so a caller that is already suppressing Change stays suppressed.
             _ignoreChange = True
             Try
-                MyBase.Mask = _netMask
+                ' Mono's MaskedTextBox drops its text on any Mask assignment, even of the same mask.
+                If saveMask <> _netMask Then MyBase.Mask = _netMask
                 TextMaskFormat = MaskFormat.IncludePromptAndLiterals
                 result = MyBase.Text
             Finally
                 TextMaskFormat = saveTextMaskFormat
-                MyBase.Mask = saveMask
+                If saveMask <> _netMask Then MyBase.Mask = saveMask
                 _ignoreChange = saveIgnoreChange
             End Try
             GetTextWithPromptAndLiterals = result

@@ -264,9 +264,9 @@ Public Class VB6SSTab
     End Function
 
     Private Function GetPageVisible(index As Integer) As Boolean
-        ' This reads the inverted flag set by TabVisible. True means the tab is shown in the
-        ' strip.
-        Return Not GetPage(index).Visible OrElse GetPage(index) Is Me.SelectedTab
+        ' True means the tab is shown in the strip: TabVisible takes hidden pages out of TabPages.
+        ' (Mono hides a page taken out of TabPages, so its Visible flag cannot tell.)
+        Return Me.TabPages.Contains(GetPage(index))
     End Function
 
     Private Function GetTabMouseArgs(e As MouseEventArgs) As MouseEventArgs
@@ -1180,9 +1180,7 @@ Public Class VB6SSTab
             If reselect AndAlso Not value Then
                 SaveFocusControl()
             End If
-            ' page.Visible stores the inverse of TabVisible. WinForms keeps every unselected
-            ' listed page at Visible False, so GetPageVisible counts those, plus the selected
-            ' page, as shown. A page taken out of TabPages is left with Visible True.
+            ' page.Visible stores the inverse of TabVisible.
             page.Visible = Not value
             ' remove/append invisible pages from/to the master Tab collection as necessary
             If Not value Then

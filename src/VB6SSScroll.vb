@@ -82,14 +82,14 @@ Public Class VB6SSScroll
     If pnlViewport.Width > usableRect.Width - vertSBWidth Then
       ' Enabled state depends only on overflow, not on visibility, so a bar can be visible but
       ' disabled.
-      hsbBottom.Maximum = pnlViewport.Width - usableRect.Width - vertSBWidth
+      hsbBottom.Maximum = CInt((pnlViewport.Width - (usableRect.Width - vertSBWidth)) * VB6Utils.UnitToPixelRatio(1, True))
       hsbBottom.Enabled = True
     Else
       hsbBottom.Enabled = False
     End If
 
     If pnlViewport.Height > usableRect.Height - horzSBHeight Then
-      vsbRight.Maximum = pnlViewport.Height - usableRect.Height - horzSBHeight
+      vsbRight.Maximum = CInt((pnlViewport.Height - (usableRect.Height - horzSBHeight)) * VB6Utils.UnitToPixelRatio(1, False))
       vsbRight.Enabled = True
     Else
       vsbRight.Enabled = False

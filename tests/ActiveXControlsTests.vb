@@ -2,42 +2,13 @@ Imports VBLibrary.ActiveTransition
 
 Public Class ActiveXControlsTests
 
-    ' Designer order (BeginInit, Add, EndInit) on a 400x300 VB6Form, shown inside a message loop.
-    Private Shared Sub OnForm(ByVal body As Action(Of VB6Form), ByVal ParamArray controls As Control())
-        RunInMessageLoop(
-            Sub()
-                Using form As New VB6Form
-                    CType(form, Form).Size = New Size(400, 300)
-                    For Each c In controls.OfType(Of ComponentModel.ISupportInitialize)()
-                        c.BeginInit()
-                    Next
-                    form.Controls.AddRange(controls)
-                    For Each c In controls.OfType(Of ComponentModel.ISupportInitialize)()
-                        c.EndInit()
-                    Next
-                    form.Show()
-                    body(form)
-                    form.Close()
-                End Using
-            End Sub)
-    End Sub
-
-    Private Shared Function ErrNumber(ByVal body As Action) As Integer
-        Try
-            body()
-        Catch ex As Exception
-            Return Err.Number
-        End Try
-        Return 0
-    End Function
-
     <Fact>
     Public Sub ResizerScalesControlsWithTheForm()
         Dim rs As New VB6SSResizer, btn As New VB6CommandButton, fixedLbl As New VB6Label
         btn.SetBounds(20, 20, 100, 40)
         fixedLbl.SetBounds(200, 200, 50, 20)
         Dim font0 = btn.Font.Size
-        OnForm(
+        OnForm(New Size(400, 300),
             Sub(f)
                 Dim completes As Integer
                 AddHandler rs.BeforeResize,
@@ -66,7 +37,7 @@ Public Class ActiveXControlsTests
         tr.SetBounds(0, 0, 150, 100)
         sc.SetBounds(160, 0, 200, 150)
         btn.SetBounds(10, 100, 60, 20)
-        OnForm(
+        OnForm(New Size(400, 300),
             Sub(f)
                 tr.AddControl(txt)
                 Assert.Same(tr, CType(txt, Control).Parent)
@@ -152,7 +123,7 @@ Public Class ActiveXControlsTests
         Dim ph As New VB6Placeholder
         fr1.Controls.AddRange({o1, o2})
         fr2.Controls.Add(o3)
-        OnForm(
+        OnForm(New Size(400, 300),
             Sub(f)
                 Dim log As New List(Of String)
                 AddHandler cmd.Click, Sub() log.Add("cmd:" & cmd.Value)
@@ -182,22 +153,6 @@ Public Class ActiveXControlsTests
             End Sub, cmd, fr1, fr2, r1, r2, r3, ph)
     End Sub
 
-    ' PrintForm finds the program's printer through its project class.
-    Friend Class VB6Project
-        Public Shared ReadOnly Property Printer6 As VB6Printer
-            Get
-                Return VB6Helpers.Printer
-            End Get
-        End Property
-    End Class
-
-    Private Shared Function CupsJobs() As Integer
-        Dim p = Process.Start(New ProcessStartInfo("lpstat", "-W all -o VBLibraryTest") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim n = p.StandardOutput.ReadToEnd().Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries).Length
-        p.WaitForExit()
-        Return n
-    End Function
-
     Private Class Doc
         Inherits VB6UserDocument
         Public ReadOnly Inner As New VB6TextBox With {.Text = "page"}
@@ -210,7 +165,7 @@ Public Class ActiveXControlsTests
     Public Sub UserDocumentPrintsItsClientArea()
         Dim d As New Doc
         d.SetBounds(10, 10, 200, 120)
-        OnForm(
+        OnForm(New Size(400, 300),
             Sub(f)
                 Dim jobs = CupsJobs()
                 d.PrintForm()

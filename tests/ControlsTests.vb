@@ -2,35 +2,6 @@ Imports VBLibrary.Events
 
 Public Class ControlsTests
 
-    ' Places the controls on a VB6Form the way designer code does (BeginInit, Add, EndInit),
-    ' shows it inside a message loop and runs the body.
-    Private Shared Sub OnForm(ByVal body As Action(Of VB6Form), ByVal ParamArray controls As Control())
-        RunInMessageLoop(
-            Sub()
-                Using form As New VB6Form
-                    For Each c In controls.OfType(Of ComponentModel.ISupportInitialize)()
-                        c.BeginInit()
-                    Next
-                    form.Controls.AddRange(controls)
-                    For Each c In controls.OfType(Of ComponentModel.ISupportInitialize)()
-                        c.EndInit()
-                    Next
-                    form.Show()
-                    body(form)
-                    form.Close()
-                End Using
-            End Sub)
-    End Sub
-
-    Private Shared Function ErrNumber(ByVal body As Action) As Integer
-        Try
-            body()
-        Catch ex As Exception
-            Return Err.Number
-        End Try
-        Return 0
-    End Function
-
     <Fact>
     Public Sub CommonControlsJob()
         Dim lv As New VB6ListView, tv As New VB6TreeView, tb As New VB6Toolbar, sb As New VB6StatusBar

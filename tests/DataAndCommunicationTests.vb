@@ -25,15 +25,6 @@ Public Class DataAndCommunicationTests
         Next
     End Sub
 
-    Private Shared Function ErrNumber(body As Action) As Integer
-        Try
-            body()
-        Catch
-            Return Err.Number
-        End Try
-        Return 0
-    End Function
-
     Private Shared Function FreePort() As Integer
         Dim l As New TcpListener(IPAddress.Loopback, 0)
         l.Start()

@@ -3,16 +3,6 @@ Imports VBLibrary.Scripting
 
 Public Class EnvironmentTests
 
-    ' Runs a call that should raise a VB error and hands back Err.Number (0 when nothing was raised).
-    Private Shared Function ErrOf(ByVal body As Action) As Integer
-        Try
-            body()
-        Catch ex As Exception
-            Return Information.Err.Number
-        End Try
-        Return 0
-    End Function
-
     Private Shared Function NewTempFolder() As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "tenv_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(dir)
@@ -69,12 +59,12 @@ Public Class EnvironmentTests
         Try
             Dim fso As New VB6FileSystemObject
             Dim name As String = Path.Combine(dir, "c.txt")
-            Assert.Equal(53, ErrOf(Sub() fso.OpenTextFile(name)))
+            Assert.Equal(53, ErrNumber(Sub() fso.OpenTextFile(name)))
             Dim ts As VB6TextStream = fso.CreateTextFile(name)
             ts.Write("first")
-            Assert.Equal(54, ErrOf(Sub() ts.ReadLine()))
+            Assert.Equal(54, ErrNumber(Sub() ts.ReadLine()))
             ts.Close()
-            Assert.Equal(58, ErrOf(Sub() fso.CreateTextFile(name, False)))
+            Assert.Equal(58, ErrNumber(Sub() fso.CreateTextFile(name, False)))
 
             ts = fso.OpenTextFile(name, IOMode.ForWriting)
             ts.Write("xy")
@@ -98,8 +88,8 @@ Public Class EnvironmentTests
             Dim folder As VB6Folder = fso.GetFolder(dir)
             Assert.Equal(3, folder.Files.Count)
             Assert.Equal(name, folder.Files("C.TXT").Path)
-            Assert.Equal(58, ErrOf(Sub() fso.CreateFolder(dir)))
-            Assert.Equal(53, ErrOf(Sub() fso.DeleteFile(fso.BuildPath(dir, "*.none"))))
+            Assert.Equal(58, ErrNumber(Sub() fso.CreateFolder(dir)))
+            Assert.Equal(53, ErrNumber(Sub() fso.DeleteFile(fso.BuildPath(dir, "*.none"))))
             fso.DeleteFile(fso.BuildPath(dir, "n*.txt"))
             Assert.False(File.Exists(Path.Combine(dir, "new.txt")))
             fso.DeleteFile(name)

@@ -1,15 +1,5 @@
 Public Class LanguageTests
 
-    ' Runs body and returns the classic error number it raised (0 when none).
-    Private Shared Function ErrOf(ByVal body As Action) As Integer
-        Try
-            body()
-        Catch ex As Exception
-            Return Err.Number
-        End Try
-        Return 0
-    End Function
-
     <Fact>
     Public Sub StringFunctionsWorkAsInClassicVB()
         Assert.Equal("ab", VB6Helpers.Left("abcde", 2))
@@ -108,8 +98,8 @@ Public Class LanguageTests
         Assert.Equal("Empty", VB6Helpers.TypeName(emp))
         Assert.Equal(VariantType.Null, VB6Helpers.VarType(nul))
         ' Using Null where a number is needed is error 94; text that is no number is 13.
-        Assert.Equal(94, ErrOf(Sub() VB6VariantMethods.Val6(DBNull.Value)))
-        Assert.Equal(13, ErrOf(Sub()
+        Assert.Equal(94, ErrNumber(Sub() VB6VariantMethods.Val6(DBNull.Value)))
+        Assert.Equal(13, ErrNumber(Sub()
                                    Dim r = New VB6Variant("abc") + 1
                                End Sub))
     End Sub
@@ -153,14 +143,14 @@ Public Class LanguageTests
         ' Preserve may grow the last dimension only.
         VB6Helpers.RedimPreserve(grid, 1, 2, 10, 14)
         Assert.Equal("x", grid(2, 11))
-        Assert.Equal(9, ErrOf(Sub() VB6Helpers.RedimPreserve(grid, 1, 3, 10, 14)))
+        Assert.Equal(9, ErrNumber(Sub() VB6Helpers.RedimPreserve(grid, 1, 3, 10, 14)))
         ' Out-of-range subscripts and dimensions raise error 9.
-        Assert.Equal(9, ErrOf(Sub()
+        Assert.Equal(9, ErrNumber(Sub()
                                   Dim x = grid(3, 10)
                               End Sub))
-        Assert.Equal(9, ErrOf(Sub() VB6Helpers.UBound(grid, 3)))
-        Assert.Equal(9, ErrOf(Sub() VB6Helpers.LBound(grid, 0)))
-        Assert.Equal(9, ErrOf(Sub() VB6Helpers.UBound(Nothing)))
+        Assert.Equal(9, ErrNumber(Sub() VB6Helpers.UBound(grid, 3)))
+        Assert.Equal(9, ErrNumber(Sub() VB6Helpers.LBound(grid, 0)))
+        Assert.Equal(9, ErrNumber(Sub() VB6Helpers.UBound(Nothing)))
         ' A variant array grows and keeps its values.
         Dim v As New VB6Variant(New Integer() {1, 2})
         VB6Helpers.RedimPreserve(v, 0, 3)
@@ -203,14 +193,14 @@ Public Class LanguageTests
     Public Sub CollectionAndDictionaryErrorsAndModes()
         Dim col As New VB6Collection
         col.Add(1, "a")
-        Assert.Equal(457, ErrOf(Sub() col.Add(2, "A")))
-        Assert.Equal(5, ErrOf(Sub()
+        Assert.Equal(457, ErrNumber(Sub() col.Add(2, "A")))
+        Assert.Equal(5, ErrNumber(Sub()
                                   Dim x = col("missing")
                               End Sub))
-        Assert.Equal(9, ErrOf(Sub()
+        Assert.Equal(9, ErrNumber(Sub()
                                   Dim x = col(2)
                               End Sub))
-        Assert.Equal(5, ErrOf(Sub() col.Add(3, , 1, 1)))
+        Assert.Equal(5, ErrNumber(Sub() col.Add(3, , 1, 1)))
         ' Keys stay right after removals in the middle and at the end.
         Dim c2 As New VB6Collection
         For Each k In {"a", "b", "c", "d"}
@@ -233,9 +223,9 @@ Public Class LanguageTests
         dict.CompareMode = Scripting.CompareMethod.TextCompare
         dict.Add("Key", 1)
         Assert.True(dict.Exists("KEY"))
-        Assert.Equal(457, ErrOf(Sub() dict.Add("key", 2)))
-        Assert.Equal(5, ErrOf(Sub() dict.CompareMode = Scripting.CompareMethod.BinaryCompare))
-        Assert.Equal(32811, ErrOf(Sub() dict.Remove("none")))
+        Assert.Equal(457, ErrNumber(Sub() dict.Add("key", 2)))
+        Assert.Equal(5, ErrNumber(Sub() dict.CompareMode = Scripting.CompareMethod.BinaryCompare))
+        Assert.Equal(32811, ErrNumber(Sub() dict.Remove("none")))
         ' Numbers of different types are the same key; reading a missing key adds it.
         dict.Add(1, "n")
         Assert.True(dict.Exists(1.0))

@@ -4,31 +4,6 @@ Imports DT = VBLibrary.DAOEnums.DataTypeEnum
 
 Public Class PrintingAndDaoTests
 
-    ' A ported program's project class: PrintForm finds the program's printer through it.
-    Friend Class VB6Project
-        Public Shared ReadOnly Property Printer6 As VB6Printer
-            Get
-                Return VB6Helpers.Printer
-            End Get
-        End Property
-    End Class
-
-    Private Shared Function ErrNumber(ByVal body As Action) As Integer
-        Try
-            body()
-        Catch ex As Exception
-            Return Err.Number
-        End Try
-        Return 0
-    End Function
-
-    Private Shared Function CupsJobs() As Integer
-        Dim p = Process.Start(New ProcessStartInfo("lpstat", "-W all -o VBLibraryTest") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim lines = p.StandardOutput.ReadToEnd().Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
-        p.WaitForExit()
-        Return lines.Length
-    End Function
-
     <Fact>
     Public Sub PrinterDrawsPagesAndPrintsToTheDefaultPrinter()
         Dim prn = VB6Helpers.Printer

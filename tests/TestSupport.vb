@@ -30,3 +30,62 @@ Friend Module TestSupport
     End Sub
 
 End Module
+
+Friend Module TestHelpers
+
+    ''' <summary>Runs body and returns the classic error number it raised (0 when none).</summary>
+    Function ErrNumber(ByVal body As Action) As Integer
+        Try
+            body()
+        Catch ex As Exception
+            Return Err.Number
+        End Try
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Places the controls on a VB6Form the way designer code does (BeginInit, Add, EndInit),
+    ''' shows it inside a message loop and runs the body.
+    ''' </summary>
+    Sub OnForm(ByVal body As Action(Of VB6Form), ByVal ParamArray controls As Control())
+        OnForm(Size.Empty, body, controls)
+    End Sub
+
+    Sub OnForm(ByVal size As Size, ByVal body As Action(Of VB6Form), ByVal ParamArray controls As Control())
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    If Not size.IsEmpty Then CType(form, Form).Size = size
+                    For Each c In controls.OfType(Of ComponentModel.ISupportInitialize)()
+                        c.BeginInit()
+                    Next
+                    form.Controls.AddRange(controls)
+                    For Each c In controls.OfType(Of ComponentModel.ISupportInitialize)()
+                        c.EndInit()
+                    Next
+                    form.Show()
+                    body(form)
+                    form.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    ''' <summary>The jobs that CUPS holds or has done for the test printer (see .ci/run).</summary>
+    Function CupsJobs() As Integer
+        Using p As Process = Process.Start(New ProcessStartInfo("lpstat", "-W all -o VBLibraryTest") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim lines = p.StandardOutput.ReadToEnd().Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+            p.WaitForExit()
+            Return lines.Length
+        End Using
+    End Function
+
+End Module
+
+''' <summary>A ported program's project class: PrintForm finds the program's printer through it.</summary>
+Friend Class VB6Project
+    Public Shared ReadOnly Property Printer6 As VB6Printer
+        Get
+            Return VB6Helpers.Printer
+        End Get
+    End Property
+End Class

@@ -1,0 +1,361 @@
+Imports System.IO
+
+Public Class FormsAndGraphicsTests
+
+    ' Job 21: a form is loaded, activated, resized and unloaded in the order a ported program expects.
+    <Fact>
+    Public Sub FormLifeCycleRaisesEventsInOrder()
+        RunInMessageLoop(
+            Sub()
+                Dim log As New List(Of String)
+                Dim form As New VB6Form
+                AddHandler form.Load, Sub() log.Add("Load")
+                AddHandler form.Activate, Sub() log.Add("Activate")
+                AddHandler form.QueryUnload, Sub(ByRef cancel As Short, ByRef mode As Short) log.Add("QueryUnload" & mode)
+                AddHandler form.Unload, Sub(ByRef cancel As Short) log.Add("Unload")
+                Dim before As Integer = VB6Helpers.Forms.Count
+                form.Show()
+                Dim limit As Date = Now.AddSeconds(3)
+                While Not log.Contains("Activate") AndAlso Now < limit
+                    Application.DoEvents()
+                End While
+                Assert.Equal(before + 1, VB6Helpers.Forms.Count)
+                VB6Helpers.Unload(form)
+                Assert.Equal(before, VB6Helpers.Forms.Count)
+                Assert.Equal("Load", log(0))
+                Assert.Equal("Activate", log(1))
+                Assert.Equal({"QueryUnload" & VBRUN.QueryUnloadConstants.vbFormCode, "Unload"}, log.Skip(log.Count - 2))
+                form.Dispose()
+            End Sub)
+    End Sub
+
+    ' Cancel in QueryUnload or Unload keeps the form loaded and visible; Hide keeps it loaded.
+    <Fact>
+    Public Sub CancelledUnloadKeepsFormOpen()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    Dim cancelQuery As Short = 1, cancelUnload As Short = 0, unloads As Integer = 0
+                    AddHandler form.QueryUnload, Sub(ByRef cancel As Short, ByRef mode As Short) cancel = cancelQuery
+                    AddHandler form.Unload, Sub(ByRef cancel As Short)
+                                                unloads += 1
+                                                cancel = cancelUnload
+                                            End Sub
+                    form.Show()
+                    form.Close()
+                    Assert.True(form.Visible)
+                    Assert.Equal(0, unloads)
+                    cancelQuery = 0 : cancelUnload = 1
+                    form.Close()
+                    Assert.True(form.Visible)
+                    Assert.Equal(1, unloads)
+                    Assert.Contains(form, VB6Helpers.Forms.Cast(Of Object))
+                    form.Hide()
+                    Assert.False(form.Visible)
+                    Assert.Contains(form, VB6Helpers.Forms.Cast(Of Object))
+                    cancelUnload = 0
+                    VB6Helpers.Unload(form)
+                    Assert.DoesNotContain(form, VB6Helpers.Forms.Cast(Of Object))
+                End Using
+            End Sub)
+    End Sub
+
+    ' Modal Show blocks until the form closes itself; Load fires once before Activate.
+    <Fact>
+    Public Sub ModalShowReturnsWhenFormClosesItself()
+        RunInMessageLoop(
+            Sub()
+                Dim form As New VB6Form
+                Dim loads As Integer = 0
+                AddHandler form.Load, Sub() loads += 1
+                AddHandler form.Activate, Sub() form.BeginInvoke(New Action(AddressOf form.Close))
+                form.Show(VBRUN.FormShowConstants.vbModal)
+                Assert.Equal(1, loads)
+                Assert.False(form.Visible)
+                form.Dispose()
+            End Sub)
+    End Sub
+
+    ' Resize fires while the form is visible; ScaleMode converts between twips and pixels.
+    <Fact>
+    Public Sub ResizeAndScaleModes()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    Dim resizes As Integer = 0
+                    AddHandler form.Resize, Sub() resizes += 1
+                    form.Show()
+                    Dim tpp As Single = VB6Helpers.Screen.TwipsPerPixelX
+                    Dim clientW As Integer = form.ClientSize.Width
+                    Assert.Equal(clientW * tpp, form.ScaleWidth, 1)
+                    form.ScaleMode = VBRUN.ScaleModeConstants.vbPixels
+                    Assert.Equal(clientW, form.ScaleWidth, 1)
+                    Assert.Equal(10 * tpp, form.ScaleX(10, VBRUN.ScaleModeConstants.vbPixels, VBRUN.ScaleModeConstants.vbTwips), 2)
+                    Assert.Equal(1440, form.ScaleX(1, VBRUN.ScaleModeConstants.vbInches, VBRUN.ScaleModeConstants.vbTwips), 1)
+                    form.Scale(0, 0, 100, 50)
+                    Assert.Equal(VBRUN.ScaleModeConstants.vbUser, form.ScaleMode)
+                    Assert.Equal(100, form.ScaleWidth, 1)
+                    Assert.Equal(50, form.ScaleHeight, 1)
+                    form.Scale()
+                    Assert.Equal(VBRUN.ScaleModeConstants.vbTwips, form.ScaleMode)
+                    resizes = 0
+                    form.Width += 300
+                    Application.DoEvents()
+                    Assert.True(resizes > 0)
+                    form.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    ' MDI children are closed with their parent: QueryUnload tells the child why.
+    <Fact>
+    Public Sub MdiParentUnloadsChildren()
+        RunInMessageLoop(
+            Sub()
+                Dim mdi As New VB6MdiForm
+                Dim child As New VB6Form With {.MdiParent = mdi}
+                Dim mode As Short = -1, childUnloaded As Boolean
+                AddHandler child.QueryUnload, Sub(ByRef c As Short, ByRef m As Short) mode = m
+                AddHandler child.Unload, Sub(ByRef c As Short) childUnloaded = True
+                child.Show()
+                Assert.True(mdi.Visible)
+                Assert.True(child.Visible)
+                mdi.Close()
+                Assert.Equal(CShort(VBRUN.QueryUnloadConstants.vbFormMDIForm), mode)
+                Assert.True(childUnloaded)
+                Assert.False(mdi.Visible)
+                mdi.Dispose()
+            End Sub)
+    End Sub
+
+    ' Job 22: Print/PrintLine move CurrentX/CurrentY, Line and PSet leave them at the end point,
+    ' Cls resets them; the same on a PictureBox. (Point reads pixels through gdi32 GetPixel: not on Mono.)
+    <Fact>
+    Public Sub GraphicsMethodsOnFormAndPictureBox()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    Dim pic As New VB6PictureBox
+                    form.Controls.Add(pic)
+                    form.Show()
+                    form.AutoRedraw = True
+                    form.ScaleMode = VBRUN.ScaleModeConstants.vbPixels
+                    Assert.True(form.TextWidth("WWWW") > form.TextWidth("W"))
+                    form.Print("one")
+                    Assert.Equal(form.TextWidth("one"), form.CurrentX, 1)
+                    Assert.Equal(0, form.CurrentY, 1)
+                    form.PrintLine("two")
+                    Assert.Equal(form.TextHeight("Gg"), form.CurrentY, 1)
+                    Assert.Equal(0, form.CurrentX, 1)
+                    form.Line(VBRUN.GraphicsOptions.Step, 5, 5, 30, 40, Color.Red)
+                    Assert.Equal(30, form.CurrentX, 1)
+                    form.Circle(0, 50, 50, 10)
+                    form.Cls()
+                    Assert.Equal(0, form.CurrentY, 1)
+                    pic.AutoRedraw = True
+                    pic.ScaleMode = VBRUN.ScaleModeConstants.vbPixels
+                    pic.PSet(0, 5, 5, Color.Red)
+                    Assert.Equal(5 + pic.DrawWidth, pic.CurrentX, 1)
+                    pic.Print("x", "y")
+                    pic.Cls()
+                    Assert.Equal(0, pic.CurrentX, 1)
+                    form.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    ' Job 23: intrinsic controls keep their VB values.
+    <Fact>
+    Public Sub IntrinsicControlsWorkOnAForm()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    Dim list As New VB6ListBox With {.Sorted = True}
+                    Dim check As New VB6CheckBox
+                    Dim opt1 As New VB6OptionButton, opt2 As New VB6OptionButton
+                    Dim combo As New VB6ComboBox
+                    form.Controls.AddRange({list, check, opt1, opt2, combo})
+                    form.Show()
+                    list.AddItem("pear") : list.AddItem("apple") : list.AddItem("fig")
+                    Assert.Equal(1, list.NewIndex)
+                    Assert.Equal("apple", list.List(0))
+                    list.ListIndex = 2
+                    Assert.Equal("pear", list.Text)
+                    list.RemoveItem(0)
+                    Assert.Equal(2, list.ListCount)
+                    Assert.Equal("fig", list.List(0))
+                    Assert.Equal("", list.List(5))
+                    check.Value = VBRUN.CheckBoxConstants.vbGrayed
+                    Assert.Equal(VBRUN.CheckBoxConstants.vbGrayed, check.Value)
+                    Assert.ThrowsAny(Of Exception)(Sub() check.Value = CType(7, VBRUN.CheckBoxConstants))
+                    opt1.Value = True
+                    opt2.Value = True
+                    Assert.False(opt1.Value)
+                    combo.AddItem("a") : combo.AddItem("b")
+                    combo.Style = VBRUN.ComboBoxConstants.vbComboDropdownList
+                    Assert.Equal(ComboBoxStyle.DropDownList, combo.DropDownStyle)
+                    combo.Text = "b"
+                    Assert.Equal(1, combo.ListIndex)
+                    Assert.ThrowsAny(Of Exception)(Sub() combo.Text = "zzz")
+                    form.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    ' A Timer fires its Timer event within a bounded wait once Enabled.
+    <Fact>
+    Public Sub TimerFiresWhenEnabled()
+        RunInMessageLoop(
+            Sub()
+                Dim form As New VB6Form
+                Dim timer1 As New VB6Timer(form.ComponentsNET) With {.ParentForm = form}
+                Dim ticks As Integer = 0
+                AddHandler timer1.Timer, Sub() ticks += 1
+                timer1.Interval = 20
+                timer1.Enabled = True
+                Dim limit As Date = Now.AddSeconds(3)
+                While ticks = 0 AndAlso Now < limit
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(5)
+                End While
+                timer1.Enabled = False
+                Assert.True(ticks > 0)
+                Dim seen As Integer = ticks
+                Threading.Thread.Sleep(60)
+                Application.DoEvents()
+                Assert.Equal(seen, ticks)
+                form.Dispose()
+            End Sub)
+    End Sub
+
+    ' Control arrays load and unload elements at run time; design-time elements stay.
+    <Fact>
+    Public Sub ControlArrayLoadsAndUnloadsElements()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    Dim text0 As New VB6TextBox With {.Name = "Text1_000", .Text = "first"}
+                    form.Controls.Add(text0)
+                    Dim arr As New VB6ControlArray(Of VB6TextBox)(text0)
+                    arr.Load(2)
+                    Assert.Equal(2, arr.UBound)
+                    Assert.Equal(2, arr.Item(2).Index)
+                    Assert.Same(form, arr.Item(2).Parent)
+                    Assert.False(arr.Item(2).Visible)
+                    Assert.ThrowsAny(Of Exception)(Sub() arr.Load(2))
+                    arr.Unload(2)
+                    Assert.Equal(0, arr.UBound)
+                    Assert.ThrowsAny(Of Exception)(Sub() arr.Unload(0))
+                    Assert.ThrowsAny(Of Exception)(Sub() arr.Item(2))
+                End Using
+            End Sub)
+    End Sub
+
+    ' Menus keep Checked/Enabled and raise Click the way ported code subscribes to it.
+    <Fact>
+    Public Sub MenuClickCheckedAndEnabled()
+        RunInMessageLoop(
+            Sub()
+                Using form As New VB6Form
+                    Dim bar As New VB6MainMenu
+                    Dim mnuFile As New VB6Menu With {.Name = "mnuFile", .Caption = "&File"}
+                    Dim mnuOpen As New VB6Menu With {.Name = "mnuOpen", .Caption = "&Open"}
+                    mnuFile.DropDownItems.Add(mnuOpen)
+                    bar.Items.Add(mnuFile)
+                    form.Controls.Add(bar)
+                    form.MainMenuStrip = bar
+                    Dim clicks As Integer = 0
+                    AddHandler mnuOpen.Click, Sub() clicks += 1
+                    form.Show()
+                    mnuOpen.Checked = True
+                    mnuOpen.PerformClick()
+                    Assert.Equal(1, clicks)
+                    Assert.True(mnuOpen.Checked)
+                    Dim mnuSep As New VB6Menu With {.Name = "mnuSep", .Caption = "x"}
+                    mnuFile.DropDownItems.Add(mnuSep)
+                    mnuSep.Caption = "-"
+                    Assert.IsType(Of ToolStripSeparator)(mnuFile.DropDownItems(1))
+                    mnuSep.Caption = "Close"
+                    Assert.Same(mnuSep, mnuFile.DropDownItems(1))
+                    form.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    ' DirListBox and FileListBox follow Path and Pattern on a temp folder.
+    <Fact>
+    Public Sub DirAndFileListBoxFollowPathAndPattern()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "tforms_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "sub"))
+        File.WriteAllText(Path.Combine(dir, "a.txt"), "")
+        File.WriteAllText(Path.Combine(dir, "b.log"), "")
+        Try
+            RunInMessageLoop(
+                Sub()
+                    Using form As New VB6Form
+                        Dim files As New VB6FileListBox
+                        Dim dirs As New VB6DirListBox
+                        files.BeginInit()
+                        form.Controls.Add(files)
+                        files.EndInit()
+                        form.Controls.Add(dirs)
+                        form.Show()
+                        Dim changes As Integer = 0
+                        AddHandler files.PatternChange, Sub() changes += 1
+                        files.Path = dir
+                        Assert.Equal(2, files.ListCount)
+                        files.Pattern = "*.txt"
+                        Assert.Equal(1, files.ListCount)
+                        Assert.Equal("a.txt", files.List(0))
+                        Assert.Equal(1, changes)
+                        dirs.Path = dir
+                        Assert.Equal(dir, dirs.Path)
+                        Assert.True(dirs.ListCount >= 1)
+                        form.Close()
+                    End Using
+                End Sub)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    ' Job 24: the common dialog hands its settings to the dialog and reads the result back.
+    <Fact>
+    Public Sub CommonDialogPrinterRunsThroughStandIn()
+        RunInMessageLoop(
+            Sub()
+                Dim cd As New VB6CommonDialog
+                cd.Copies = 3
+                cd.Orientation = MSComDlg.PrinterOrientationConstants.cdlLandscape
+                cd.PrinterDefault = False
+                cd.Action = 5
+                Assert.Equal(3, cd.Copies)
+                Assert.Equal(MSComDlg.PrinterOrientationConstants.cdlLandscape, cd.Orientation)
+                Assert.ThrowsAny(Of Exception)(Sub() cd.Action = 9)
+            End Sub)
+    End Sub
+
+    ' Cancelling a dialog raises error 32755 only with CancelError set.
+    <Fact>
+    Public Sub CommonDialogCancelError()
+        RunInMessageLoop(
+            Sub()
+                Dim cd As New VB6CommonDialog
+                cd.ColorDialog = New CancelledColorDialog
+                cd.ShowColor()
+                cd.CancelError = True
+                Assert.ThrowsAny(Of Exception)(Sub() cd.ShowColor())
+                Assert.Equal(32755, Err.Number)
+                Err.Clear()
+            End Sub)
+    End Sub
+
+    ' A colour dialog the user cancels at once (no window is shown).
+    Private Class CancelledColorDialog
+        Inherits ColorDialog
+        Protected Overrides Function RunDialog(hwndOwner As IntPtr) As Boolean
+            Return False
+        End Function
+    End Class
+
+End Class

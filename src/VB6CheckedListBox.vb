@@ -156,7 +156,7 @@ Public Class VB6CheckedListBox
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag()
+    Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 

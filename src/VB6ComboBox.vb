@@ -191,7 +191,7 @@ Public Class VB6ComboBox
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag()
+    Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
         StartOLEDragDrop(CType(Me, IVB6Control), Nothing)
     End Sub
 

@@ -142,7 +142,7 @@ Partial Public Class VB6DirListBox
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag()
+    Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 

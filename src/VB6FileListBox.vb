@@ -389,7 +389,7 @@ Public Class VB6FileListBox
 		VB6Utils.StartDragDrop(Me, action)
 	End Sub
 	' Allow users to begin OLE dragging operations.
-	Public Sub OLEDrag()
+	Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
 		VB6Utils.StartOLEDragDrop(Me, Nothing)
 	End Sub
 	Private Sub OLECompleteDrag2(ByRef effects As Integer) Implements IVB6DragDropSource.OLECompleteDrag

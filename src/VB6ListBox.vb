@@ -194,7 +194,7 @@ Public Class VB6ListBox
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Sub OLEDrag()
+    Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
         StartOLEDragDrop(Me, Nothing)
     End Sub
 

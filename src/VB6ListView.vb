@@ -384,7 +384,7 @@ Public Class VB6ListView
         End If
     End Sub
 
-    Public Sub OLEDrag()
+    Public Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 

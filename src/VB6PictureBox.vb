@@ -720,7 +720,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         VB6Utils.Move(Me, left, top, width, height)
     End Sub
 
-    Public Shadows Sub OLEDrag()
+    Public Shadows Sub OLEDrag() Implements IVB6DragDropSource.OLEDrag
         VB6Utils.StartOLEDragDrop(Me, Nothing)
     End Sub
 

@@ -167,6 +167,7 @@ Public Interface IVB6DragDropSource
     ''' caller after the call returns.
     ''' </summary>
     Sub OLECompleteDrag(ByRef effects As Integer)
+    Sub OLEDrag()
     ''' <summary>
     ''' defaultCursors is ByRef as well, so the implementer can switch it and the caller reads the
     ''' new value.

@@ -8,7 +8,6 @@ Imports System.Drawing
 ' Criticas
 ' Text nao pode ser usado para setar mascara (apenas valor)
 ' Format nao pode ser usado para formatar valor -> Usar Context.Format$
-' ValidationError nao fornece Position correta -> 146
 
 <ComponentModel.DefaultEvent("Change")> _
 <ToolboxItem(True)> _
@@ -101,9 +100,10 @@ Public Class VB6MaskEdBox
 
     ''' <summary>
     ''' Records the typed key so a rejection it causes can report it. Control characters are
-    ''' stored as NullChar, and any text left by the Text setter is dropped.
+    ''' stored as NullChar, and any text left by the Text setter is dropped. Called by OnKeyPress
+    ''' before the base checks the key: Mono's MaskedTextBox raises no KeyPress event.
     ''' </summary>
-    Private Sub Control_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles MyBase.KeyPress
+    Private Sub Control_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
         _invalidChar = If(Char.IsControl(e.KeyChar), ControlChars.NullChar, e.KeyChar)
         _invalidText = Nothing
     End Sub
@@ -364,8 +364,8 @@ Public Class VB6MaskEdBox
 
     ''' <summary>
     ''' Undoes OnLeave. The saved text goes back while the base mask is still cleared, then the
-    ''' converted mask is applied over it. This is also where a Mask set while unfocused first
-    ''' reaches the base control.
+    ''' converted mask is applied over it, only when it is not there already: Mono's
+    ''' MaskedTextBox drops its text on any Mask assignment.
     ''' </summary>
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)
         MyBase.OnEnter(e)
@@ -377,7 +377,7 @@ Public Class VB6MaskEdBox
                     MyBase.Text = _saveFocusText
                     _saveFocusText = Nothing
                 End If
-                MyBase.Mask = _netMask
+                If MyBase.Mask <> _netMask Then MyBase.Mask = _netMask
             Finally
                 _ignoreChange = False
             End Try
@@ -401,6 +401,7 @@ Public Class VB6MaskEdBox
     End Sub
 
     Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
+        Control_KeyPress(Me, e)
         MyBase.OnKeyPress(e)
         VB6Utils.DispatchKeyPressEvent(Me, e)
     End Sub
@@ -481,7 +482,7 @@ Public Class VB6MaskEdBox
                     MyBase.Text = _saveFocusText
                     _saveFocusText = Nothing
                 End If
-                MyBase.Mask = _netMask
+                If MyBase.Mask <> _netMask Then MyBase.Mask = _netMask
             Finally
                 _ignoreChange = False
             End Try
@@ -998,13 +999,12 @@ Public Class VB6MaskEdBox
         Set(ByVal value As String)
             _mask = Functions.FixNullString(value)
             _netMask = ConvertMaskToNET(_mask, _maskWithoutPlaceholders)
-            ' The base mask is applied at once only when the box is focused; otherwise it
-            ' waits for Enter or VisibleChanged.
-            If Focused Then
-                MyBase.Mask = _netMask
-            ElseIf MyBase.Text = "" AndAlso _saveFocusText Is Nothing Then
+            ' An empty unfocused box reads the mask's prompt display. The base mask is applied
+            ' at once, so a Text set before Show is checked and kept.
+            If Not Focused AndAlso MyBase.Text = "" AndAlso _saveFocusText Is Nothing Then
                 _saveFocusText = StripMaskPlaceholders(_mask)
             End If
+            If Focused OrElse Not VB6Utils.IsDesignMode Then MyBase.Mask = _netMask
             ' At design time the box shows the raw legacy mask.
             If VB6Utils.IsDesignMode Then
                 MyBase.Text = _mask
@@ -1243,6 +1243,7 @@ Public Class VB6MaskEdBox
             If _invalidText Is Nothing Then
                 VB6Errors.InvalidPropertyValue(Nothing)
             End If
+            _invalidText = Nothing
         End Set
     End Property
 

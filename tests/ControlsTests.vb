@@ -126,6 +126,40 @@ Public Class ControlsTests
             End Sub, grid, mask, tab, panel, chk)
     End Sub
 
+    ''' <summary>Runs xdotool (a person's mouse and keyboard) while the form goes on taking its events.</summary>
+    Private Shared Sub UserInput(ByVal arguments As String, ByVal done As Func(Of Boolean))
+        Dim x As Task = Task.Run(Sub() ExampleTests.RunX("xdotool", arguments))
+        Dim deadline As Date = Now.AddSeconds(20)
+        While Not (x.IsCompleted AndAlso done()) AndAlso Now < deadline
+            Application.DoEvents()
+        End While
+        x.Wait()
+    End Sub
+
+    <Fact>
+    Public Sub MaskEdBoxTextBeforeShowAndTypedRejection()
+        Dim mask As New VB6MaskEdBox, typed As New VB6MaskEdBox
+        mask.Mask = "##-##" : typed.Mask = "##-##"
+        ' Set as Form_Load does, before the form shows.
+        Assert.Equal(380, ErrNumber(Sub() mask.Text = "ab-cd"))
+        mask.Text = "12-34"
+        Assert.Equal("1234", mask.ClipText)
+        typed.Text = ""
+        OnForm(
+            Sub(f)
+                Assert.Equal("12-34", mask.Text)
+                Dim rejected As String = Nothing, position As Short = -1
+                AddHandler typed.ValidationError, Sub(ByRef text As String, ByRef pos As Short)
+                                                      rejected = text : position = pos
+                                                  End Sub
+                f.Caption = "MaskEdBoxTyping"
+                typed.Focus()
+                UserInput("search --sync --onlyvisible --name MaskEdBoxTyping windowactivate --sync type 1x", Function() rejected IsNot Nothing)
+                Assert.Equal("1x-__", rejected)
+                Assert.Equal(1S, position)
+            End Sub, mask, typed)
+    End Sub
+
     <Fact>
     Public Sub ItemCollectionRules()
         Dim lv As New VB6ListView, tv As New VB6TreeView

@@ -3,7 +3,7 @@ Imports System.IO
 Public Class ExampleTests
 
     ''' <summary>Runs an X tool (xdotool: a person's keyboard; wmctrl: the window manager) with a time limit.</summary>
-    Private Shared Function RunX(ByVal tool As String, ByVal arguments As String) As String
+    Friend Shared Function RunX(ByVal tool As String, ByVal arguments As String) As String
         Dim info As New ProcessStartInfo("timeout", "20 " & tool & " " & arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using p As Process = Process.Start(info)
             Dim output As String = p.StandardOutput.ReadToEnd()

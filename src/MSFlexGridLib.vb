@@ -148,6 +148,20 @@ Public Class MSFlexGridLib
         flexSelectionByColumn = 2
     End Enum
 
+    <VB6Object("MSFlexGridLib.SortSettings")> _
+    Public Enum SortSettings
+        flexSortNone = 0
+        flexSortGenericAscending = 1
+        flexSortGenericDescending = 2
+        flexSortNumericAscending = 3
+        flexSortNumericDescending = 4
+        flexSortStringNoCaseAscending = 5
+        flexSortStringNoCaseDescending = 6
+        flexSortStringAscending = 7
+        flexSortStringDescending = 8
+        flexSortCustom = 9
+    End Enum
+
     <VB6Object("MSFlexGridLib.TextStyleSettings")> _
     Public Enum TextStyleSettings
         flexTextFlat = 0

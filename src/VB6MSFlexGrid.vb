@@ -190,6 +190,12 @@ Partial Public Class VB6MSFlexGrid
             MyBase.OnMouseDoubleClick(e)
             _obj.OnMouseDoubleClick(e)
         End Sub
+        Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
+            Dim hit As HitTestInfo = HitTest(e.X, e.Y)
+            _obj._MouseRow = hit.RowIndex
+            _obj._MouseCol = hit.ColumnIndex
+            MyBase.OnMouseMove(e)
+        End Sub
 
     End Class
 
@@ -284,6 +290,33 @@ Partial Public Class VB6MSFlexGrid
             cellFont = _dataGridView.DefaultCellStyle.Font
         End If
         Return cellFont
+    End Function
+    ''' <summary>
+    ''' Compares two rows by the columns Col to ColSel, left to right, as a flexSort setting says;
+    ''' flexSortCustom asks the Compare event. The descending settings (even numbers) turn the
+    ''' result round.
+    ''' </summary>
+    Private Function CompareRows(ByVal row1 As Integer, ByVal row2 As Integer, ByVal setting As MSFlexGridLib.SortSettings) As Integer
+        Dim result As Short
+        If setting = MSFlexGridLib.SortSettings.flexSortCustom Then
+            RaiseEvent Compare(row1, row2, result)
+            Return result
+        End If
+        For c As Integer = Math.Min(Col, ColSel) To Math.Max(Col, ColSel)
+            Dim a As String = CStr(Me(row1, c).Value), b As String = CStr(Me(row2, c).Value)
+            Select Case setting
+                Case MSFlexGridLib.SortSettings.flexSortGenericAscending, MSFlexGridLib.SortSettings.flexSortGenericDescending
+                    result = If(IsNumeric(a) AndAlso IsNumeric(b), CDbl(a).CompareTo(CDbl(b)), Math.Sign(String.Compare(a, b, StringComparison.OrdinalIgnoreCase)))
+                Case MSFlexGridLib.SortSettings.flexSortNumericAscending, MSFlexGridLib.SortSettings.flexSortNumericDescending
+                    result = Val(a).CompareTo(Val(b))
+                Case MSFlexGridLib.SortSettings.flexSortStringNoCaseAscending, MSFlexGridLib.SortSettings.flexSortStringNoCaseDescending
+                    result = Math.Sign(String.Compare(a, b, StringComparison.OrdinalIgnoreCase))
+                Case MSFlexGridLib.SortSettings.flexSortStringAscending, MSFlexGridLib.SortSettings.flexSortStringDescending
+                    result = Math.Sign(String.CompareOrdinal(a, b))
+            End Select
+            If result <> 0 Then Exit For
+        Next
+        Return If(setting Mod 2 = 0, -result, result)
     End Function
     Private Sub OnEnterCell()
         RaiseEvent EnterCell()
@@ -582,10 +615,10 @@ Partial Public Class VB6MSFlexGrid
 
     Public Property ColData(ByVal index As Integer) As Integer
         Get
-            Return 0
+            Return CInt(_dataGridView.Columns(index).Tag)
         End Get
         Set(ByVal value As Integer)
-
+            _dataGridView.Columns(index).Tag = value
         End Set
     End Property
     Public ReadOnly Property ColIsVisible(ByVal index As Integer) As Boolean
@@ -593,9 +626,15 @@ Partial Public Class VB6MSFlexGrid
             Return _dataGridView.Columns(index).Visible
         End Get
     End Property
+    ''' <summary>
+    ''' The widths of the columns to the left, less the scrolled-off part for a non-fixed column.
+    ''' </summary>
     Public ReadOnly Property ColPos(ByVal index As Integer) As Integer
         Get
-            Return 0
+            For i As Integer = 0 To index - 1
+                ColPos += ColWidth(i)
+            Next
+            If index >= FixedCols Then ColPos -= VB6Utils.PixelToTwipsX(_dataGridView.HorizontalScrollingOffset)
         End Get
     End Property
     Public WriteOnly Property ColPosition(ByVal index As Integer) As Integer
@@ -819,10 +858,10 @@ Partial Public Class VB6MSFlexGrid
     End Property
     Public Property RowData(ByVal index As Integer) As Integer
         Get
-            Return 0
+            Return CInt(_dataGridView.Rows(index).Tag)
         End Get
         Set(ByVal value As Integer)
-
+            _dataGridView.Rows(index).Tag = value
         End Set
     End Property
 
@@ -855,7 +894,10 @@ Partial Public Class VB6MSFlexGrid
 
     Public ReadOnly Property RowPos(ByVal index As Integer) As Integer
         Get
-            Return 0
+            For i As Integer = 0 To index - 1
+                RowPos += RowHeight(i)
+            Next
+            If index >= FixedRows Then RowPos -= VB6Utils.PixelToTwipsY(_dataGridView.VerticalScrollingOffset)
         End Get
     End Property
 
@@ -938,8 +980,12 @@ Partial Public Class VB6MSFlexGrid
     <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     Public WriteOnly Property Sort() As Short
         Set(ByVal value As Short)
-
-
+            ' The order is worked out before any row moves, so Compare sees the rows in place.
+            Dim sorted As DataGridViewRow() = Enumerable.Range(FixedRows, Rows - FixedRows).OrderBy(Function(r) r, Comparer(Of Integer).Create(Function(r1, r2) CompareRows(r1, r2, CType(value, MSFlexGridLib.SortSettings)))).Select(Function(r) _dataGridView.Rows(r)).ToArray()
+            For Each gridRow As DataGridViewRow In sorted
+                _dataGridView.Rows.Remove(gridRow)
+            Next
+            _dataGridView.Rows.AddRange(sorted)
         End Set
     End Property
 

@@ -137,6 +137,47 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub FlexGridSortRowDataPositionsAndMouseCell()
+        Dim grid As New VB6MSFlexGrid With {.Size = New Size(300, 150)}
+        OnForm(New Size(400, 300),
+            Sub(f)
+                grid.Cols = 3 : grid.Rows = 1
+                For Each item In {"b", "10", "B", "9", "a"}
+                    grid.AddItem(vbTab & item)
+                    grid.RowData(grid.Rows - 1) = grid.Rows
+                Next
+                grid.ColData(1) = 7
+                Assert.Equal(7, grid.ColData(1))
+                Assert.Equal(0, grid.ColData(2))
+                Dim column1 = Function() String.Join(",", Enumerable.Range(1, grid.Rows - 1).Select(Function(r) grid.TextMatrix(r, 1)))
+                grid.Col = 1
+                grid.Sort = MSFlexGridLib.SortSettings.flexSortGenericAscending
+                Assert.Equal("9,10,a,b,B", column1())
+                grid.Sort = MSFlexGridLib.SortSettings.flexSortStringAscending
+                Assert.Equal("10,9,B,a,b", column1())
+                grid.Sort = MSFlexGridLib.SortSettings.flexSortStringNoCaseDescending
+                Assert.Equal("B,b,a,9,10", column1())
+                grid.Sort = MSFlexGridLib.SortSettings.flexSortNumericDescending
+                Assert.Equal("10,9,B,b,a", column1())
+                ' Custom: the Compare event orders the rows by their RowData, which moved with them.
+                AddHandler grid.Compare, Sub(r1, r2, ByRef cmp) cmp = Math.Sign(grid.RowData(r1) - grid.RowData(r2))
+                grid.Sort = MSFlexGridLib.SortSettings.flexSortCustom
+                Assert.Equal("b,10,B,9,a", column1())
+
+                grid.ColWidth(0) = 900 : grid.RowHeight(1) = 450
+                Assert.Equal(0, grid.ColPos(0))
+                Assert.Equal(grid.ColWidth(0) + grid.ColWidth(1), grid.ColPos(2))
+                Assert.Equal(grid.RowHeight(0) + grid.RowHeight(1), grid.RowPos(2))
+                ' The mouse over row 3, column 2 (after passing row 1).
+                Dim cellPoint = Function(r As Integer, c As Integer) grid.PointToScreen(New Point(CInt(f.ScaleX(grid.ColPos(c), 1, 3)) + 5, CInt(f.ScaleY(grid.RowPos(r), 1, 3)) + 5))
+                Dim p1 = cellPoint(1, 1), p2 = cellPoint(3, 2)
+                UserInput(String.Format("mousemove {0} {1} sleep 0.2 mousemove {2} {3}", p1.X, p1.Y, p2.X, p2.Y), Function() grid.MouseRow = 3)
+                Assert.Equal(3, grid.MouseRow)
+                Assert.Equal(2, grid.MouseCol)
+            End Sub, grid)
+    End Sub
+
+    <Fact>
     Public Sub MaskEdBoxTextBeforeShowAndTypedRejection()
         Dim mask As New VB6MaskEdBox, typed As New VB6MaskEdBox
         mask.Mask = "##-##" : typed.Mask = "##-##"

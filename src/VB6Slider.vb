@@ -192,8 +192,7 @@ Public Class VB6Slider
         VB6Utils.DispatchValidate(Me, e)
     End Sub
 
-    Protected Overrides Sub OnValueChanged(e As EventArgs)
-        MyBase.OnValueChanged(e)
+    Private Sub VB6Slider_ValueChanged(sender As Object, e As EventArgs) Handles MyBase.ValueChanged
         ' Fires on every base value change, including those caused by SetMinMax and by the
         ' Orientation setter.
         VB6EventDispatcher.Raise(Me, "Change")
@@ -248,7 +247,7 @@ Public Class VB6Slider
         End If
 
         ' Goes through the shadowed Value, so AdjustValue applies the new flag and bounds. It can
-        ' raise Change through OnValueChanged.
+        ' raise Change through ValueChanged.
         Me.Value = currentValue
     End Sub
 

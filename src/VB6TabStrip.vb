@@ -131,10 +131,9 @@ Public Class VB6TabStrip
             ' Must be cleared before the two reassignments below. While it is True, the TabFixed
             ' setters only store the value and return without touching ItemSize.
             ObjectIsInitializing = False
-            ' With the flag cleared, the getter reads ItemSize converted to twips and the setter
-            ' converts that back to pixels. Both the backing field and ItemSize are written.
-            TabFixedWidth = TabFixedWidth
-            TabFixedHeight = TabFixedHeight
+            ' The stored twips go to ItemSize now; a size of 0 leaves the default size.
+            TabFixedWidth = _tabFixedWidth
+            TabFixedHeight = _tabFixedHeight
         End If
     End Sub
 
@@ -760,7 +759,7 @@ Public Class VB6TabStrip
         End Get
         Set(ByVal value As Short)
             _tabFixedHeight = value
-            If ObjectIsInitializing Then Return
+            If ObjectIsInitializing OrElse value = 0 Then Return
             ' need to be xlated with the display resolution 
             Dim newHeight As Integer = VB6Utils.ToPixelY(Me, value, True, False)
             Me.ItemSize = New Size(ItemSize.Width, newHeight)
@@ -778,7 +777,7 @@ Public Class VB6TabStrip
         End Get
         Set(ByVal value As Short)
             _tabFixedWidth = value
-            If ObjectIsInitializing Then Return
+            If ObjectIsInitializing OrElse value = 0 Then Return
             'need to be xlated with the display resolution 
             Dim newWidth As Integer = VB6Utils.ToPixelX(Me, value, True)
             Me.ItemSize = New Size(newWidth, Me.ItemSize.Height)

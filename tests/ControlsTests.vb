@@ -310,4 +310,65 @@ Public Class ControlsTests
             End Sub, t1, t2, btn)
     End Sub
 
+    ' Issue 15, items 1-7: common controls on a shown form, used through real input (xdotool).
+
+    ''' <summary>Lets the shown form handle what is pending (drawing, placing, input) for a moment.</summary>
+    Private Shared Sub Pump()
+        Dim until As Date = Date.Now.AddMilliseconds(400)
+        Do While Date.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
+    ''' <summary>A person's mouse or keyboard (xdotool), then the form handles the input.</summary>
+    Private Shared Sub UserInput(ByVal xdotool As String)
+        Using p As Process = Process.Start(New ProcessStartInfo("timeout", "20 xdotool " & xdotool) With {.UseShellExecute = False})
+            p.WaitForExit()
+            Assert.Equal(0, p.ExitCode)
+        End Using
+        Pump()
+    End Sub
+
+    Private Shared Sub MoveMouseTo(ByVal c As Control, ByVal p As Point)
+        p = c.PointToScreen(p)
+        UserInput("mousemove --sync " & p.X & " " & p.Y)
+    End Sub
+
+    <Fact>
+    Public Sub TabStripTabsShowAndAClickRaisesClick()
+        Dim ts As New VB6TabStrip
+        ts.SetBounds(10, 10, 200, 100)
+        OnForm(
+            Sub(f)
+                ts.Tabs.Add(, "one", "One")
+                ts.Tabs.Add(, "two", "Two")
+                Dim clicks As Integer
+                AddHandler ts.Click, Sub() clicks += 1
+                Pump()
+                Dim r As Rectangle = ts.GetTabRect(1)
+                MoveMouseTo(ts, New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2))
+                UserInput("click 1")
+                Assert.Equal(2, ts.SelectedItem.Index)
+                Assert.Equal(1, clicks)
+            End Sub, ts)
+    End Sub
+
+    <Fact>
+    Public Sub SliderMovedByTheUserRaisesChange()
+        Dim slider As New VB6Slider
+        slider.SetBounds(10, 10, 200, 45)
+        OnForm(
+            Sub(f)
+                slider.Min = 0 : slider.Max = 10
+                Dim changes As Integer
+                AddHandler slider.Change, Sub() changes += 1
+                Pump()
+                MoveMouseTo(slider, New Point(180, 15))
+                UserInput("click 1")
+                Assert.NotEqual(0, slider.Value)
+                Assert.NotEqual(0, changes)
+            End Sub, slider)
+    End Sub
+
 End Class

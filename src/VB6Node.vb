@@ -156,9 +156,9 @@ Public Class VB6Node
     End Property
     Public Property Expanded() As Boolean
         Get
-            ' The stored flag wins, so Expanded stays True for a node without children.
-            ' VB6Nodes.Add applies the expansion once the first child arrives.
-            Return _expanded OrElse (Me.Object.Nodes.Count > 0 AndAlso Me.Object.IsExpanded)
+            ' A node without children keeps the stored flag; VB6Nodes.Add applies the expansion
+            ' once the first child arrives.
+            Return If(Me.Object.Nodes.Count > 0, Me.Object.IsExpanded, _expanded)
         End Get
         Set(ByVal value As Boolean)
             _expanded = value
@@ -289,8 +289,9 @@ Public Class VB6Node
     End Property
     Public ReadOnly Property Root() As VB6Node
         Get
-            ' This always returns item 1 of the collection, whichever node it is called on.
-            Return Me.Collection(1)
+            Dim top As TreeNode = Me.Object
+            Do While top.Parent IsNot Nothing : top = top.Parent : Loop
+            Return Me.Collection.FindVB6Item(top)
         End Get
     End Property
     Public Property Selected() As Boolean

@@ -266,7 +266,7 @@ Public Class VB6TreeView
         ' Only keyboard selections raise NodeClick here. Mouse clicks raise it from
         ' OnNodeMouseClick, and selections set from code raise none, so no click is reported
         ' twice.
-        If e.Action = TreeViewAction.ByKeyboard Then
+        If e.Action = TreeViewAction.ByKeyboard OrElse _byKey Then
             VB6TreeNodeEventDispatcher.Raise(Me, "NodeClick", Nodes.FindVB6Item(e.Node))
         End If
 
@@ -333,8 +333,11 @@ Public Class VB6TreeView
         End If
     End Sub
 
+    Private _byKey As Boolean
     Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
+        _byKey = True
         MyBase.OnKeyDown(e)
+        _byKey = False
         VB6Utils.DispatchKeyEvent(Me, "KeyDown", e)
     End Sub
 

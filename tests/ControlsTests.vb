@@ -371,4 +371,39 @@ Public Class ControlsTests
             End Sub, slider)
     End Sub
 
+    <Fact>
+    Public Sub NodeRootIsTheTopOfItsOwnBranch()
+        Using tv As New VB6TreeView
+            tv.Nodes.Add(, , "eu", "Europe")
+            tv.Nodes.Add(, , "af", "Africa")
+            tv.Nodes.Add("af", MSComctlLib.TreeRelationshipConstants.tvwChild, "gh", "Ghana")
+            tv.Nodes.Add("gh", MSComctlLib.TreeRelationshipConstants.tvwChild, "acc", "Accra")
+            Assert.Equal("af", tv.Nodes("acc").Root.Key)
+            Assert.Equal("eu", tv.Nodes("eu").Root.Key)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TreeViewKeysRaiseNodeClickAndCollapse()
+        Dim tv As New VB6TreeView
+        tv.SetBounds(10, 10, 200, 150)
+        OnForm(
+            Sub(f)
+                tv.Nodes.Add(, , "af", "Africa")
+                tv.Nodes.Add("af", MSComctlLib.TreeRelationshipConstants.tvwChild, "gh", "Ghana")
+                tv.Nodes.Add(, , "eu", "Europe")
+                tv.Nodes("af").Expanded = True
+                Dim clicked As New List(Of String)
+                AddHandler tv.NodeClick, Sub(n) clicked.Add(n.Key)
+                Pump()
+                Dim r As Rectangle = tv.Nodes("af").Object.Bounds
+                MoveMouseTo(tv, New Point(r.X + 5, r.Y + r.Height \ 2))
+                UserInput("click 1")
+                UserInput("key Down")
+                Assert.Equal({"af", "gh"}, clicked)
+                UserInput("key Up Left")
+                Assert.False(tv.Nodes("af").Expanded)
+            End Sub, tv)
+    End Sub
+
 End Class

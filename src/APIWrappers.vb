@@ -564,7 +564,7 @@ Friend Module APIWrappers
    End Function
 
    Public Function GetMouseLeftKeyState() As Boolean
-      Return GetAsyncKeyState(Keys.LButton) <> 0
+      Return (Control.MouseButtons And MouseButtons.Left) <> 0
    End Function
 
    Friend Function GetOwnerWindowHandle(ByVal hWnd As Integer) As Integer

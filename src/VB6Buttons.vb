@@ -34,6 +34,7 @@ Public Class VB6Buttons
         ' Assigning ImageList to itself runs its setter before the image argument is resolved.
         ParentControl.ImageList = ParentControl.ImageList
         image = VB6Utils.ConvertImageListIndex(image, True)
+        VB6ImageList.CheckImageIndex(ParentControl.ImageList, image, Not ParentControl.ObjectIsInitializing())
 
         ' The item's type depends on style, so style must be known before the item is created. The
         ' later Style assignment only stores the value.

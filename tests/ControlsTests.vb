@@ -406,4 +406,41 @@ Public Class ControlsTests
             End Sub, tv)
     End Sub
 
+    <Fact>
+    Public Sub ToolbarButtonWithAnImageNotInTheListIsNotAdded()
+        Dim tb As New VB6Toolbar, il As New VB6ImageList
+        il.BeginInit()
+        il.ImageList = New ImageList
+        il.EndInit()
+        il.ListImages.Add(, "red", New Bitmap(16, 16))
+        OnForm(
+            Sub(f)
+                tb.ImageList = il
+                Assert.Equal(35600, ErrNumber(Sub() tb.Buttons.Add(, "save", "Save", , 5)))
+                Assert.Equal(0, tb.ToolStrip.Items.Count)
+                tb.Buttons.Add(, "save", "Save", , 1)
+                Assert.Equal(1, tb.Buttons.Count)
+            End Sub, tb)
+    End Sub
+
+    <Fact>
+    Public Sub UpDownArrowPressedByTheUserSteps()
+        Dim ud As New VB6UpDown
+        ud.SetBounds(10, 10, 20, 40)
+        OnForm(
+            Sub(f)
+                ud.Min = 0 : ud.Max = 10
+                Dim log As New List(Of String)
+                AddHandler ud.UpClick, Sub() log.Add("UpClick")
+                AddHandler ud.Change, Sub() log.Add("Change")
+                Pump()
+                MoveMouseTo(ud, New Point(10, 10))
+                UserInput("mousedown 1")
+                UserInput("mouseup 1")
+                Assert.NotEqual(0, ud.Value)
+                Assert.Contains("Change", log)
+                Assert.Contains("UpClick", log)
+            End Sub, ud)
+    End Sub
+
 End Class

@@ -385,4 +385,137 @@ Public Class ControlsTests
             End Sub, t1, t2, btn)
     End Sub
 
+    ' Issue 15, items 1-7: common controls on a shown form, used through real input (xdotool).
+
+    ''' <summary>Lets the shown form handle what is pending (drawing, placing, input) for a moment.</summary>
+    Private Shared Sub Pump()
+        Dim until As Date = Date.Now.AddMilliseconds(400)
+        Do While Date.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
+    ''' <summary>A person's mouse or keyboard (xdotool), then the form handles the input.</summary>
+    Private Shared Sub UserInput(ByVal xdotool As String)
+        Using p As Process = Process.Start(New ProcessStartInfo("timeout", "20 xdotool " & xdotool) With {.UseShellExecute = False})
+            p.WaitForExit()
+            Assert.Equal(0, p.ExitCode)
+        End Using
+        Pump()
+    End Sub
+
+    Private Shared Sub MoveMouseTo(ByVal c As Control, ByVal p As Point)
+        p = c.PointToScreen(p)
+        UserInput("mousemove --sync " & p.X & " " & p.Y)
+    End Sub
+
+    <Fact>
+    Public Sub TabStripTabsShowAndAClickRaisesClick()
+        Dim ts As New VB6TabStrip
+        ts.SetBounds(10, 10, 200, 100)
+        OnForm(
+            Sub(f)
+                ts.Tabs.Add(, "one", "One")
+                ts.Tabs.Add(, "two", "Two")
+                Dim clicks As Integer
+                AddHandler ts.Click, Sub() clicks += 1
+                Pump()
+                Dim r As Rectangle = ts.GetTabRect(1)
+                MoveMouseTo(ts, New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2))
+                UserInput("click 1")
+                Assert.Equal(2, ts.SelectedItem.Index)
+                Assert.Equal(1, clicks)
+            End Sub, ts)
+    End Sub
+
+    <Fact>
+    Public Sub SliderMovedByTheUserRaisesChange()
+        Dim slider As New VB6Slider
+        slider.SetBounds(10, 10, 200, 45)
+        OnForm(
+            Sub(f)
+                slider.Min = 0 : slider.Max = 10
+                Dim changes As Integer
+                AddHandler slider.Change, Sub() changes += 1
+                Pump()
+                MoveMouseTo(slider, New Point(180, 15))
+                UserInput("click 1")
+                Assert.NotEqual(0, slider.Value)
+                Assert.NotEqual(0, changes)
+            End Sub, slider)
+    End Sub
+
+    <Fact>
+    Public Sub NodeRootIsTheTopOfItsOwnBranch()
+        Using tv As New VB6TreeView
+            tv.Nodes.Add(, , "eu", "Europe")
+            tv.Nodes.Add(, , "af", "Africa")
+            tv.Nodes.Add("af", MSComctlLib.TreeRelationshipConstants.tvwChild, "gh", "Ghana")
+            tv.Nodes.Add("gh", MSComctlLib.TreeRelationshipConstants.tvwChild, "acc", "Accra")
+            Assert.Equal("af", tv.Nodes("acc").Root.Key)
+            Assert.Equal("eu", tv.Nodes("eu").Root.Key)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TreeViewKeysRaiseNodeClickAndCollapse()
+        Dim tv As New VB6TreeView
+        tv.SetBounds(10, 10, 200, 150)
+        OnForm(
+            Sub(f)
+                tv.Nodes.Add(, , "af", "Africa")
+                tv.Nodes.Add("af", MSComctlLib.TreeRelationshipConstants.tvwChild, "gh", "Ghana")
+                tv.Nodes.Add(, , "eu", "Europe")
+                tv.Nodes("af").Expanded = True
+                Dim clicked As New List(Of String)
+                AddHandler tv.NodeClick, Sub(n) clicked.Add(n.Key)
+                Pump()
+                Dim r As Rectangle = tv.Nodes("af").Object.Bounds
+                MoveMouseTo(tv, New Point(r.X + 5, r.Y + r.Height \ 2))
+                UserInput("click 1")
+                UserInput("key Down")
+                Assert.Equal({"af", "gh"}, clicked)
+                UserInput("key Up Left")
+                Assert.False(tv.Nodes("af").Expanded)
+            End Sub, tv)
+    End Sub
+
+    <Fact>
+    Public Sub ToolbarButtonWithAnImageNotInTheListIsNotAdded()
+        Dim tb As New VB6Toolbar, il As New VB6ImageList
+        il.BeginInit()
+        il.ImageList = New ImageList
+        il.EndInit()
+        il.ListImages.Add(, "red", New Bitmap(16, 16))
+        OnForm(
+            Sub(f)
+                tb.ImageList = il
+                Assert.Equal(35600, ErrNumber(Sub() tb.Buttons.Add(, "save", "Save", , 5)))
+                Assert.Equal(0, tb.ToolStrip.Items.Count)
+                tb.Buttons.Add(, "save", "Save", , 1)
+                Assert.Equal(1, tb.Buttons.Count)
+            End Sub, tb)
+    End Sub
+
+    <Fact>
+    Public Sub UpDownArrowPressedByTheUserSteps()
+        Dim ud As New VB6UpDown
+        ud.SetBounds(10, 10, 20, 40)
+        OnForm(
+            Sub(f)
+                ud.Min = 0 : ud.Max = 10
+                Dim log As New List(Of String)
+                AddHandler ud.UpClick, Sub() log.Add("UpClick")
+                AddHandler ud.Change, Sub() log.Add("Change")
+                Pump()
+                MoveMouseTo(ud, New Point(10, 10))
+                UserInput("mousedown 1")
+                UserInput("mouseup 1")
+                Assert.NotEqual(0, ud.Value)
+                Assert.Contains("Change", log)
+                Assert.Contains("UpClick", log)
+            End Sub, ud)
+    End Sub
+
 End Class

@@ -16,9 +16,8 @@ Public Class DAODBEngine
     Private _workspaces As DAOWorkspaces
 
     Public Sub New()
-        ' Creates the engine COM object from its class ID at run time; Activator.CreateInstance
-        ' throws COMException when that class is not registered.
-        Me.New(DirectCast(Activator.CreateInstance(Type.GetTypeFromCLSID(New Guid("00000100-0000-0010-8000-00AA006D2EA4"))), DAO.DBEngine))
+        ' Creates the DAO 3.6 engine object by its ProgId at run time.
+        Me.New(DirectCast(CreateObject("DAO.DBEngine.36"), DAO.DBEngine))
     End Sub
 
     Friend Sub New(ByVal obj As DAO.DBEngine)

@@ -100,6 +100,7 @@ Namespace DAO
         Public Property Value As Object
     End Class
 
+    <Runtime.InteropServices.ProgId("DAO.DBEngine.36")>
     Public Class DBEngine : Inherits _DBEngine : End Class
 
     ''' <summary>Engine-wide calls go to the default workspace, Workspaces(0).</summary>

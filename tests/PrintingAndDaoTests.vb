@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports DT = VBLibrary.DAOEnums.DataTypeEnum
 
 Public Class PrintingAndDaoTests
@@ -107,14 +106,8 @@ Public Class PrintingAndDaoTests
             End Sub)
     End Sub
 
-    ' The public constructor and DBEngine6 look the engine up by CLSID, which aborts Mono; the
-    ' constructor over a DAO engine is Friend, so it is reached by reflection.
-    Private Shared Function NewEngine() As DAODBEngine
-        Return DirectCast(Activator.CreateInstance(GetType(DAODBEngine), BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Object() {New DAO.DBEngine()}, Nothing), DAODBEngine)
-    End Function
-
     Private Shared Function NewDatabase() As DAODatabase
-        Dim db = NewEngine().Workspaces(0).CreateDatabase(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".mdb"), ";LANGID=0x0409")
+        Dim db = VB6Helpers.DBEngine.Workspaces(0).CreateDatabase(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".mdb"), ";LANGID=0x0409")
         Dim td = db.CreateTableDef("People")
         td.Fields.Append(td.CreateField("Id", DT.dbLong))
         td.Fields.Append(td.CreateField("Name", DT.dbText, 50))
@@ -142,7 +135,7 @@ Public Class PrintingAndDaoTests
 
     <Fact>
     Public Sub DaoDatabaseTablesRecordsetsAndQueries()
-        Dim engine = NewEngine()
+        Dim engine = VB6Helpers.DBEngine
         Dim db = NewDatabase()
         Assert.Equal(1, db.TableDefs.Count)
         Assert.Equal(3, db.TableDefs("People").Fields.Count)

@@ -1,7 +1,8 @@
 ' Stands in for the DAO database engine (DBEngine and its object tree) that src/DAO*.vb wraps.
 ' A plain in-memory engine: databases live by name for the life of the process, a table keeps its
 ' rows in a DataTable, recordsets move over those rows. No SQL is run beyond "SELECT * FROM table
-' [WHERE ...] [ORDER BY ...]", whose clauses go to DataTable.Select.
+' [WHERE ...] [ORDER BY ...]" and the DELETE, UPDATE and INSERT ... VALUES of Database.Execute,
+' whose clauses go to DataTable.Select and DataColumn expressions.
 Imports System.Collections
 Imports System.Collections.Generic
 Imports System.Data
@@ -194,14 +195,28 @@ Namespace DAO
         Public Property IsolateODBCTrans As Short
         Public Property LoginTimeout As Integer
 
-        ' Changes are kept at once; there is no transaction log to commit or roll back.
+        ' Each BeginTrans keeps the rows of the workspace's tables with their values; Rollback puts
+        ' back the latest kept (the same row objects where they still exist, so recordsets see them).
+        Private ReadOnly _saved As New Stack(Of Dictionary(Of DataTable, Dictionary(Of DataRow, Object())))
+
         Public Sub BeginTrans()
+            Dim tables = Databases.List.Concat(Connections.List.Select(Function(c) c.Database)).SelectMany(Function(db) db.TableDefs.List).Select(Function(td) td.Data).Distinct
+            _saved.Push(tables.ToDictionary(Function(t) t, Function(t) t.Rows.Cast(Of DataRow).ToDictionary(Function(r) r, Function(r) r.ItemArray)))
         End Sub
 
         Public Sub CommitTrans(Optional options As Integer = 0)
+            _saved.Pop()
         End Sub
 
         Public Sub Rollback()
+            For Each t In _saved.Pop()
+                For Each r In t.Key.Rows.Cast(Of DataRow).ToArray
+                    If Not t.Value.ContainsKey(r) Then t.Key.Rows.Remove(r)
+                Next
+                For Each r In t.Value
+                    If r.Key.RowState = DataRowState.Detached Then t.Key.Rows.Add(r.Value) Else r.Key.ItemArray = r.Value
+                Next
+            Next
         End Sub
 
         Public Sub Close()
@@ -295,9 +310,63 @@ Namespace DAO
             Return New TableDef With {.Name = CStr(Opt(name, "")), .Attributes = CInt(Opt(attributes, 0)), .SourceTableName = CStr(Opt(sourceTableName, "")), .Connect = CStr(Opt(connect, ""))}
         End Function
 
+        ''' <summary>
+        ''' Runs "DELETE [*] FROM table [WHERE ...]", "UPDATE table SET field = value, ... [WHERE ...]" or
+        ''' "INSERT INTO table [(field, ...)] VALUES (value, ...)" and sets RecordsAffected. The WHERE
+        ''' clause goes to DataTable.Select as in OpenRecordset; a value is a DataColumn expression
+        ''' (a literal, the row's fields, arithmetic), worked out before any field is set.
+        ''' </summary>
         Public Sub Execute(query As String, Optional options As Object = Nothing)
-            Throw New NotSupportedException("The stand-in DAO engine runs no action queries: " & query)
+            Const ro = RegexOptions.IgnoreCase Or RegexOptions.Singleline
+            Const tail = "(?:\s+WHERE\s+(?<where>.+?))?\s*;?\s*$"
+            Dim m = Regex.Match(query, "^\s*DELETE\s+(?:\*\s+)?FROM\s+\[?(?<table>[^\]\s;]+)\]?" & tail, ro)
+            If Not m.Success Then m = Regex.Match(query, "^\s*UPDATE\s+\[?(?<table>[^\]\s;]+)\]?\s+SET\s+(?<set>.+?)" & tail, ro)
+            If Not m.Success Then m = Regex.Match(query, "^\s*INSERT\s+INTO\s+\[?(?<table>[^\]\s;(]+)\]?\s*(?:\((?<cols>[^)]*)\))?\s*VALUES\s*\((?<vals>.*)\)\s*;?\s*$", ro)
+            Dim def = If(m.Success, TableDefs.Named(m.Groups("table").Value), Nothing)
+            If def Is Nothing Then Throw New NotSupportedException("The stand-in DAO engine runs DELETE, UPDATE and INSERT ... VALUES on a table only: " & query)
+            Dim t = def.Data, bare = Function(n As String) n.Trim(" "c, "["c, "]"c)
+            Dim rows = t.Select(m.Groups("where").Value)
+            If m.Groups("vals").Success Then
+                Dim one As New DataTable, r = t.NewRow
+                one.Rows.Add()
+                Dim vals = Items(m.Groups("vals").Value)
+                Dim cols = If(m.Groups("cols").Success, Items(m.Groups("cols").Value).Select(bare).ToArray, def.Fields.List.Select(Function(f) f.Name).ToArray)
+                For i = 0 To vals.Length - 1
+                    r(cols(i)) = Eval(one, vals(i), {one.Rows(0)})(0)
+                Next
+                t.Rows.Add(r)
+                rows = {r}
+            ElseIf m.Groups("set").Success Then
+                Dim sets = Items(m.Groups("set").Value).Select(Function(a) a.Split({"="c}, 2)).ToArray
+                Dim vals = sets.Select(Function(a) Eval(t, a(1), rows)).ToArray
+                For i = 0 To sets.Length - 1
+                    For j = 0 To rows.Length - 1
+                        rows(j)(bare(sets(i)(0))) = vals(i)(j)
+                    Next
+                Next
+            Else
+                For Each r In rows
+                    t.Rows.Remove(r)
+                Next
+            End If
+            def.LastUpdated = Date.Now
+            RecordsAffected = rows.Length
         End Sub
+
+        ''' <summary>The items of a comma-separated list; commas inside 'text', #dates#, [names] or (...) stay.</summary>
+        Private Shared Function Items(list As String) As String()
+            Return Regex.Matches(list, "(?:'(?:[^']|'')*'|#[^#]*#|\[[^\]]*\]|\([^)]*\)|[^,'#\[(])+").Cast(Of Match).Select(Function(x) x.Value.Trim).ToArray
+        End Function
+
+        ''' <summary>The value of a DataColumn expression on each of the rows of t.</summary>
+        Private Shared Function Eval(t As DataTable, expr As String, rows As DataRow()) As Object()
+            Dim c = t.Columns.Add(Guid.NewGuid.ToString("N"), GetType(Object), expr)
+            Try
+                Return rows.Select(Function(r) r(c)).ToArray
+            Finally
+                t.Columns.Remove(c)
+            End Try
+        End Function
 
         ''' <summary>Opens a table, a saved query or the SQL text "SELECT * FROM table [WHERE ...] [ORDER BY ...]".</summary>
         Public Function OpenRecordset(name As String, Optional type As Object = Nothing, Optional options As Object = Nothing, Optional lockEdit As Object = Nothing) As Recordset
@@ -641,7 +710,8 @@ Namespace DAO
         End Sub
 
         Public Sub Execute(Optional options As Object = Nothing)
-            Db.Execute(SQL, options)
+            Db.Execute(Resolved(), options)
+            RecordsAffected = Db.RecordsAffected
         End Sub
 
         Public Function OpenRecordset(Optional type As Object = Nothing, Optional options As Object = Nothing, Optional lockEdit As Object = Nothing) As Recordset

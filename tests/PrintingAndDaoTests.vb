@@ -156,6 +156,27 @@ Public Class PrintingAndDaoTests
         Assert.Equal("Ann;", Names(qd.OpenRecordset()))
         qd.Parameters("MinAge").Value = 0
         Assert.Equal("Rob;Ann;", Names(db.QueryDefs("Older").OpenRecordset()))
+
+        db.Execute("INSERT INTO People (Id, Name, Age) VALUES (5, 'O''Dee', 50)")
+        Assert.Equal(1, db.RecordsAffected)
+        db.Execute("UPDATE People SET Age = Age + 1, Name = Name + '!' WHERE Age < 40")
+        Assert.Equal(2, db.RecordsAffected)
+        Dim del = db.CreateQueryDef("", "PARAMETERS Who Text; DELETE FROM People WHERE Name = Who")
+        del("Who").Value = "O'Dee"
+        del.Execute()
+        Assert.Equal(1, del.RecordsAffected)
+        Assert.Equal("Rob!;Ann!;", Names(db.OpenRecordset("SELECT * FROM People ORDER BY Age")))
+
+        rs.MoveFirst()
+        engine.BeginTrans()
+        rs.Edit()
+        rs("Name").Value = "Changed"
+        rs.Update()
+        db.Execute("DELETE FROM People WHERE Id = 2")
+        Assert.Equal("Changed;", Names(db.OpenRecordset("People")))
+        engine.Rollback()
+        Assert.Equal("Ann!", rs("Name").Value)
+        Assert.Equal("Ann!;Rob!;", Names(db.OpenRecordset("People")))
         Assert.Equal(0, engine.Errors.Count)
         db.Close()
     End Sub

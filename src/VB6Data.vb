@@ -434,19 +434,7 @@ Public Class VB6Data
     End Sub
     Public Overrides Sub Refresh()
         MyBase.Refresh()
-        ' AndAlso binds tighter than OrElse, so the buttons are disabled when there is no
-        ' recordset or it is empty.
-        If Recordset Is Nothing OrElse Recordset.BOF AndAlso Recordset.EOF Then
-            btnMoveFirst.Enabled = False
-            btnMovePrevious.Enabled = False
-            btnMoveNext.Enabled = False
-            btnMoveLast.Enabled = False
-        Else
-            btnMoveFirst.Enabled = True
-            btnMovePrevious.Enabled = Not Recordset.BOF
-            btnMoveNext.Enabled = Not Recordset.EOF OrElse EOFAction = VBRUN.DataEOFConstants.vbAddNew
-            btnMoveLast.Enabled = True
-        End If
+        EnableMoveButtons(Recordset)
         If Recordset IsNot Nothing Then
             ' Cleared so FirePendingReposition does not raise a second Reposition after this one.
             _repositionPending = False
@@ -692,6 +680,21 @@ Public Class VB6Data
     End Property
     Private _recordset As DAORecordset
     <Browsable(False)> <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    Private Sub EnableMoveButtons(rs As DAORecordset)
+        ' AndAlso binds tighter than OrElse, so the buttons are disabled when there is no
+        ' recordset or it is empty.
+        If rs Is Nothing OrElse rs.BOF AndAlso rs.EOF Then
+            btnMoveFirst.Enabled = False
+            btnMovePrevious.Enabled = False
+            btnMoveNext.Enabled = False
+            btnMoveLast.Enabled = False
+        Else
+            btnMoveFirst.Enabled = True
+            btnMovePrevious.Enabled = Not rs.BOF
+            btnMoveNext.Enabled = Not rs.EOF OrElse EOFAction = VBRUN.DataEOFConstants.vbAddNew
+            btnMoveLast.Enabled = True
+        End If
+    End Sub
     Public Property Recordset As DAORecordset
         Get
             ' Opened lazily. While opening fails or is skipped, every read of Recordset tries
@@ -708,6 +711,7 @@ Public Class VB6Data
             _recordset = value
             If value IsNot Nothing Then VB6EventDispatcher.Raise(Me, "Reposition")
             UpdateControls()
+            EnableMoveButtons(value)
         End Set
     End Property
     <Browsable(False)> <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>

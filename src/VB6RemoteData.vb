@@ -296,16 +296,19 @@ ShowError:
 
     Public Overrides Sub Refresh()
         MyBase.Refresh()
-        If Resultset Is Nothing OrElse (Resultset.BOF AndAlso Resultset.EOF) Then
+        EnableMoveButtons(Resultset)
+    End Sub
+    Private Sub EnableMoveButtons(rs As rdoResultset)
+        If rs Is Nothing OrElse (rs.BOF AndAlso rs.EOF) Then
             btnMoveFirst.Enabled = False
             btnMovePrevious.Enabled = False
             btnMoveNext.Enabled = False
             btnMoveLast.Enabled = False
         Else
             btnMoveFirst.Enabled = True
-            btnMovePrevious.Enabled = Not Resultset.BOF
+            btnMovePrevious.Enabled = Not rs.BOF
             ' At EOF, Next stays enabled under rdAddNew so the user can add a row.
-            btnMoveNext.Enabled = Not Resultset.EOF OrElse EOFAction = MSRDC.EOFActionConstants.rdAddNew
+            btnMoveNext.Enabled = Not rs.EOF OrElse EOFAction = MSRDC.EOFActionConstants.rdAddNew
             btnMoveLast.Enabled = True
         End If
     End Sub
@@ -862,6 +865,7 @@ ShowError:
                     VBLibrary.Events.VB6EventDispatcher.Raise(Me, "Reposition")
                 End If
                 UpdateControls()
+                EnableMoveButtons(value)
             End If
         End Set
     End Property

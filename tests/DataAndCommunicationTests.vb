@@ -1,7 +1,6 @@
 Imports System.Data
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Reflection
 Imports System.Text
 Imports System.Threading
 
@@ -92,12 +91,18 @@ Public Class DataAndCommunicationTests
         Assert.ThrowsAny(Of Exception)(Sub() f.Type = StdFormat.FormatType.fmtPicture)
     End Sub
 
-    ' VB6Data's own open path makes New DAODBEngine(), whose COM class lookup ends the Mono process;
-    ' the engine over the DAO stand-in is made through its Friend constructor (no public path).
+    ' A user's click on a data control's Next button (the third of its four, 25 pixels wide).
+    Private Shared Sub ClickNext(data As Control)
+        Dim p = data.PointToScreen(New Point(data.ClientSize.Width - 37, data.ClientSize.Height \ 2))
+        Using x = Process.Start(New ProcessStartInfo("timeout", $"20 xdotool mousemove {p.X} {p.Y} click 1") With {.UseShellExecute = False})
+            x.WaitForExit()
+        End Using
+    End Sub
+
     <Fact>
-    Public Sub DataControlMovesBoundTextBoxThroughDaoRecordset()
-        Dim engine = CType(GetType(DAODBEngine).GetConstructor(BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(DAO.DBEngine)}, Nothing).Invoke({New DAO.DBEngine}), DAODBEngine)
-        Dim db As DAODatabase = engine.CreateDatabase("datactl" & Guid.NewGuid().ToString("N") & ".mdb", ";LANGID=0x0409")
+    Public Sub DataControlOpensByDatabaseNameWritesBackAndMovesOnAnAssignedRecordset()
+        Dim file = "datactl" & Guid.NewGuid().ToString("N") & ".mdb"
+        Dim db As DAODatabase = VB6Helpers.DBEngine.CreateDatabase(file, ";LANGID=0x0409")
         Dim td As DAOTableDef = db.CreateTableDef("Items")
         td.Fields.Append(td.CreateField("Name", DAOEnums.DataTypeEnum.dbText, 20))
         db.TableDefs.Append(td)
@@ -107,28 +112,24 @@ Public Class DataAndCommunicationTests
             rs.Fields("Name").Value = n
             rs.Update()
         Next
-        rs.MoveFirst()
-        RunInMessageLoop(
-            Sub()
-                Using form As New VB6Form
-                    Dim data1 As New VB6Data, text1 As New VB6TextBox
-                    form.Controls.Add(data1)
-                    form.Controls.Add(text1)
-                    form.Show()
-                    Dim moves As Integer
-                    AddHandler data1.Reposition, Sub() moves += 1
-                    data1.Recordset = rs
-                    text1.DataField = "Name"
-                    text1.DataSource = data1
-                    Assert.Equal("A", text1.Text)
-                    data1.Recordset_MoveNext()
-                    Assert.Equal("B", text1.Text)
-                    data1.Recordset_MoveLast()
-                    Assert.Equal("C", text1.Text)
-                    Assert.True(moves >= 2)
-                    form.Close()
-                End Using
-            End Sub)
+        Dim data1 As New VB6Data With {.DatabaseName = file, .RecordSource = "Items"}
+        Dim text1 As New VB6TextBox With {.DataField = "Name", .Location = New Point(0, 50)}
+        OnForm(
+            Sub(form)
+                text1.DataSource = data1
+                data1.Refresh()
+                Assert.Equal("A", text1.Text)
+                text1.Text = "A2"
+                ClickNext(data1)
+                Assert.True(WaitFor(Function() text1.Text = "B"))
+                ' An empty result disables the buttons; an assigned recordset enables them again.
+                data1.RecordSource = "SELECT * FROM Items WHERE Name = 'none'"
+                data1.Refresh()
+                data1.Recordset = db.OpenRecordset("Items", DAOEnums.RecordsetTypeEnum.dbOpenDynaset)
+                Assert.Equal("A2", text1.Text)
+                ClickNext(data1)
+                Assert.True(WaitFor(Function() text1.Text = "B"))
+            End Sub, data1, text1)
     End Sub
 
     <Fact>

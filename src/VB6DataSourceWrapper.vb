@@ -51,7 +51,8 @@ Friend Class VB6DataSourceWrapper
                 Return result
             Else
                 'We're about to overwrite the old wrapper.  Copy any old bound controls to the new wrapper.
-                For Each ctl As IVB6BoundControl In oldWrapper.BoundControls
+                ' Rebinding removes each control from oldWrapper.BoundControls, so a copy is walked.
+                For Each ctl As IVB6BoundControl In oldWrapper.BoundControls.ToArray()
                     ctl.DataSource = dataSource
                 Next
             End If

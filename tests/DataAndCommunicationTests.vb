@@ -132,6 +132,51 @@ Public Class DataAndCommunicationTests
             End Sub, data1, text1)
     End Sub
 
+    ' A ported class with DataSourceBehavior vbDataSource: one ADO recordset per data member.
+    Private Class TwoMembers
+        Implements IVB6DataSourceClass
+        Private ReadOnly _sets As New Dictionary(Of String, ADODB.Recordset)
+
+        Public Sub GetDataMember(ByRef dataMember As String, ByRef data As Object) Implements IVB6DataSourceClass.GetDataMember
+            If Not _sets.ContainsKey(dataMember) Then
+                _sets(dataMember) = NewRecordset()
+                If dataMember = "Second" Then _sets(dataMember).MoveNext()
+            End If
+            data = _sets(dataMember)
+        End Sub
+
+        Public Sub DataMemberChanged(dataMember As String) Implements IVB6DataSourceClass.DataMemberChanged
+        End Sub
+
+        Public ReadOnly Property DataMembers As VB6DataMembers Implements IVB6DataSourceClass.DataMembers
+            Get
+                Return New VB6DataMembers
+            End Get
+        End Property
+    End Class
+
+    <Fact>
+    Public Sub BoundControlsUseAndSwitchDataMembersOfOneSourceClass()
+        Dim source As New TwoMembers
+        Dim text1 As New VB6TextBox With {.DataField = "Name", .DataMember = "First"}
+        Dim text2 As New VB6TextBox With {.DataField = "Name", .DataMember = "Second"}
+        OnForm(
+            Sub(form)
+                text1.DataSource = source
+                text2.DataSource = source
+                Assert.Equal("Pen", text1.Text)
+                Assert.Equal("Ink", text2.Text)
+                text1.DataMember = "Second"
+                Assert.Equal("Ink", text1.Text)
+                text1.DataMember = "First"
+                Assert.Equal("Pen", text1.Text)
+                Dim first As Object = Nothing
+                source.GetDataMember("First", first)
+                DirectCast(first, ADODB.Recordset).MoveNext()
+                Assert.Equal("Ink", text1.Text)
+            End Sub, text1, text2)
+    End Sub
+
     <Fact>
     Public Sub RemoteDataControlLoadsAndWritesBackBoundTextBox()
         Dim table As New DataTable("Items")

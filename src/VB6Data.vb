@@ -679,7 +679,6 @@ Public Class VB6Data
         End Set
     End Property
     Private _recordset As DAORecordset
-    <Browsable(False)> <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Private Sub EnableMoveButtons(rs As DAORecordset)
         ' AndAlso binds tighter than OrElse, so the buttons are disabled when there is no
         ' recordset or it is empty.
@@ -695,6 +694,7 @@ Public Class VB6Data
             btnMoveLast.Enabled = True
         End If
     End Sub
+    <Browsable(False)> <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Property Recordset As DAORecordset
         Get
             ' Opened lazily. While opening fails or is skipped, every read of Recordset tries

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports DT = VBLibrary.DAOEnums.DataTypeEnum
 
 Public Class PrintingAndDaoTests
@@ -107,14 +106,8 @@ Public Class PrintingAndDaoTests
             End Sub)
     End Sub
 
-    ' The public constructor and DBEngine6 look the engine up by CLSID, which aborts Mono; the
-    ' constructor over a DAO engine is Friend, so it is reached by reflection.
-    Private Shared Function NewEngine() As DAODBEngine
-        Return DirectCast(Activator.CreateInstance(GetType(DAODBEngine), BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Object() {New DAO.DBEngine()}, Nothing), DAODBEngine)
-    End Function
-
     Private Shared Function NewDatabase() As DAODatabase
-        Dim db = NewEngine().Workspaces(0).CreateDatabase(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".mdb"), ";LANGID=0x0409")
+        Dim db = VB6Helpers.DBEngine.Workspaces(0).CreateDatabase(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".mdb"), ";LANGID=0x0409")
         Dim td = db.CreateTableDef("People")
         td.Fields.Append(td.CreateField("Id", DT.dbLong))
         td.Fields.Append(td.CreateField("Name", DT.dbText, 50))
@@ -142,7 +135,7 @@ Public Class PrintingAndDaoTests
 
     <Fact>
     Public Sub DaoDatabaseTablesRecordsetsAndQueries()
-        Dim engine = NewEngine()
+        Dim engine = VB6Helpers.DBEngine
         Dim db = NewDatabase()
         Assert.Equal(1, db.TableDefs.Count)
         Assert.Equal(3, db.TableDefs("People").Fields.Count)
@@ -163,6 +156,27 @@ Public Class PrintingAndDaoTests
         Assert.Equal("Ann;", Names(qd.OpenRecordset()))
         qd.Parameters("MinAge").Value = 0
         Assert.Equal("Rob;Ann;", Names(db.QueryDefs("Older").OpenRecordset()))
+
+        db.Execute("INSERT INTO People (Id, Name, Age) VALUES (5, 'O''Dee', 50)")
+        Assert.Equal(1, db.RecordsAffected)
+        db.Execute("UPDATE People SET Age = Age + 1, Name = Name + '!' WHERE Age < 40")
+        Assert.Equal(2, db.RecordsAffected)
+        Dim del = db.CreateQueryDef("", "PARAMETERS Who Text; DELETE FROM People WHERE Name = Who")
+        del("Who").Value = "O'Dee"
+        del.Execute()
+        Assert.Equal(1, del.RecordsAffected)
+        Assert.Equal("Rob!;Ann!;", Names(db.OpenRecordset("SELECT * FROM People ORDER BY Age")))
+
+        rs.MoveFirst()
+        engine.BeginTrans()
+        rs.Edit()
+        rs("Name").Value = "Changed"
+        rs.Update()
+        db.Execute("DELETE FROM People WHERE Id = 2")
+        Assert.Equal("Changed;", Names(db.OpenRecordset("People")))
+        engine.Rollback()
+        Assert.Equal("Ann!", rs("Name").Value)
+        Assert.Equal("Ann!;Rob!;", Names(db.OpenRecordset("People")))
         Assert.Equal(0, engine.Errors.Count)
         db.Close()
     End Sub

@@ -2548,12 +2548,10 @@ ByVal gr As Graphics)
         ByVal xAxis As Boolean) As Single
       If designMode Then Return value
       ' With both scales omitted, the value is taken as scale mode 8 and converted into the
-      ' container's mode. Omitting just one of them raises error 448.
+      ' container's mode; an omitted scale alone is the container's mode.
       If fromScale < 0 AndAlso toScale < 0 Then
          fromScale = 8
          toScale = CInt(scaleMode)
-      ElseIf fromScale < 0 OrElse toScale < 0 Then
-         Err.Raise(448)
       ElseIf fromScale < 0 Then
          fromScale = CInt(scaleMode)
       ElseIf toScale < 0 Then

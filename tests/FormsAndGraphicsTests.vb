@@ -358,4 +358,13 @@ Public Class FormsAndGraphicsTests
         End Function
     End Class
 
+    ' Issue 14, 1: a scale left out of ScaleX/ScaleY is the form's own ScaleMode (twips here).
+    <Fact>
+    Public Sub ScaleXYWithOneScaleOmitted()
+        Using form As New VB6Form
+            Assert.Equal(10 * VB6Helpers.Screen.TwipsPerPixelX, form.ScaleX(10, VBRUN.ScaleModeConstants.vbPixels), 2)
+            Assert.Equal(10, form.ScaleY(10 * VB6Helpers.Screen.TwipsPerPixelY, , VBRUN.ScaleModeConstants.vbPixels), 2)
+        End Using
+    End Sub
+
 End Class

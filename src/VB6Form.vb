@@ -2283,7 +2283,7 @@ Public Class VB6Form
         ' The first form shown while no message loop runs becomes the main form, unless it is an
         ' MDI child or a splash screen. Application.Run blocks until that form closes, and the
         ' modal argument is ignored.
-        If Not System.Windows.Forms.Application.MessageLoop AndAlso Not IsMdiChild AndAlso Not IsSplashScreen Then
+        If Not System.Windows.Forms.Application.MessageLoop AndAlso Not VB6HiddenStartupForm.Running AndAlso Not IsMdiChild AndAlso Not IsSplashScreen Then
             ' this is the main form: start the message loop
             System.Windows.Forms.Application.Run(Me)
         ElseIf modal = 0 OrElse Me.Modal Then

@@ -47,7 +47,15 @@ Partial Friend Class VB6HiddenStartupForm
         s_mainArguments = arguments
         s_mainMethod = Assembly.GetEntryAssembly().EntryPoint
         s_instance = New VB6HiddenStartupForm
+        Running = True
         Application.Run(s_instance)
+        Running = False
         Return True
     End Function
+
+    ''' <summary>
+    ''' True while the loop started in Run runs. Application.MessageLoop is False inside it once a
+    ''' modal dialog has closed.
+    ''' </summary>
+    Friend Shared Property Running As Boolean
 End Class

@@ -367,4 +367,22 @@ Public Class FormsAndGraphicsTests
         End Using
     End Sub
 
+    ' Issue 14, 2: after a modal dialog (the message box that shows the example's command line,
+    ' closed with Return), the main form's modeless Show runs in the library's loop, so the
+    ' program ends when that form is closed.
+    <Fact>
+    Public Sub ModelessShowAfterAModalDialog()
+        Using example As Process = StartExample("hello")
+            Try
+                Dim box As String = RunX("xdotool", "search --sync --onlyvisible --name ""^Example$""").Split(ControlChars.Lf)(0)
+                RunX("xdotool", "windowactivate --sync " & box & " key Return")
+                Dim window As String = RunX("xdotool", "search --sync --onlyvisible --name ""VBLibrary example""").Split(ControlChars.Lf)(0)
+                RunX("wmctrl", "-i -c " & window)
+                Assert.True(example.WaitForExit(20000), "the example did not end when its form was closed")
+            Finally
+                If Not example.HasExited Then example.Kill()
+            End Try
+        End Using
+    End Sub
+
 End Class

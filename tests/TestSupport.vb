@@ -70,6 +70,23 @@ Friend Module TestHelpers
             End Sub)
     End Sub
 
+    ''' <summary>Runs an X tool (xdotool: a person's keyboard; wmctrl: the window manager) with a time limit.</summary>
+    Function RunX(ByVal tool As String, ByVal arguments As String) As String
+        Dim info As New ProcessStartInfo("timeout", "20 " & tool & " " & arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(info)
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Assert.Equal(0, p.ExitCode)
+            Return output.Trim()
+        End Using
+    End Function
+
+    ''' <summary>Starts examples/Example (built with the tests) under mono with the given command line.</summary>
+    Function StartExample(ByVal arguments As String) As Process
+        Dim exe As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "examples", "Example", "bin", "Debug", "net48", "Example.exe"))
+        Return Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & arguments) With {.UseShellExecute = False})
+    End Function
+
     ''' <summary>The jobs that CUPS holds or has done for the test printer (see .ci/run).</summary>
     Function CupsJobs() As Integer
         Using p As Process = Process.Start(New ProcessStartInfo("lpstat", "-W all -o VBLibraryTest") With {.UseShellExecute = False, .RedirectStandardOutput = True})

@@ -6,6 +6,8 @@ Module Program
 
     Sub Main(ByVal args As String())
         If VB6SpecialMethods.InitializeFormChaining6(args) Then Return
+        ' A command line is first shown in a message box.
+        If args.Length > 0 Then MsgBox(String.Join(" ", args))
         Dim form As New MainForm
         form.Show()
     End Sub

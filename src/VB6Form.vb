@@ -1614,7 +1614,8 @@ Public Class VB6Form
             ' simply fix flags so that we can use the "options" variable in the next method call
             options = (options And Not VBRUN.GraphicsOptions.Step) Or VBRUN.GraphicsOptions.Step2
         End If
-        Line(options, Me.CurrentX, Me.CurrentY, x2, y2, Nothing)
+        ' The default &H80000000 stands for an omitted colour: the ForeColor.
+        Line(options, Me.CurrentX, Me.CurrentY, x2, y2, If(color = &H80000000, Nothing, CObj(color)))
     End Sub
 
     <VB6Annotation(GraphicMethod:=True)> _

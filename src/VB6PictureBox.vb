@@ -604,7 +604,8 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         ' is therefore moved to Step2, which offsets the end from that start instead of shifting
         ' the start.
         If (options And VBRUN.GraphicsOptions.Step) <> 0 Then options = (options And Not VBRUN.GraphicsOptions.Step) Or VBRUN.GraphicsOptions.Step2
-        Line(options, CurrentX, CurrentY, x2, y2)
+        ' The default &H80000000 stands for an omitted colour: the ForeColor.
+        Line(options, CurrentX, CurrentY, x2, y2, If(color = &H80000000, Nothing, CObj(color)))
     End Sub
 
     <VB6Annotation(GraphicMethod:=True)> _

@@ -1071,7 +1071,7 @@ Partial Public Class VB6UserControl
     ''' <param name="options">One or more <see cref="VBRUN.GraphicsOptions"/> enumeration values</param>
     ''' <param name="x2">The x-coordinate of the endpoint of the line.</param>
     ''' <param name="y2">The y-coordinate of the endpoint of the line.</param>
-    ''' <param name="color">Ignored; the ForeColor is used.</param>
+    ''' <param name="color">The color of the line. If omitted, the ForeColor is used.</param>
     <VB6Annotation(GraphicMethod:=True)> _
     Public Sub Line(ByVal options As VBRUN.GraphicsOptions, _
         ByVal x2 As Single, ByVal y2 As Single, _
@@ -1081,7 +1081,8 @@ Partial Public Class VB6UserControl
         If (options And VBRUN.GraphicsOptions.Step) <> 0 Then
             options = (options And Not VBRUN.GraphicsOptions.Step) Or VBRUN.GraphicsOptions.Step2
         End If
-        Line(options, CurrentX, CurrentY, x2, y2, Nothing)
+        ' The default &H80000000 stands for an omitted colour: the ForeColor.
+        Line(options, CurrentX, CurrentY, x2, y2, If(color = &H80000000, Nothing, CObj(color)))
     End Sub
 
     ''' <summary>

@@ -129,9 +129,18 @@ Public Class FormsAndGraphicsTests
     End Sub
 
     ' Job 22: Print/PrintLine move CurrentX/CurrentY, Line and PSet leave them at the end point,
-    ' Cls resets them; the same on a PictureBox. (Point reads pixels through gdi32 GetPixel: not on Mono.)
+    ' Cls resets them; the same on a PictureBox. Issue 14, 3: the drawn pixels, read back from the
+    ' AutoRedraw surface, have the colours given (the short Line form too), the filled box and
+    ' the circle included. (Point reads pixels through gdi32 GetPixel: not on Mono.)
     <Fact>
     Public Sub GraphicsMethodsOnFormAndPictureBox()
+        ' The RGB value of a client-area pixel as the control paints it (Mono draws the client area).
+        Dim pixel = Function(c As Control, x As Integer, y As Integer)
+                        Using bmp As New Bitmap(c.Width, c.Height)
+                            c.DrawToBitmap(bmp, New Rectangle(0, 0, c.Width, c.Height))
+                            Return bmp.GetPixel(x, y).ToArgb() And &HFFFFFF
+                        End Using
+                    End Function
         RunInMessageLoop(
             Sub()
                 Using form As New VB6Form
@@ -149,13 +158,20 @@ Public Class FormsAndGraphicsTests
                     Assert.Equal(0, form.CurrentX, 1)
                     form.Line(VBRUN.GraphicsOptions.Step, 5, 5, 30, 40, Color.Red)
                     Assert.Equal(30, form.CurrentX, 1)
-                    form.Circle(0, 50, 50, 10)
+                    form.Line(0, 30, 120, VBRUN.ColorConstants.vbRed)
+                    form.Line(VBRUN.GraphicsOptions.BoxFilled, 150, 20, 170, 40, VBRUN.ColorConstants.vbBlue)
+                    form.Circle(0, 100, 100, 10, VBRUN.ColorConstants.vbGreen)
+                    Assert.Equal(&HFF0000, pixel(form, 30, 80))
+                    Assert.Equal(&HFF, pixel(form, 160, 30))
+                    Assert.Equal(&HFF00, pixel(form, 110, 100))
                     form.Cls()
                     Assert.Equal(0, form.CurrentY, 1)
                     pic.AutoRedraw = True
                     pic.ScaleMode = VBRUN.ScaleModeConstants.vbPixels
                     pic.PSet(0, 5, 5, Color.Red)
                     Assert.Equal(5 + pic.DrawWidth, pic.CurrentX, 1)
+                    pic.Line(0, 6, 40, VBRUN.ColorConstants.vbRed)
+                    Assert.Equal(&HFF0000, pixel(pic, 6, 30))
                     pic.Print("x", "y")
                     pic.Cls()
                     Assert.Equal(0, pic.CurrentX, 1)

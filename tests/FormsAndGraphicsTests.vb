@@ -401,4 +401,39 @@ Public Class FormsAndGraphicsTests
         End Using
     End Sub
 
+    ' Issue 14, 4: with IgnoreLargeChange (the default), a click on a scroll bar's arrow moves it by
+    ' SmallChange, a click in its trough by LargeChange, and an arrow click near Max reaches Max.
+    <Fact>
+    Public Sub ScrollBarsStepBySmallAndLargeChange()
+        Dim h As New VB6HScrollBar With {.Max = 100, .SmallChange = 5, .LargeChange = 20}
+        Dim v As New VB6VScrollBar With {.Max = 100, .SmallChange = 5, .LargeChange = 20}
+        CType(h, Control).SetBounds(10, 10, 200, 20)
+        CType(v, Control).SetBounds(230, 10, 20, 200)
+        ' A real click at a point along the bar (0 its left or top end, 1 its right or bottom end).
+        Dim click = Sub(bar As ScrollBar, along As Double)
+                        Dim at As Point = bar.PointToScreen(If(TypeOf bar Is HScrollBar, New Point(CInt((bar.Width - 1) * along), bar.Height \ 2), New Point(bar.Width \ 2, CInt((bar.Height - 1) * along))))
+                        Dim before As Integer = bar.Value, limit As Date = Now.AddSeconds(3)
+                        RunX("xdotool", "mousemove --sync " & at.X & " " & at.Y & " click 1")
+                        While bar.Value = before AndAlso Now < limit
+                            Application.DoEvents()
+                        End While
+                    End Sub
+        OnForm(New Size(300, 300),
+            Sub(form)
+                form.Caption = "Scroll bars"
+                Application.DoEvents()
+                RunX("xdotool", "search --sync --onlyvisible --name ""^Scroll bars$""")
+                Application.DoEvents()
+                For Each bar As Object In New Object() {h, v}
+                    click(bar, 0.98)
+                    Assert.Equal(5, CInt(bar.Value))
+                    click(bar, 0.7)
+                    Assert.Equal(25, CInt(bar.Value))
+                    bar.Value = 98
+                    click(bar, 0.98)
+                    Assert.Equal(100, CInt(bar.Value))
+                Next
+            End Sub, h, v)
+    End Sub
+
 End Class

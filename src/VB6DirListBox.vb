@@ -316,6 +316,7 @@ Partial Public Class VB6DirListBox
                 End While
 
                 Dim list As String() = VB6Utils.GetDirectories(_path)
+                Array.Sort(list, StringComparer.OrdinalIgnoreCase)
                 ' Subfolders are numbered from 0. Hidden and system folders are skipped without
                 ' using up a number, so indexes 0 to ListCount - 1 stay contiguous.
                 ix = 0

@@ -108,11 +108,12 @@ Public Class VB6FileListBox
 		Try
 			Dim fileList As New List(Of String)
 			' Parts are separated by semicolons and each is passed to Directory.GetFiles on
-			' its own. The results are appended in the order of the parts.
+			' its own. The names are listed sorted, whatever order the file system returns.
 			Dim patterns As String() = pattern.Split(";"c)
 			For Each pat In patterns
 				fileList.AddRange(Directory.GetFiles(Me.Path, pat))
 			Next
+			fileList.Sort(StringComparer.OrdinalIgnoreCase)
 			' This check runs before Items.Clear, so if the raised error throws, the previous
 			' list is still shown.
 			If fileList.Count = 0 Then

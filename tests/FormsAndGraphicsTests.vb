@@ -436,4 +436,26 @@ Public Class FormsAndGraphicsTests
             End Sub, h, v)
     End Sub
 
+    ' Issue 14, 5: FileListBox and DirListBox list names sorted, whatever order the file system keeps.
+    <Fact>
+    Public Sub FileAndDirListBoxesAreSorted()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "tsorted_" & Guid.NewGuid().ToString("N"))
+        Dim names As String() = {"b", "f", "c", "e", "a", "d"}
+        For Each name In names
+            Directory.CreateDirectory(Path.Combine(dir, name))
+            File.WriteAllText(Path.Combine(dir, name & ".txt"), "")
+        Next
+        Dim files As New VB6FileListBox, dirs As New VB6DirListBox
+        Try
+            OnForm(Sub(form)
+                       files.Path = dir
+                       dirs.Path = dir
+                       Assert.Equal(names.OrderBy(Function(n) n).Select(Function(n) n & ".txt"), Enumerable.Range(0, files.ListCount).Select(Function(i) files.List(i)))
+                       Assert.Equal(names.OrderBy(Function(n) n), Enumerable.Range(0, dirs.ListCount).Select(Function(i) dirs.List(i).Last().ToString()))
+                   End Sub, files, dirs)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
 End Class

@@ -1614,7 +1614,8 @@ Public Class VB6Form
             ' simply fix flags so that we can use the "options" variable in the next method call
             options = (options And Not VBRUN.GraphicsOptions.Step) Or VBRUN.GraphicsOptions.Step2
         End If
-        Line(options, Me.CurrentX, Me.CurrentY, x2, y2, Nothing)
+        ' The default &H80000000 stands for an omitted colour: the ForeColor.
+        Line(options, Me.CurrentX, Me.CurrentY, x2, y2, If(color = &H80000000, Nothing, CObj(color)))
     End Sub
 
     <VB6Annotation(GraphicMethod:=True)> _
@@ -2283,7 +2284,7 @@ Public Class VB6Form
         ' The first form shown while no message loop runs becomes the main form, unless it is an
         ' MDI child or a splash screen. Application.Run blocks until that form closes, and the
         ' modal argument is ignored.
-        If Not System.Windows.Forms.Application.MessageLoop AndAlso Not IsMdiChild AndAlso Not IsSplashScreen Then
+        If Not System.Windows.Forms.Application.MessageLoop AndAlso Not VB6HiddenStartupForm.Running AndAlso Not IsMdiChild AndAlso Not IsSplashScreen Then
             ' this is the main form: start the message loop
             System.Windows.Forms.Application.Run(Me)
         ElseIf modal = 0 OrElse Me.Modal Then

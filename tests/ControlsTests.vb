@@ -128,7 +128,7 @@ Public Class ControlsTests
 
     ''' <summary>Runs xdotool (a person's mouse and keyboard) while the form goes on taking its events.</summary>
     Private Shared Sub UserInput(ByVal arguments As String, ByVal done As Func(Of Boolean))
-        Dim x As Task = Task.Run(Sub() ExampleTests.RunX("xdotool", arguments))
+        Dim x As Task = Task.Run(Sub() RunX("xdotool", arguments))
         Dim deadline As Date = Now.AddSeconds(20)
         While Not (x.IsCompleted AndAlso done()) AndAlso Now < deadline
             Application.DoEvents()
@@ -398,10 +398,7 @@ Public Class ControlsTests
 
     ''' <summary>A person's mouse or keyboard (xdotool), then the form handles the input.</summary>
     Private Shared Sub UserInput(ByVal xdotool As String)
-        Using p As Process = Process.Start(New ProcessStartInfo("timeout", "20 xdotool " & xdotool) With {.UseShellExecute = False})
-            p.WaitForExit()
-            Assert.Equal(0, p.ExitCode)
-        End Using
+        RunX("xdotool", xdotool)
         Pump()
     End Sub
 

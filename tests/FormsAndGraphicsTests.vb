@@ -129,9 +129,18 @@ Public Class FormsAndGraphicsTests
     End Sub
 
     ' Job 22: Print/PrintLine move CurrentX/CurrentY, Line and PSet leave them at the end point,
-    ' Cls resets them; the same on a PictureBox. (Point reads pixels through gdi32 GetPixel: not on Mono.)
+    ' Cls resets them; the same on a PictureBox. Issue 14, 3: the drawn pixels, read back from the
+    ' AutoRedraw surface, have the colours given (the short Line form too), the filled box and
+    ' the circle included. (Point reads pixels through gdi32 GetPixel: not on Mono.)
     <Fact>
     Public Sub GraphicsMethodsOnFormAndPictureBox()
+        ' The RGB value of a client-area pixel as the control paints it (Mono draws the client area).
+        Dim pixel = Function(c As Control, x As Integer, y As Integer)
+                        Using bmp As New Bitmap(c.Width, c.Height)
+                            c.DrawToBitmap(bmp, New Rectangle(0, 0, c.Width, c.Height))
+                            Return bmp.GetPixel(x, y).ToArgb() And &HFFFFFF
+                        End Using
+                    End Function
         RunInMessageLoop(
             Sub()
                 Using form As New VB6Form
@@ -149,13 +158,20 @@ Public Class FormsAndGraphicsTests
                     Assert.Equal(0, form.CurrentX, 1)
                     form.Line(VBRUN.GraphicsOptions.Step, 5, 5, 30, 40, Color.Red)
                     Assert.Equal(30, form.CurrentX, 1)
-                    form.Circle(0, 50, 50, 10)
+                    form.Line(0, 30, 120, VBRUN.ColorConstants.vbRed)
+                    form.Line(VBRUN.GraphicsOptions.BoxFilled, 150, 20, 170, 40, VBRUN.ColorConstants.vbBlue)
+                    form.Circle(0, 100, 100, 10, VBRUN.ColorConstants.vbGreen)
+                    Assert.Equal(&HFF0000, pixel(form, 30, 80))
+                    Assert.Equal(&HFF, pixel(form, 160, 30))
+                    Assert.Equal(&HFF00, pixel(form, 110, 100))
                     form.Cls()
                     Assert.Equal(0, form.CurrentY, 1)
                     pic.AutoRedraw = True
                     pic.ScaleMode = VBRUN.ScaleModeConstants.vbPixels
                     pic.PSet(0, 5, 5, Color.Red)
                     Assert.Equal(5 + pic.DrawWidth, pic.CurrentX, 1)
+                    pic.Line(0, 6, 40, VBRUN.ColorConstants.vbRed)
+                    Assert.Equal(&HFF0000, pixel(pic, 6, 30))
                     pic.Print("x", "y")
                     pic.Cls()
                     Assert.Equal(0, pic.CurrentX, 1)
@@ -357,5 +373,89 @@ Public Class FormsAndGraphicsTests
             Return False
         End Function
     End Class
+
+    ' Issue 14, 1: a scale left out of ScaleX/ScaleY is the form's own ScaleMode (twips here).
+    <Fact>
+    Public Sub ScaleXYWithOneScaleOmitted()
+        Using form As New VB6Form
+            Assert.Equal(10 * VB6Helpers.Screen.TwipsPerPixelX, form.ScaleX(10, VBRUN.ScaleModeConstants.vbPixels), 2)
+            Assert.Equal(10, form.ScaleY(10 * VB6Helpers.Screen.TwipsPerPixelY, , VBRUN.ScaleModeConstants.vbPixels), 2)
+        End Using
+    End Sub
+
+    ' Issue 14, 2: after a modal dialog (the message box that shows the example's command line,
+    ' closed with Return), the main form's modeless Show runs in the library's loop, so the
+    ' program ends when that form is closed.
+    <Fact>
+    Public Sub ModelessShowAfterAModalDialog()
+        Using example As Process = StartExample("hello")
+            Try
+                Dim box As String = RunX("xdotool", "search --sync --onlyvisible --name ""^Example$""").Split(ControlChars.Lf)(0)
+                RunX("xdotool", "windowactivate --sync " & box & " key Return")
+                Dim window As String = RunX("xdotool", "search --sync --onlyvisible --name ""VBLibrary example""").Split(ControlChars.Lf)(0)
+                RunX("wmctrl", "-i -c " & window)
+                Assert.True(example.WaitForExit(20000), "the example did not end when its form was closed")
+            Finally
+                If Not example.HasExited Then example.Kill()
+            End Try
+        End Using
+    End Sub
+
+    ' Issue 14, 4: with IgnoreLargeChange (the default), a click on a scroll bar's arrow moves it by
+    ' SmallChange, a click in its trough by LargeChange, and an arrow click near Max reaches Max.
+    <Fact>
+    Public Sub ScrollBarsStepBySmallAndLargeChange()
+        Dim h As New VB6HScrollBar With {.Max = 100, .SmallChange = 5, .LargeChange = 20}
+        Dim v As New VB6VScrollBar With {.Max = 100, .SmallChange = 5, .LargeChange = 20}
+        CType(h, Control).SetBounds(10, 10, 200, 20)
+        CType(v, Control).SetBounds(230, 10, 20, 200)
+        ' A real click at a point along the bar (0 its left or top end, 1 its right or bottom end).
+        Dim click = Sub(bar As ScrollBar, along As Double)
+                        Dim at As Point = bar.PointToScreen(If(TypeOf bar Is HScrollBar, New Point(CInt((bar.Width - 1) * along), bar.Height \ 2), New Point(bar.Width \ 2, CInt((bar.Height - 1) * along))))
+                        Dim before As Integer = bar.Value, limit As Date = Now.AddSeconds(3)
+                        RunX("xdotool", "mousemove --sync " & at.X & " " & at.Y & " click 1")
+                        While bar.Value = before AndAlso Now < limit
+                            Application.DoEvents()
+                        End While
+                    End Sub
+        OnForm(New Size(300, 300),
+            Sub(form)
+                form.Caption = "Scroll bars"
+                Application.DoEvents()
+                RunX("xdotool", "search --sync --onlyvisible --name ""^Scroll bars$""")
+                Application.DoEvents()
+                For Each bar As Object In New Object() {h, v}
+                    click(bar, 0.98)
+                    Assert.Equal(5, CInt(bar.Value))
+                    click(bar, 0.7)
+                    Assert.Equal(25, CInt(bar.Value))
+                    bar.Value = 98
+                    click(bar, 0.98)
+                    Assert.Equal(100, CInt(bar.Value))
+                Next
+            End Sub, h, v)
+    End Sub
+
+    ' Issue 14, 5: FileListBox and DirListBox list names sorted, whatever order the file system keeps.
+    <Fact>
+    Public Sub FileAndDirListBoxesAreSorted()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "tsorted_" & Guid.NewGuid().ToString("N"))
+        Dim names As String() = {"b", "f", "c", "e", "a", "d"}
+        For Each name In names
+            Directory.CreateDirectory(Path.Combine(dir, name))
+            File.WriteAllText(Path.Combine(dir, name & ".txt"), "")
+        Next
+        Dim files As New VB6FileListBox, dirs As New VB6DirListBox
+        Try
+            OnForm(Sub(form)
+                       files.Path = dir
+                       dirs.Path = dir
+                       Assert.Equal(names.OrderBy(Function(n) n).Select(Function(n) n & ".txt"), Enumerable.Range(0, files.ListCount).Select(Function(i) files.List(i)))
+                       Assert.Equal(names.OrderBy(Function(n) n), Enumerable.Range(0, dirs.ListCount).Select(Function(i) dirs.List(i).Last().ToString()))
+                   End Sub, files, dirs)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
 
 End Class

@@ -92,12 +92,12 @@ Public Class VB6Collection(Of T)
         Else
             ' add a new element and shift all elements that follow
             _values.Insert(index - 1, value)
-            ' Every element after the insertion point moves up by one, so stored indexes from
-            ' index on are now stale.
             _keys.Insert(index - 1, key)
 
-            ' just update the first invalid index
-            If _firstInvalidIndex > index Then _firstInvalidIndex = index
+            ' Every element from index on moves up by one: store the new position of each key.
+            For i As Integer = index To _keys.Count
+                If _keys(i - 1) IsNot Nothing Then _indices(_keys(i - 1)) = i
+            Next
         End If
     End Sub
 

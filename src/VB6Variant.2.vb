@@ -205,9 +205,10 @@ Partial Public Structure VB6Variant
             Case VariantType.Currency, VariantType.Decimal
                 Return CDec(var.Value) - var2
             Case VariantType.Date
-                ' Date minus anything moves the date back by that many days and keeps the
-                ' result a Date. For example, a Date minus 1.5 goes back one day and twelve
-                ' hours.
+                ' Date minus Date is the Double number of days between them. Date minus
+                ' anything else moves the date back by that many days and keeps the result a
+                ' Date. For example, a Date minus 1.5 goes back one day and twelve hours.
+                If var2.VarType = VariantType.Date Then Return CDate(var.Value).ToOADate() - CDate(var2.Value).ToOADate()
                 Return CDate(var.Value).AddDays(-var2.ToNumber())
             Case VariantType.String
                 Return StrToDbl(var.Value) - var2

@@ -584,7 +584,7 @@ Partial Public Structure VB6Variant
     ''' </summary>
     Public Shared Operator \(ByVal [var] As VB6Variant, ByVal num As Integer) As VB6Variant
         If [var].IsNull Then Return [var]
-        Return CInt(StrToDbl([var])) / num
+        Return CInt(StrToDbl([var])) \ num
     End Operator
 
     Public Shared Operator \(ByVal num As Integer, ByVal [var] As VB6Variant) As VB6Variant
@@ -595,9 +595,9 @@ Partial Public Structure VB6Variant
         ' A divisor that rounds to 0, such as 0.4, raises error 11 before any division.
         If retValue = 0 Then
             Err.Raise(11)
-            Return num / retValue
+            Return num \ retValue
         Else
-            Return num / retValue
+            Return num \ retValue
         End If
     End Operator
 

@@ -236,4 +236,35 @@ Public Class LanguageTests
         Assert.Equal(3, CInt(dv("v").Value))
     End Sub
 
+    <Fact>
+    Public Sub VariantIntegerDivisionDropsTheFraction()
+        Assert.Equal(3.0, CDbl((New VB6Variant(7) \ New VB6Variant(2)).Value))
+        Assert.Equal(3.0, CDbl((New VB6Variant(17) \ New VB6Variant(5)).Value))
+        Assert.Equal(3.0, CDbl((20 \ New VB6Variant(6)).Value))
+    End Sub
+
+    <Fact>
+    Public Sub VariantDateMinusDateIsDaysAsDouble()
+        Dim days As VB6Variant = New VB6Variant(#3/15/2024#) - New VB6Variant(#3/1/2024#)
+        Assert.Equal(VariantType.Double, VB6Helpers.VarType(days))
+        Assert.Equal(14.0, CDbl(days.Value))
+    End Sub
+
+    <Fact>
+    Public Sub CollectionKeysStayRightAfterBeforeAndAfterInserts()
+        Dim col As New VB6Collection
+        col.Add(100, "a")
+        col.Add(200, "b")
+        col.Add(300, "c")
+        col.Add(50, "z", "a")
+        Assert.Equal({50, 100, 200, 300}, {"z", "a", "b", "c"}.Select(Function(k) CInt(col(k))).ToArray())
+        Dim c2 As New VB6Collection
+        c2.Add("north", "n")
+        c2.Add("south", "s")
+        c2.Add("east", "e", , "n")
+        Assert.Equal("east", c2("e"))
+        c2.Remove("s")
+        Assert.Equal(New Object() {"north", "east"}, {c2(1), c2(2)})
+    End Sub
+
 End Class

@@ -16,6 +16,7 @@ Partial Public Class VB6Helpers
       ' Both Err and the thread-static copies are cleared; otherwise the next RestoreLastError
       ' would write the old error back into Err.
       LastErrorDescription = ""
+      LastErrorSource = ""
     End Sub
 
 #End Region

@@ -23,10 +23,14 @@ Partial Public Class VB6Helpers
     ''' <summary>
     ''' Restores the last VB6 Err object properties thrown.
     ''' </summary>
+    <ThreadStatic()>
+    Private Shared LastErrorSource As String
+
     Private Shared Sub RestoreLastError()
       ' Err is rebuilt from the thread-static fields, not from LastException.
       Err.Number = LastErrorNumber
       Err.Description = LastErrorDescription
+      Err.Source = LastErrorSource
     End Sub
 
 #End Region
@@ -39,12 +43,17 @@ Partial Public Class VB6Helpers
     Public Shared Sub SetError(ByVal ex As Exception)
       LastException = ex
       ' On Error Resume Next turns the Throw below into an Err assignment and carries on at the
-      ' next line, so Err describes ex when it is read there.
+      ' next line. Mono's runtime then rebuilds Err from the exception's type alone, so what Err
+      ' already held for this same exception (Err.Raise, a Catch) is put back.
+      Dim same As Boolean = Err.GetException() Is ex
+      Dim number As Integer = Err.Number, description As String = Err.Description, source As String = Err.Source
       On Error Resume Next
       Throw ex
 
+      If same Then Err.Number = number : Err.Description = description : Err.Source = source
       LastErrorNumber = Err.Number
       LastErrorDescription = Err.Description
+      LastErrorSource = Err.Source
     End Sub
 
 #End Region
@@ -80,7 +89,7 @@ Partial Public Class VB6Helpers
       ' An empty stack is reported as VB6 error number 3 through VB6Error.GetException, rather
       ' than the InvalidOperationException Stack.Pop would throw.
       If returnStack.Count = 0 Then
-        Throw VB6Error.GetException(New ArgumentException(), 3, "", "", Nothing, Nothing)
+        Throw VB6Error.GetException(3)
       End If
       Return returnStack.Pop()
     End Function

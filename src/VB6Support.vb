@@ -482,12 +482,13 @@ Public Module VB6Support
 
     ''' <summary>VB6-compatible / operator, which may raise exceptions</summary>
     Public Function Div6(ByVal num1 As Object, ByVal num2 As Object) As Double
+        Dim d1, d2 As Double
         Try
-            Return Div6(CDbl(num1), CDbl(num2))
+            d1 = CDbl(num1) : d2 = CDbl(num2)
         Catch
             VB6Errors.TypeMismatch(Nothing)
-            Return 0
         End Try
+        Return Div6(d1, d2)
     End Function
 
     ''' <summary>casts a double to a date, and returns it</summary>

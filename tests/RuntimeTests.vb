@@ -118,6 +118,34 @@ Public Class RuntimeTests
         Assert.Equal(0, VB6Helpers.Err.Number)
     End Sub
 
+    <Fact>
+    Public Sub DivOfObjectsRaisesDivisionByZeroNotTypeMismatch()
+        Assert.Equal(11, ErrNumber(Sub() VB6Helpers.Div(CObj(5), CObj(0))))
+        Assert.Equal(6, ErrNumber(Sub() VB6Helpers.Div(CObj(0), CObj(0))))
+        Assert.Equal(13, ErrNumber(Sub() VB6Helpers.Div(CObj("x"), CObj(1))))
+        VB6Helpers.ClearError()
+    End Sub
+
+    <Fact>
+    Public Sub IgnoreErrorKeepsRaisedNumberAndSource()
+        VB6Helpers.IgnoreError(Sub() Err.Raise(vbObjectError + 7, "Orders", "x"))
+        Assert.Equal(vbObjectError + 7, VB6Helpers.Err.Number)
+        Assert.Equal("Orders", VB6Helpers.Err.Source)
+        VB6Helpers.IgnoreError(Sub() Err.Raise(52))
+        Assert.Equal(52, VB6Helpers.Err.Number)
+        VB6Helpers.IgnoreError(Sub() Err.Raise(380))
+        Assert.Equal(380, VB6Helpers.Err.Number)
+        VB6Helpers.ClearError()
+        VB6Helpers.IgnoreError(Sub() Console.Write(""))
+        Assert.Equal("", VB6Helpers.Err.Source)
+    End Sub
+
+    <Fact>
+    Public Sub ReturnWithoutGoSubIsError3()
+        Assert.Equal(3, ErrNumber(Sub() VB6Helpers.GetReturnLabel(New Stack(Of Integer))))
+        VB6Helpers.ClearError()
+    End Sub
+
     ' --- Classic file I/O ---
 
     Private Shared Function NewTempFolder() As String

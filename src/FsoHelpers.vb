@@ -21,8 +21,9 @@ Friend Class FsoHelpers
 
     Public Shared Sub DeleteFile(ByVal filePath As String, ByVal force As Boolean)
         If force Then
-            ' paranoic variant when RO attribute must not be checked
-            My.Computer.FileSystem.DeleteFile(filePath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+            ' paranoic variant when RO attribute must not be checked: clear it, then delete
+            File.SetAttributes(filePath, FileAttributes.Normal)
+            File.Delete(filePath)
         Else
             ' we must check for read-only attribute
             Dim attr As IO.FileAttributes = My.Computer.FileSystem.GetFileInfo(filePath).Attributes

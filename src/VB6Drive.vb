@@ -129,9 +129,10 @@ Public Class VB6Drive
     '***************************************************************************
     Public ReadOnly Property Path() As String
         Get
-            ' Takes the first two characters of Name, so "c:\" becomes "C:" with no trailing
-            ' backslash. RootFolder and ToString depend on this form.
-            Return _driveInfo.Name.Substring(0, 2).ToUpper
+            ' Takes the first two characters of a lettered Name, so "c:\" becomes "C:" with no
+            ' trailing backslash. RootFolder and ToString depend on this form. A mount point such
+            ' as "/" is taken whole.
+            Return If(_driveInfo.Name Like "?:*", _driveInfo.Name.Substring(0, 2).ToUpper, _driveInfo.Name)
         End Get
     End Property
 

@@ -86,8 +86,8 @@ Partial Public Class VB6DriveListBox
             Dim _driveItem As New DriveItem
             _driveItemList.Add(_driveItem)
 
-            ' item name is the two-character drive name 
-            _driveItem.Name = _driveInfo.Name.ToLower.Substring(0, 2)
+            ' item name is the two-character drive name; a mount point such as "/" is taken whole
+            _driveItem.Name = If(_driveInfo.Name Like "?:*", _driveInfo.Name.ToLower.Substring(0, 2), _driveInfo.Name.ToLower)
 
             ' item label starts as the two-character drive name
             _driveItem.Label = _driveItem.Name.ToUpper
@@ -395,8 +395,11 @@ Partial Public Class VB6DriveListBox
             ' iterate over logical drives
             Me.BuildDriveList()
 
-            ' populate the items collection
-            MyBase.Items.Clear()
+            ' populate the items collection; emptied item by item, as Mono's Items.Clear calls
+            ' Refresh again
+            For i As Integer = MyBase.Items.Count - 1 To 0 Step -1
+                MyBase.Items.RemoveAt(i)
+            Next
             ' Items are added in the same order as _driveItemList. OnDrawItem and the Drive
             ' property depend on that order.
             For Each _driveItem As DriveItem In _driveItemList

@@ -204,7 +204,8 @@ Public Class VB6FileSystemObject
         ' Environment.GetLogicalDrives returns roots such as "C:\", and Array.IndexOf compares
         ' them exactly. The input is therefore uppercased and widened to that form: "c" and "c:"
         ' both become "C:\". Longer input, such as a folder path or a UNC share, matches only if
-        ' it equals a root string exactly. A Nothing driveSpec throws NullReferenceException.
+        ' it equals a root string exactly; a mount point such as "/" is also matched as given.
+        ' A Nothing driveSpec throws NullReferenceException.
         Dim drivePath As String = driveSpec.ToUpper()
 
         If drivePath.Length = 1 Then
@@ -213,7 +214,7 @@ Public Class VB6FileSystemObject
             drivePath &= "\"
         End If
 
-        Return Array.IndexOf(Environment.GetLogicalDrives(), drivePath) > -1
+        Return Array.IndexOf(Environment.GetLogicalDrives(), drivePath) > -1 OrElse Array.IndexOf(Environment.GetLogicalDrives(), driveSpec) > -1
     End Function
 
     ''' <summary>

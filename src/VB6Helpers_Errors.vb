@@ -20,12 +20,12 @@ Partial Public Class VB6Helpers
 
 #Region " RestoreLastError "
 
-    ''' <summary>
-    ''' Restores the last VB6 Err object properties thrown.
-    ''' </summary>
     <ThreadStatic()>
     Private Shared LastErrorSource As String
 
+    ''' <summary>
+    ''' Restores the last VB6 Err object properties thrown.
+    ''' </summary>
     Private Shared Sub RestoreLastError()
       ' Err is rebuilt from the thread-static fields, not from LastException.
       Err.Number = LastErrorNumber

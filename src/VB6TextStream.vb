@@ -35,8 +35,9 @@ Public Class VB6TextStream
 
     Private Sub CreateStreamReaderAndWriter(ByVal ioMode As IOMode, Optional ByVal unicode As Boolean = False)
 
-        ' Unicode selects UTF-16. Otherwise the system's default ANSI code page is used.
-        Dim enc As Encoding = If(unicode, Encoding.Unicode, Encoding.Default)
+        ' Unicode selects UTF-16. Otherwise the system's default ANSI code page is used; where
+        ' that is UTF-8 (Mono), it is written without a byte-order mark.
+        Dim enc As Encoding = If(unicode, Encoding.Unicode, If(Encoding.Default.CodePage = 65001, New UTF8Encoding(False), Encoding.Default))
 
         If ioMode = IOMode.ForReading Then
 
@@ -280,9 +281,9 @@ Public Class VB6TextStream
 
     Public ReadOnly Property AtEndOfLine As Boolean
         Get
-            ' Only a carriage return counts as end of line. Peek returns -1 at end of stream,
-            ' which gives False.
-            Return _streamReader.Peek = 13
+            ' A carriage return or line feed ends the line, and so does the end of the stream
+            ' (Peek returns -1).
+            Return _streamReader.Peek = 13 OrElse _streamReader.Peek = 10 OrElse _streamReader.Peek = -1
         End Get
     End Property
 

@@ -99,6 +99,71 @@ Public Class EnvironmentTests
         End Try
     End Sub
 
+    ' CreateTextFile over an existing file and DeleteFile with force; ASCII text has no byte-order
+    ' mark, so Line Input reads it back; AtEndOfLine stops Read(1) at LF and at the end of stream.
+    <Fact>
+    Public Sub FileSystemObjectOverwritesAndDeletesExistingFile()
+        Dim dir As String = NewTempFolder()
+        Try
+            Dim fso As New VB6FileSystemObject
+            Dim name As String = fso.BuildPath(dir, "o.txt")
+            File.WriteAllText(name, "old")
+            Dim ts As VB6TextStream = fso.CreateTextFile(name)
+            ts.Write("new")
+            ts.Close()
+            Assert.Equal("new", File.ReadAllText(name))
+            fso.DeleteFile(name, True)
+            Assert.False(File.Exists(name))
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FileSystemObjectAsciiTextHasNoBomAndEndsLines()
+        Dim dir As String = NewTempFolder()
+        Try
+            Dim fso As New VB6FileSystemObject
+            Dim name As String = fso.BuildPath(dir, "a.txt")
+            Dim ts As VB6TextStream = fso.CreateTextFile(name)
+            ts.WriteLine("alpha")
+            ts.Write("be")
+            ts.Close()
+            Dim n As Integer = VB6Helpers.FreeFile()
+            VB6Helpers.FileOpen(n, name, OpenMode.Input)
+            Assert.Equal("alpha", VB6Helpers.FileLineInput(n))
+            VB6Helpers.FileClose(n)
+            ts = fso.OpenTextFile(name)
+            Dim parts As New List(Of String)
+            For i As Integer = 1 To 2
+                Dim s As String = "", reads As Integer = 0
+                Do Until ts.AtEndOfLine OrElse reads > 9
+                    s &= ts.Read(1)
+                    reads += 1
+                Loop
+                parts.Add(s)
+                ts.Read(1)
+            Next
+            ts.Close()
+            Assert.Equal({"alpha", "be"}, parts.ToArray())
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DriveThatIsAMountPointIsTakenWhole()
+        Dim fso As New VB6FileSystemObject
+        Assert.True(fso.DriveExists("/"))
+        Assert.Equal("/", fso.GetDrive("/").Path)
+        Dim drives As New VB6DriveListBox
+        OnForm(Sub(f)
+                   drives.Refresh()
+                   Assert.StartsWith("/", drives.List(0))
+                   Assert.StartsWith("/", drives.Drive)
+               End Sub, drives)
+    End Sub
+
     ' Job 10: RegExp Test/Execute/Replace with Matches and SubMatches.
     <Fact>
     Public Sub RegExpFindsMatchesAndReplaces()

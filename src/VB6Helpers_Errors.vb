@@ -44,8 +44,9 @@ Partial Public Class VB6Helpers
       LastException = ex
       ' On Error Resume Next turns the Throw below into an Err assignment and carries on at the
       ' next line. Mono's runtime then rebuilds Err from the exception's type alone, so what Err
-      ' already held for this same exception (Err.Raise, a Catch) is put back.
-      Dim same As Boolean = Err.GetException() Is ex
+      ' already held for this same exception (Err.Raise, a Catch) is put back. Its description
+      ' is the exception's message only when Err's number came from this exception too.
+      Dim same As Boolean = Err.GetException() Is ex AndAlso Err.Description = ex.Message
       Dim number As Integer = Err.Number, description As String = Err.Description, source As String = Err.Source
       On Error Resume Next
       Throw ex

@@ -99,14 +99,6 @@ Friend Module APIWrappers
    Private Function ShowWindow(ByVal hWnd As Integer, ByVal nCmdShow As Integer) As Integer
    End Function
 
-   <DllImport("user32", CharSet:=CharSet.Ansi, ExactSpelling:=True, SetLastError:=True)> _
-   Private Function WindowFromPhysicalPoint(ByVal lpPoint As POINTAPI) As IntPtr
-   End Function
-
-   <DllImport("user32", CharSet:=CharSet.Ansi, ExactSpelling:=True, SetLastError:=True)> _
-   Private Function WindowFromPoint(ByVal xPoint As Integer, ByVal yPoint As Integer) As IntPtr
-   End Function
-
    <DllImport("user32", CharSet:=CharSet.Auto, SetLastError:=True)> _
    Private Function WinHelp(ByVal handle As IntPtr, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpszHelp As String, ByVal uCommand As Integer, ByVal dwData As Integer) As Boolean
    End Function
@@ -347,20 +339,19 @@ Friend Module APIWrappers
 
    Friend Function ControlFromPoint(ByVal x As Integer, ByVal y As Integer) As Control
 
-      Dim handle As IntPtr
-
-      ' Version 6 and later uses the physical-coordinate variant, which is unaffected by DPI
-      ' scaling. The result is Nothing when the window under the point is not a managed control.
-      If Environment.OSVersion.Version.Major >= 6 Then
-         Dim p As POINTAPI
-         p.X = x
-         p.Y = y
-         handle = WindowFromPhysicalPoint(p)
-      Else
-         handle = WindowFromPoint(x, y)
-      End If
-
-      Return Control.FromHandle(handle)
+      ' The visible top-level form under the screen point, then its deepest visible, enabled child
+      ' there. The result is Nothing when no open form of this program is under the point.
+      For Each f As Form In Application.OpenForms
+         If f.Visible AndAlso f.TopLevel AndAlso f.Bounds.Contains(x, y) Then
+            Dim ctrl As Control = f
+            Do
+               Dim child As Control = ctrl.GetChildAtPoint(ctrl.PointToClient(New Point(x, y)), GetChildAtPointSkip.Invisible Or GetChildAtPointSkip.Disabled)
+               If child Is Nothing Then Return ctrl
+               ctrl = child
+            Loop
+         End If
+      Next
+      Return Nothing
 
    End Function
 

@@ -3025,8 +3025,6 @@ ByVal gr As Graphics)
       End Select
 
       Dim sourceCtrl As Control = DirectCast(ctrl, Control)
-      s_dragDropControl = sourceCtrl
-      s_dragDropAction = 1
 
       Dim mousePos As Point = Point.Empty
       Dim previousCtrl As Control = Nothing
@@ -3036,8 +3034,12 @@ ByVal gr As Graphics)
       Dim cursor As Cursor = ctrl2.Cursor
       VB6Utils.CheckDragIcon(ctrl)
       Dim mouseStatus As MouseButtons = Control.MouseButtons
+      Dim action2 As Integer
+      s_dragDropControl = sourceCtrl
+      s_dragDropAction = 1
       ' Polls every 50 ms and pumps messages, so the UI stays live while the caller stays blocked
       ' in this call.
+      Try
       Do While (mouseStatus And Control.MouseButtons) <> 0 AndAlso s_dragDropAction = 1
          Threading.Thread.Sleep(50)
          Application.DoEvents()
@@ -3085,10 +3087,12 @@ ByVal gr As Graphics)
       Loop
 
       ' The action is read before the shared state is reset, because DragDrop handlers may start a
-      ' new drag.
-      Dim action2 As Integer = s_dragDropAction
-      s_dragDropControl = Nothing
-      s_dragDropAction = -1
+      ' new drag. The state is reset however the loop ends, so a failed drag does not block later ones.
+      Finally
+         action2 = s_dragDropAction
+         s_dragDropControl = Nothing
+         s_dragDropAction = -1
+      End Try
       If Not previousCtrl Is Nothing AndAlso action2 <> 0 Then
          If TypeOf previousCtrl Is IClassicDragDrop Then
             Dim x As Single, y As Single

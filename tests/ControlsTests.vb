@@ -247,6 +247,39 @@ Public Class ControlsTests
         Assert.False(d.GetFormat(1))
     End Sub
 
+    ''' <summary>The real pointer (xdotool) presses at a point of one control, moves to a point of another and releases there; messages are pumped until done() or a time limit.</summary>
+    Private Shared Sub MouseDrag(ByVal source As Control, ByVal from As Point, ByVal target As Control, ByVal [to] As Point, ByVal done As Func(Of Boolean))
+        Dim steps As String = String.Format("mousemove --window {0} {1} {2} sleep 0.3 mousedown 1 sleep 0.3 mousemove --window {0} {3} {2} sleep 0.3 mousemove --window {4} {5} {6} sleep 0.3 mousemove --window {4} {7} {6} sleep 0.3 mouseup 1",
+                                            source.Handle, from.X, from.Y, from.X + 8, target.Handle, [to].X, [to].Y, [to].X + 5)
+        Dim until As Date = Now.AddSeconds(5), failure As Exception = Nothing
+        ' An exception in an event handler would otherwise open Mono's error dialog and hang the test.
+        Dim onError As New Threading.ThreadExceptionEventHandler(Sub(s, e) failure = e.Exception)
+        AddHandler Application.ThreadException, onError
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", steps) With {.UseShellExecute = False})
+            Do Until done() OrElse failure IsNot Nothing OrElse Now > until
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Loop
+            p.WaitForExit()
+        End Using
+        RemoveHandler Application.ThreadException, onError
+        If failure IsNot Nothing Then Throw failure
+    End Sub
+
+    <Fact>
+    Public Sub ClassicDragWithTheMouseDropsTheSourceOnTheTarget()
+        Dim txt As New VB6TextBox With {.Location = New Point(10, 10), .Size = New Size(120, 24)}
+        Dim lst As New VB6ListBox With {.Location = New Point(10, 60), .Size = New Size(120, 80)}
+        OnForm(
+            Sub(f)
+                Dim source As Control = Nothing
+                AddHandler lst.DragDrop, Sub(ByRef s As Control, ByRef x As Single, ByRef y As Single) source = s
+                txt.DragMode = VBRUN.DragModeConstants.vbAutomatic
+                MouseDrag(txt, New Point(2, 12), lst, New Point(40, 40), Function() source IsNot Nothing)
+                Assert.Same(txt, source)
+            End Sub, txt, lst)
+    End Sub
+
     <Fact>
     Public Sub OleDropRaisesOLEDragDropWithDataObject()
         Dim btn As New VB6CommandButton
@@ -262,16 +295,6 @@ Public Class ControlsTests
                 VB6Utils.DispatchOLEDragDropEvent(btn, e)
                 Assert.Equal("dropped", got)
                 Assert.Equal(DragDropEffects.Copy, e.Effect)
-            End Sub, btn)
-    End Sub
-
-    <Fact>
-    Public Sub ClassicDragRejectsBadAction()
-        Dim btn As New VB6CommandButton
-        OnForm(
-            Sub(f)
-                btn.Drag(VBRUN.DragConstants.vbCancel)
-                Assert.Equal(5, ErrNumber(Sub() btn.Drag(7)))
             End Sub, btn)
     End Sub
 

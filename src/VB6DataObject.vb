@@ -128,10 +128,9 @@ Public Class VB6DataObject
             result.SetData(netDataFormat, kvp.Value)
         Next
 
-        ' Reading Files can create the list and add format 15; this happens after the loop, so the
-        ' dictionary is not changed during enumeration.
-        If (Me.Files.Count > 0) Then
-            result.SetFileDropList(Me.Files)
+        ' The list is read only when it exists: reading Files would create it and offer format 15.
+        If (_files IsNot Nothing AndAlso _files.Count > 0) Then
+            result.SetFileDropList(_files)
         End If
 
         Return result

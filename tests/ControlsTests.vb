@@ -281,21 +281,25 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub OleDropRaisesOLEDragDropWithDataObject()
-        Dim btn As New VB6CommandButton
+    Public Sub OleDragOfTextOffersTextOnlyAtTheDrop()
+        Dim pic As New VB6PictureBox With {.Location = New Point(10, 10), .Size = New Size(120, 40)}
+        Dim lst As New VB6ListBox With {.Location = New Point(10, 60), .Size = New Size(120, 80)}
         OnForm(
             Sub(f)
-                Dim got As String = Nothing
-                AddHandler btn.OLEDragDrop,
+                Dim formats As String = Nothing
+                AddHandler pic.OLEStartDrag, Sub(ByRef data As VB6DataObject, ByRef allowed As Integer)
+                                                 data.SetData("dragged", 1)
+                                                 allowed = 1
+                                             End Sub
+                AddHandler lst.OLEDragDrop,
                     Sub(ByRef data As VB6DataObject, ByRef effect As Integer, ByRef button As Short, ByRef shift As Short, ByRef x As Single, ByRef y As Single)
-                        got = CStr(data.GetData(1))
-                        effect = 1
+                        formats = data.GetFormat(1) & " " & data.GetFormat(15) & " " & CStr(data.GetData(1))
                     End Sub
-                Dim e As New DragEventArgs(New DataObject(DataFormats.Text, "dropped"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
-                VB6Utils.DispatchOLEDragDropEvent(btn, e)
-                Assert.Equal("dropped", got)
-                Assert.Equal(DragDropEffects.Copy, e.Effect)
-            End Sub, btn)
+                pic.OLEDragMode = VBRUN.OLEDragConstants.vbOLEDragAutomatic
+                lst.OLEDropMode = VBRUN.OLEDropConstants.vbOLEDropManual
+                MouseDrag(pic, New Point(60, 20), lst, New Point(40, 40), Function() formats IsNot Nothing)
+                Assert.Equal("True False dragged", formats)
+            End Sub, pic, lst)
     End Sub
 
     <Fact>

@@ -176,6 +176,16 @@ Namespace VB6SupportLib
                         n = s.ReceiveFrom(buf, ep)
                         _RemoteHostIP = CType(ep, IPEndPoint).Address.ToString()
                         RemotePort = CType(ep, IPEndPoint).Port
+                        ' Each datagram is one DataArrival, alone in the buffer when its event runs.
+                        Dim datagram() As Byte = buf.Take(n).ToArray()
+                        Raise(Sub()
+                                  SyncLock _buffer
+                                      _buffer.Clear()
+                                      _buffer.AddRange(datagram)
+                                  End SyncLock
+                                  _dispatcher.DispatchEvent("DataArrival", datagram.Length)
+                              End Sub)
+                        Continue Do
                     Else
                         n = s.Receive(buf)
                         If n = 0 Then

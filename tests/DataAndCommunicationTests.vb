@@ -214,7 +214,7 @@ Public Class DataAndCommunicationTests
                         Sub(bytes)
                             Dim s As Object = ""
                             b.GetData(s)
-                            got = CStr(s)
+                            got &= CStr(s) & ":" & bytes & " "
                         End Sub
                     a.Protocol = MSWinsockLib.ProtocolConstants.sckUDPProtocol
                     b.Protocol = MSWinsockLib.ProtocolConstants.sckUDPProtocol
@@ -223,7 +223,13 @@ Public Class DataAndCommunicationTests
                     a.RemotePort = b.LocalPort
                     a.SendData("datagram")
                     Assert.True(WaitFor(Function() got <> ""))
-                    Assert.Equal("datagram", got)
+                    Assert.Equal("datagram:8 ", got)
+                    ' Two datagrams sent back to back: one DataArrival each, with its own size and data.
+                    got = ""
+                    a.SendData("x1")
+                    a.SendData("y22")
+                    Assert.True(WaitFor(Function() got.Length >= 10))
+                    Assert.Equal("x1:2 y22:3 ", got)
                 End Using
             End Sub)
     End Sub

@@ -322,32 +322,59 @@ Public Class ControlsTests
         Assert.False(d.GetFormat(1))
     End Sub
 
-    <Fact>
-    Public Sub OleDropRaisesOLEDragDropWithDataObject()
-        Dim btn As New VB6CommandButton
-        OnForm(
-            Sub(f)
-                Dim got As String = Nothing
-                AddHandler btn.OLEDragDrop,
-                    Sub(ByRef data As VB6DataObject, ByRef effect As Integer, ByRef button As Short, ByRef shift As Short, ByRef x As Single, ByRef y As Single)
-                        got = CStr(data.GetData(1))
-                        effect = 1
-                    End Sub
-                Dim e As New DragEventArgs(New DataObject(DataFormats.Text, "dropped"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
-                VB6Utils.DispatchOLEDragDropEvent(btn, e)
-                Assert.Equal("dropped", got)
-                Assert.Equal(DragDropEffects.Copy, e.Effect)
-            End Sub, btn)
+    ''' <summary>The real pointer (xdotool) presses at a point of one control, moves to a point of another and releases there; messages are pumped until done() or a time limit.</summary>
+    Private Shared Sub MouseDrag(ByVal source As Control, ByVal from As Point, ByVal target As Control, ByVal [to] As Point, ByVal done As Func(Of Boolean))
+        Dim steps As String = String.Format("mousemove --window {0} {1} {2} sleep 0.3 mousedown 1 sleep 0.3 mousemove --window {0} {3} {2} sleep 0.3 mousemove --window {4} {5} {6} sleep 0.3 mousemove --window {4} {7} {6} sleep 0.3 mouseup 1",
+                                            source.Handle, from.X, from.Y, from.X + 8, target.Handle, [to].X, [to].Y, [to].X + 5)
+        Dim until As Date = Now.AddSeconds(5), failure As Exception = Nothing
+        ' An exception in an event handler would otherwise open Mono's error dialog and hang the test.
+        Dim onError As New Threading.ThreadExceptionEventHandler(Sub(s, e) failure = e.Exception)
+        AddHandler Application.ThreadException, onError
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", steps) With {.UseShellExecute = False})
+            Do Until done() OrElse failure IsNot Nothing OrElse Now > until
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Loop
+            p.WaitForExit()
+        End Using
+        RemoveHandler Application.ThreadException, onError
+        If failure IsNot Nothing Then Throw failure
     End Sub
 
     <Fact>
-    Public Sub ClassicDragRejectsBadAction()
-        Dim btn As New VB6CommandButton
+    Public Sub ClassicDragWithTheMouseDropsTheSourceOnTheTarget()
+        Dim txt As New VB6TextBox With {.Location = New Point(10, 10), .Size = New Size(120, 24)}
+        Dim lst As New VB6ListBox With {.Location = New Point(10, 60), .Size = New Size(120, 80)}
         OnForm(
             Sub(f)
-                btn.Drag(VBRUN.DragConstants.vbCancel)
-                Assert.Equal(5, ErrNumber(Sub() btn.Drag(7)))
-            End Sub, btn)
+                Dim source As Control = Nothing
+                AddHandler lst.DragDrop, Sub(ByRef s As Control, ByRef x As Single, ByRef y As Single) source = s
+                txt.DragMode = VBRUN.DragModeConstants.vbAutomatic
+                MouseDrag(txt, New Point(2, 12), lst, New Point(40, 40), Function() source IsNot Nothing)
+                Assert.Same(txt, source)
+            End Sub, txt, lst)
+    End Sub
+
+    <Fact>
+    Public Sub OleDragOfTextOffersTextOnlyAtTheDrop()
+        Dim pic As New VB6PictureBox With {.Location = New Point(10, 10), .Size = New Size(120, 40)}
+        Dim lst As New VB6ListBox With {.Location = New Point(10, 60), .Size = New Size(120, 80)}
+        OnForm(
+            Sub(f)
+                Dim formats As String = Nothing
+                AddHandler pic.OLEStartDrag, Sub(ByRef data As VB6DataObject, ByRef allowed As Integer)
+                                                 data.SetData("dragged", 1)
+                                                 allowed = 1
+                                             End Sub
+                AddHandler lst.OLEDragDrop,
+                    Sub(ByRef data As VB6DataObject, ByRef effect As Integer, ByRef button As Short, ByRef shift As Short, ByRef x As Single, ByRef y As Single)
+                        formats = data.GetFormat(1) & " " & data.GetFormat(15) & " " & CStr(data.GetData(1))
+                    End Sub
+                pic.OLEDragMode = VBRUN.OLEDragConstants.vbOLEDragAutomatic
+                lst.OLEDropMode = VBRUN.OLEDropConstants.vbOLEDropManual
+                MouseDrag(pic, New Point(60, 20), lst, New Point(40, 40), Function() formats IsNot Nothing)
+                Assert.Equal("True False dragged", formats)
+            End Sub, pic, lst)
     End Sub
 
     <Fact>

@@ -211,8 +211,9 @@ ShowError:
         ' validation.
         MyParentForm = TryCast(ParentForm, VB6Form)
 
-        ' Errors here do not stop the method; each remaining step still runs.
-        On Error Resume Next
+        ' An error here (a connection or SQL statement that the server refuses) goes to ShowError,
+        ' the Error event, instead of running the later steps without a resultset.
+        On Error GoTo ShowError
 
         ' Edit flags are cleared so edits made before opening are not written into the new
         ' resultset.

@@ -1,8 +1,11 @@
 ' Stands in for Remote Data Objects (RDO): the engine, environment, connection, query and
-' resultset that VB6RemoteData drives. There is no ODBC server here: a query's resultset is an
-' in-memory table (empty unless built over a DataTable) that moves, edits and batches in memory.
+' resultset that VB6RemoteData drives. RDO is the ODBC layer of classic VB; here the work goes to
+' System.Data.Odbc (unixODBC and a server's ODBC driver, e.g. odbc-postgresql): a connection is an
+' OdbcConnection, and a resultset is a table that an OdbcDataAdapter fills from the query's SQL and
+' that an OdbcCommandBuilder's statements write back.
 Imports System.Collections.Generic
 Imports System.Data
+Imports System.Data.Odbc
 Imports System.Linq
 
 Namespace RDO
@@ -37,7 +40,7 @@ Namespace RDO
         Public ReadOnly Property rdoEnvironments As New List(Of rdoEnvironment) From {New rdoEnvironment}
     End Class
 
-    ''' <summary>Work is kept as it is done; there is no server-side transaction to commit or roll back.</summary>
+    ''' <summary>BeginTrans starts a transaction on each open connection; CommitTrans and RollbackTrans end them.</summary>
     Public Class rdoEnvironment
         Public Property CursorDriver As CursorDriverConstants
         Public Property LoginTimeout As Integer
@@ -45,39 +48,72 @@ Namespace RDO
         Public Property Password As String = ""
         Public ReadOnly Property rdoConnections As New List(Of rdoConnection)
 
+        ''' <summary>
+        ''' Opens the ODBC connect string ("DSN=...;UID=...;PWD=..." or "DRIVER={...};SERVER=...;..."),
+        ''' taking the DSN, user name and password from dsName and the environment where it has none.
+        ''' </summary>
         Public Function OpenConnection(dsName As String, Optional prompt As Object = Nothing, Optional [readOnly] As Object = Nothing, Optional connect As Object = Nothing, Optional options As Object = Nothing) As rdoConnection
-            Dim c As New rdoConnection
+            Dim b As New OdbcConnectionStringBuilder(If(TryCast(connect, String), ""))
+            If dsName <> "" AndAlso Not b.ContainsKey("DSN") Then b.Dsn = dsName
+            If UserName <> "" AndAlso Not b.ContainsKey("UID") Then b("UID") = UserName
+            If Password <> "" AndAlso Not b.ContainsKey("PWD") Then b("PWD") = Password
+            Dim c As New rdoConnection(New OdbcConnection(b.ConnectionString))
+            If LoginTimeout > 0 Then c.Odbc.ConnectionTimeout = LoginTimeout
+            c.Odbc.Open()
             rdoConnections.Add(c)
             Return c
         End Function
 
         Public Sub BeginTrans()
+            For Each c In rdoConnections
+                c.Transaction = c.Odbc.BeginTransaction()
+            Next
         End Sub
 
         Public Sub CommitTrans()
+            For Each c In rdoConnections
+                c.Transaction.Commit()
+                c.Transaction = Nothing
+            Next
         End Sub
 
         Public Sub RollbackTrans()
+            For Each c In rdoConnections
+                c.Transaction.Rollback()
+                c.Transaction = Nothing
+            Next
         End Sub
 
         Public Sub Close()
+            For Each c In rdoConnections
+                c.Close()
+            Next
             rdoConnections.Clear()
         End Sub
     End Class
 
     Public Class rdoConnection
+        Friend ReadOnly Odbc As OdbcConnection
+        ''' <summary>The environment's open transaction, which the resultsets' statements run in.</summary>
+        Friend Transaction As OdbcTransaction
         Public Property QueryTimeout As Integer
         Public Property LogMessages As String = ""
 
+        Friend Sub New(odbc As OdbcConnection)
+            Me.Odbc = odbc
+        End Sub
+
         Public Function CreateQuery(name As String, sqlString As String) As rdoQuery
-            Return New rdoQuery With {.Name = name, .SQL = sqlString}
+            Return New rdoQuery With {.Name = name, .SQL = sqlString, .Connection = Me}
         End Function
 
         Public Sub Close()
+            Odbc.Close()
         End Sub
     End Class
 
     Public Class rdoQuery
+        Friend Connection As rdoConnection
         Public Property Name As String
         Public Property SQL As String
         Public Property KeysetSize As Integer
@@ -85,19 +121,23 @@ Namespace RDO
         Public Property MaxRows As Integer
         Public Property RowsetSize As Integer
 
-        ''' <summary>No server answers the SQL, so the resultset has no rows.</summary>
+        ''' <summary>Runs the SQL on the connection; a MaxRows above zero caps the rows fetched.</summary>
         Public Function OpenResultset(Optional type As Object = Nothing, Optional lockType As Object = Nothing, Optional options As Object = Nothing) As rdoResultset
-            Return New rdoResultset(New DataTable(Name)) With {.LockType = CType(If(lockType, Me.LockType), LockTypeConstants)}
+            Dim command As New OdbcCommand(SQL, Connection.Odbc) With {.CommandTimeout = Connection.QueryTimeout}
+            Return New rdoResultset(New OdbcDataAdapter(command), Connection, MaxRows) With {.LockType = CType(If(lockType, Me.LockType), LockTypeConstants)}
         End Function
     End Class
 
     ''' <summary>
-    ''' Moves over the rows of a DataTable. AddNew and Edit fill a buffer row that Update stores;
-    ''' BatchUpdate accepts the table's changes and CancelBatch rejects them. A bookmark is the
-    ''' row's position.
+    ''' Moves over the fetched rows. AddNew and Edit fill a buffer row that Update stores and, unless
+    ''' the lock type is rdConcurBatch, writes to the server; BatchUpdate writes the stored changes and
+    ''' CancelBatch drops them. A bookmark is the row's position.
     ''' </summary>
     Public Class rdoResultset
-        Private ReadOnly _table As DataTable
+        Private ReadOnly _table As New DataTable
+        Private ReadOnly _adapter As OdbcDataAdapter
+        Private ReadOnly _connection As rdoConnection
+        Private ReadOnly _maxRows As Integer
         Private _pos As Integer
         Private _buffer As DataRow
         Public ReadOnly Property rdoColumns As rdoColumns
@@ -109,11 +149,28 @@ Namespace RDO
         Public Property UpdateCriteria As Short
         Public Property UpdateOperation As Short
 
-        ''' <summary>The table's rows are taken as fetched: CancelBatch goes back to them.</summary>
-        Public Sub New(table As DataTable)
-            _table = table
-            table.AcceptChanges()
-            rdoColumns = New rdoColumns(Me, table)
+        ''' <summary>The command builder makes the adapter's INSERT, UPDATE and DELETE from its SELECT.</summary>
+        Friend Sub New(adapter As OdbcDataAdapter, connection As rdoConnection, maxRows As Integer)
+            _adapter = adapter
+            _connection = connection
+            _maxRows = maxRows
+            Dim builder As New OdbcCommandBuilder(adapter)
+            ' Its statements run in the connection's open transaction, as the SELECT does.
+            AddHandler adapter.RowUpdating, Sub(sender, e) If e.Command IsNot Nothing Then e.Command.Transaction = connection.Transaction
+            Fill()
+            rdoColumns = New rdoColumns(Me, _table)
+        End Sub
+
+        Private Sub Fill()
+            _adapter.SelectCommand.Transaction = _connection.Transaction
+            _table.Clear()
+            _adapter.Fill(0, _maxRows, _table)
+        End Sub
+
+        ''' <summary>Writes the table's changes; the written rows are then taken as fetched.</summary>
+        Private Sub Save()
+            _adapter.SelectCommand.Transaction = _connection.Transaction
+            _adapter.Update(_table)
         End Sub
 
         Friend ReadOnly Property Row As DataRow
@@ -216,6 +273,7 @@ Namespace RDO
             End If
             _buffer = Nothing
             EditMode = EditModeConstants.rdEditNone
+            If LockType <> LockTypeConstants.rdConcurBatch Then Save()
         End Sub
 
         Public Sub CancelUpdate()
@@ -226,7 +284,7 @@ Namespace RDO
 
         Public Sub BatchUpdate(Optional singleRow As Object = Nothing, Optional force As Object = Nothing)
             Update()
-            _table.AcceptChanges()
+            Save()
         End Sub
 
         Public Sub CancelBatch(Optional singleRow As Object = Nothing)
@@ -236,6 +294,8 @@ Namespace RDO
         End Sub
 
         Public Sub Requery(Optional options As Object = Nothing)
+            CancelUpdate()
+            Fill()
             Go(0)
         End Sub
 

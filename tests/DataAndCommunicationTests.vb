@@ -131,31 +131,57 @@ Public Class DataAndCommunicationTests
             End Sub)
     End Sub
 
+    ' The server, port and credentials of the test database come from .ci/run; localhost by default.
+    Private Shared Function PgSetting(ByVal name As String, ByVal value As String) As String
+        Return If(Environment.GetEnvironmentVariable("VBLIB_PG_" & name), value)
+    End Function
+
+    ' A form's RemoteData control over PostgreSQL through ODBC: rows shown, a typed edit written on
+    ' the move, and a bad statement reported through the Error event.
     <Fact>
-    Public Sub RemoteDataControlLoadsAndWritesBackBoundTextBox()
-        Dim table As New DataTable("Items")
-        table.Columns.Add("Name")
-        table.Rows.Add("X")
-        table.Rows.Add("Y")
-        Dim rs As New RDO.rdoResultset(table) With {.LockType = RDO.LockTypeConstants.rdConcurValues}
-        RunInMessageLoop(
-            Sub()
-                Using form As New VB6Form
-                    Dim rd As New VB6RemoteData, text1 As New VB6TextBox
-                    form.Controls.Add(rd)
-                    form.Controls.Add(text1)
-                    form.Show()
-                    rd.Resultset = rs
-                    text1.DataField = "Name"
-                    text1.DataSource = rd
-                    Assert.Equal("X", text1.Text)
-                    text1.Text = "X2"
-                    rd.Resultset_MoveNext()
-                    Assert.Equal("Y", text1.Text)
-                    Assert.Equal("X2", table.Rows(0)("Name"))
-                    form.Close()
+    Public Sub RemoteDataControlBrowsesAndWritesBackPostgresTableOverOdbc()
+        Dim connect As String = String.Format("DRIVER={{PostgreSQL Unicode}};SERVER={0};PORT={1};DATABASE={2};UID={3};PWD={4}",
+            PgSetting("SERVER", "localhost"), PgSetting("PORT", "5432"), PgSetting("DATABASE", "vblibtest"), PgSetting("USER", "vblibtest"), PgSetting("PASSWORD", "vblibtest"))
+        Dim rd As New VB6RemoteData With {.Connect = connect, .SQL = "SELECT id, name, price FROM items ORDER BY id"}
+        Dim name As New VB6TextBox With {.DataField = "name"}, price As New VB6TextBox With {.DataField = "price"}
+        Dim errors As New List(Of String)
+        AddHandler rd.Error,
+            Sub(number As Integer, ByRef description As String, scode As Integer, source As String, helpFile As String, helpContext As Integer, ByRef cancelDisplay As Boolean)
+                errors.Add(description)
+                cancelDisplay = True
+            End Sub
+        OnForm(
+            Sub(form)
+                name.DataSource = rd
+                price.DataSource = rd
+                rd.Refresh()
+                Assert.Equal({"Pen", "1.50"}, {name.Text, price.Text})
+                rd.Resultset_MoveNext()
+                Assert.Equal({"Ink", "2.25"}, {name.Text, price.Text})
+                name.Focus()
+                name.SelectAll()
+                Using typing As Process = Process.Start("xdotool", "type Quill")
+                    Assert.True(WaitFor(Function() name.Text = "Quill"), name.Text)
                 End Using
-            End Sub)
+                rd.Resultset_MovePrevious()
+                Assert.Equal("Pen", name.Text)
+                Dim stored As Object
+                Using db As New Odbc.OdbcConnection(connect), cmd As New Odbc.OdbcCommand("SELECT name FROM items WHERE id = ?", db)
+                    db.Open()
+                    cmd.Parameters.AddWithValue("id", 2)
+                    stored = cmd.ExecuteScalar()
+                    cmd.CommandText = "UPDATE items SET name = ? WHERE id = ?"
+                    cmd.Parameters.Insert(0, New Odbc.OdbcParameter("name", "Ink"))
+                    cmd.ExecuteNonQuery()
+                End Using
+                Assert.Equal("Quill", stored)
+                rd.SQL = "SELECT nosuchcolumn FROM items"
+                rd.Refresh()
+                Assert.Contains("nosuchcolumn", errors.First())
+                ' Closing the form closes the resultset through the Resultset getter, which would
+                ' run the bad statement again with the events off (a message box): no SQL, no query.
+                rd.SQL = ""
+            End Sub, rd, name, price)
     End Sub
 
     <Fact>

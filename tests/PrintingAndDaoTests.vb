@@ -92,6 +92,15 @@ Public Class PrintingAndDaoTests
     End Sub
 
     <Fact>
+    Public Sub PrinterTabWithoutColumnMovesToTheNextPrintZone()
+        Dim prn As New VB6Printer()
+        prn.Print("ab", VB6Helpers.TAB(), "cd")
+        Assert.Equal(14 * prn.TextWidth("0") + prn.TextWidth("cd"), prn.CurrentX, 1)
+        Assert.Equal(0, prn.CurrentY, 1)
+        prn.KillDoc()
+    End Sub
+
+    <Fact>
     Public Sub PrintFormPrintsTheFormOnTheProgramsPrinter()
         RunInMessageLoop(
             Sub()

@@ -195,8 +195,10 @@ Namespace Printing
         End Sub
 
         ''' <summary> Moves to a print column (Tab(n)): columns are as wide as a "0"; a column already
-        ''' passed is taken on the next line. </summary>
+        ''' passed is taken on the next line. Tab without a column (-1) moves to the next print zone
+        ''' (every 14 columns) on the same line. </summary>
         Public Sub Write(ByVal column As Integer)
+            If column < 0 Then column = (Int((_space.CurrentX - _space.ScaleLeft) / TextWidth("0") / 14) + 1) * 14 + 1
             Dim x = _space.ScaleLeft + Math.Max(column - 1, 0) * TextWidth("0")
             If x < _space.CurrentX Then Print("")
             _space.CurrentX = x

@@ -102,18 +102,31 @@ Public Class PrintingAndDaoTests
 
     <Fact>
     Public Sub PrintFormPrintsTheFormOnTheProgramsPrinter()
-        RunInMessageLoop(
-            Sub()
-                Using form As New VB6Form
-                    form.Controls.Add(New VB6CommandButton With {.Caption = "OK"})
-                    form.Show()
-                    Dim jobs = CupsJobs()
-                    form.PrintForm()
-                    Assert.Equal(jobs + 1, CupsJobs())
-                    Assert.Equal(1, VB6Helpers.Printer.Page)
-                    form.Close()
-                End Using
-            End Sub)
+        ' VBLibraryFile (see .ci/run) writes its jobs to a file; Ghostscript measures the ink on its page.
+        Dim saved = VB6Helpers.Printer, out = "/tmp/VBLibraryFile.ps"
+        Dim run = Function(cmd As String, args As String) As String
+                      Using p = Process.Start(New ProcessStartInfo(cmd, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                          Return p.StandardOutput.ReadToEnd()
+                      End Using
+                  End Function
+        File.Delete(out)
+        VB6Helpers.Printer = VB6Helpers.Printers("VBLibraryFile")
+        Try
+            OnForm(Sub(form)
+                       form.BackColor = Color.Navy
+                       form.PrintForm()
+                       Assert.Equal(1, VB6Helpers.Printer.Page)
+                   End Sub)
+        Finally
+            VB6Helpers.Printer = saved
+        End Try
+        For i = 1 To 100
+            If File.Exists(out) AndAlso Not run("lpstat", "-o VBLibraryFile").Contains("VBLibraryFile") Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        ' Cyan, magenta, yellow and black coverage: a blank page has none.
+        Dim cyan = run("gs", "-q -dBATCH -dNOPAUSE -sDEVICE=inkcov -o - " & out).Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)(0)
+        Assert.True(Double.Parse(cyan, Globalization.CultureInfo.InvariantCulture) > 0.05, cyan)
     End Sub
 
     ' The public constructor and DBEngine6 look the engine up by CLSID, which aborts Mono; the

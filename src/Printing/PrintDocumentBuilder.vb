@@ -67,8 +67,9 @@ Namespace Printing
             ' produce another preview.
             _document.PrintController = New StandardPrintController()
             ' Cloned so the finished document does not follow later changes to the caller's
-            ' printer settings.
+            ' printer settings. Mono's clone names the default printer, so the name is set again.
             _document.PrinterSettings = DirectCast(printerSettings.Clone(), PrinterSettings)
+            _document.PrinterSettings.PrinterName = printerSettings.PrinterName
 
             _controller.OnStartPrint(_document, New PrintEventArgs())
         End Sub

@@ -286,8 +286,10 @@ Namespace Printing
         Public Sub PaintPicture(ByVal picture As Image, ByVal x1 As Single, ByVal y1 As Single, ByVal width1 As Single, ByVal height1 As Single, _
                                 ByVal x2 As Single, ByVal y2 As Single, ByVal width2 As Single, ByVal height2 As Single)
             Dim g = PageGraphics()
-            ' Picture pixels to page pixels.
-            Dim kx = g.DpiX / picture.HorizontalResolution, ky = g.DpiY / picture.VerticalResolution
+            ' Picture pixels to page pixels. A resolution of 0 (a bitmap made in memory under Mono) is the screen's.
+            Dim rx = If(picture.HorizontalResolution = 0, 1440 / Compatibility.VB6.SupportMethods.TwipsPerPixelX(), picture.HorizontalResolution)
+            Dim ry = If(picture.VerticalResolution = 0, 1440 / Compatibility.VB6.SupportMethods.TwipsPerPixelY(), picture.VerticalResolution)
+            Dim kx = g.DpiX / rx, ky = g.DpiY / ry
             Dim sx = If(x2 = -32768, 0, _space.ToPixelsWidth(x2) / kx), sy = If(y2 = -32768, 0, _space.ToPixelsHeight(y2) / ky)
             Dim sw = If(width2 = -32768, picture.Width - sx, _space.ToPixelsWidth(width2) / kx)
             Dim sh = If(height2 = -32768, picture.Height - sy, _space.ToPixelsHeight(height2) / ky)

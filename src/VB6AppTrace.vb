@@ -78,13 +78,14 @@ Public Class VB6AppTrace : Implements IDisposable
             Dim t As VB6MethodTrace = cs.Pop
             _methodLevel -= 1
             TraceImplicitExit(t)
+            Me.ExcludeMode = t.SaveExcludeMode
         End While
 
         Dim mt As New VB6MethodTrace(Me, methodName, st)
         cs.Push(mt)
 
         ' Once a method matches the pattern, exclusion stays on for its nested calls until
-        ' ExitMethod restores the tracer's saved mode.
+        ' ExitMethod, or its implicit exit, restores the tracer's saved mode.
         If Not Me.ExcludeMode AndAlso _excludeRegex IsNot Nothing Then
             Me.ExcludeMode = _excludeRegex.IsMatch(methodName)
         End If

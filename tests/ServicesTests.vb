@@ -117,11 +117,12 @@ Public Class ServicesTests
         Directory.CreateDirectory(dir)
         Try
             Dim t As New VB6AppTrace
-            t.Init(AppTraceOptions.None, "Inner$", Path.Combine(dir, "t.txt"))
+            t.Init(AppTraceOptions.None, "(Inner|Silent)$", Path.Combine(dir, "t.txt"))
             TracedOuter(t)
             t.Dispose()
             Dim text As String = File.ReadAllText(Path.Combine(dir, "t.txt"))
             Assert.DoesNotContain("Mod.Inner", text)
+            Assert.DoesNotContain("Mod.Silent", text) ' returns without ExitMethod: its implicit exit ends the exclusion
             Assert.Contains("Enter Mod.Next", text)
             Assert.Contains("Exit  Mod.Outer", text)
         Finally

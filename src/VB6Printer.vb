@@ -147,7 +147,7 @@ Public Class VB6Printer
     ''' The new name takes effect only when the runtime printer is next created, either on first use
     ''' or after PrinterObject is set to Nothing.
     ''' </summary>
-    Friend Sub SetPrinterByName(ByVal printerName As String)
+    Public Sub SetPrinterByName(ByVal printerName As String)
         Me._deviceName = printerName
     End Sub
 

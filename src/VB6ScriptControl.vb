@@ -52,6 +52,8 @@ Public Class VB6ScriptControl
         ' registered on the machine. The cast throws if the object does not match the interop
         ' type.
         Me._scriptControl = CType(CreateObject("MSScriptControl.ScriptControl"), scriptHost.ScriptControl)
+        ' Timeout is also a property, so its event is reached through the events interface.
+        AddHandler DirectCast(Me._scriptControl, scriptHost.DScriptControlSource_Event).Timeout, AddressOf Control_Timeout
     End Sub
 
     ''' <summary>
@@ -86,16 +88,16 @@ Public Class VB6ScriptControl
     End Sub
 
     ' Evento nativo gerenciado do VB6 para VB.Net.
-    Private Sub Control_Error()
-        ' The event is raised under its original name "Error". TranslateEvents in the
-        ' VB6Object attribute maps that name to ErrorEvent6.
-        VB6EventDispatcher.Raise(Me, "Error")
+    Private Sub Control_Error() Handles _scriptControl.Error
+        ' The event is raised as ErrorEvent6, the name TranslateEvents in the VB6Object attribute
+        ' gives the classic "Error".
+        VB6EventDispatcher.Raise(Me, "ErrorEvent6")
     End Sub
 
     ' Evento nativo gerenciado do VB6 para VB.Net.
     Private Sub Control_Timeout()
-        ' The event is raised as "Timeout", which TranslateEvents maps to TimeoutEvent6.
-        VB6EventDispatcher.Raise(Me, "Timeout")
+        ' The event is raised as TimeoutEvent6, the name TranslateEvents gives "Timeout".
+        VB6EventDispatcher.Raise(Me, "TimeoutEvent6")
     End Sub
 
     ''' <summary>

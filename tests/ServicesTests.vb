@@ -166,19 +166,22 @@ Public Class ServicesTests
     ' ---- 16. Script control and encoder ----
 
     <Fact>
-    Public Sub ScriptControlKeepsLanguageAndSettingsUntilReset()
-        Dim sc As New VB6ScriptControl
-        sc.Language = "VBScript"
-        sc.Timeout = 500
-        sc.AllowUI = False
-        sc.AddObject("Form1", New Object, True)
-        sc.AddCode("Function F() : F = 1 : End Function")
-        Assert.Equal("VBScript", sc.Language)
-        Assert.Equal(500, sc.Timeout)
-        Assert.False(sc.AllowUI)
-        sc.Reset()
-        Assert.Equal("", sc.Language)
-        Assert.Equal(MSScriptControl.ScriptControlStates.Initialized, sc.State)
+    Public Sub ScriptControlRunsJScriptAndRaisesErrorOnAScriptError()
+        OnForm(Sub(form)
+                   ' Sited on its form as designer code does: the events go through the form.
+                   Dim sc As New VB6ScriptControl With {.ParentForm = form, .Language = "JScript"}
+                   Dim description As String = Nothing
+                   AddHandler sc.ErrorEvent6, Sub() description = sc.Error.Description
+                   Assert.Equal(7, CInt(sc.Eval("1 + 2 * 3")))
+                   sc.AddCode("function twice(x) { return 2 * x; }")
+                   Assert.Equal(42, CInt(sc.Run("twice", 21)))
+                   Dim text As New Text.StringBuilder("a")
+                   sc.AddObject("text", text)
+                   sc.ExecuteStatement("text.Append('b')")
+                   Assert.Equal("ab", text.ToString())
+                   Assert.NotEqual(0, ErrNumber(Sub() sc.ExecuteStatement("var = ;")))
+                   Assert.False(String.IsNullOrEmpty(description))
+               End Sub)
     End Sub
 
     <Fact>

@@ -3003,6 +3003,20 @@ ByVal gr As Graphics)
    End Function
 
    ''' <summary>
+   ''' While a scroll bar ignores large steps its base LargeChange is 1 (so Max can be reached) and
+   ''' caps the base SmallChange: arrow and trough steps are taken here, by smallChange and
+   ''' largeChange, within the base range.
+   ''' </summary>
+   Friend Shared Sub StepScroll(ByVal bar As ScrollBar, ByVal e As ScrollEventArgs, ByVal smallChange As Integer, ByVal largeChange As Integer)
+      Select Case e.Type
+         Case ScrollEventType.SmallIncrement : e.NewValue = Math.Min(bar.Maximum, bar.Value + smallChange)
+         Case ScrollEventType.SmallDecrement : e.NewValue = Math.Max(bar.Minimum, bar.Value - smallChange)
+         Case ScrollEventType.LargeIncrement : e.NewValue = Math.Min(bar.Maximum, bar.Value + largeChange)
+         Case ScrollEventType.LargeDecrement : e.NewValue = Math.Max(bar.Minimum, bar.Value - largeChange)
+      End Select
+   End Sub
+
+   ''' <summary>
    ''' Action 1 starts a drag and runs a modal loop until the pressed buttons are released or
    ''' another call changes the action. Action 0 ends it without DragDrop. Action 2 ends it and
    ''' raises DragDrop on the last target. Any other action raises an invalid-call error.

@@ -121,16 +121,7 @@ Public Class VB6VScrollBar
     ''' button is released.
     ''' </summary>
     Protected Overrides Sub OnScroll(ByVal e As System.Windows.Forms.ScrollEventArgs)
-        ' While large steps are ignored the base LargeChange is 1 (so Max can be reached) and caps
-        ' the base SmallChange: arrow and trough steps are taken here, by SmallChange and LargeChange.
-        If _ignoreLargeChange Then
-            Select Case e.Type
-                Case ScrollEventType.SmallIncrement : e.NewValue = Math.Min(Maximum, MyBase.Value + _smallChange)
-                Case ScrollEventType.SmallDecrement : e.NewValue = Math.Max(Minimum, MyBase.Value - _smallChange)
-                Case ScrollEventType.LargeIncrement : e.NewValue = Math.Min(Maximum, MyBase.Value + _largeChange)
-                Case ScrollEventType.LargeDecrement : e.NewValue = Math.Max(Minimum, MyBase.Value - _largeChange)
-            End Select
-        End If
+        If _ignoreLargeChange Then VB6Utils.StepScroll(Me, e, _smallChange, _largeChange)
         MyBase.OnScroll(e)
         If e.OldValue <> e.NewValue Then
             Try

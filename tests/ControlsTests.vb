@@ -326,17 +326,11 @@ Public Class ControlsTests
     Private Shared Sub MouseDrag(ByVal source As Control, ByVal from As Point, ByVal target As Control, ByVal [to] As Point, ByVal done As Func(Of Boolean))
         Dim steps As String = String.Format("mousemove --window {0} {1} {2} sleep 0.3 mousedown 1 sleep 0.3 mousemove --window {0} {3} {2} sleep 0.3 mousemove --window {4} {5} {6} sleep 0.3 mousemove --window {4} {7} {6} sleep 0.3 mouseup 1",
                                             source.Handle, from.X, from.Y, from.X + 8, target.Handle, [to].X, [to].Y, [to].X + 5)
-        Dim until As Date = Now.AddSeconds(5), failure As Exception = Nothing
+        Dim failure As Exception = Nothing
         ' An exception in an event handler would otherwise open Mono's error dialog and hang the test.
         Dim onError As New Threading.ThreadExceptionEventHandler(Sub(s, e) failure = e.Exception)
         AddHandler Application.ThreadException, onError
-        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", steps) With {.UseShellExecute = False})
-            Do Until done() OrElse failure IsNot Nothing OrElse Now > until
-                Application.DoEvents()
-                Threading.Thread.Sleep(10)
-            Loop
-            p.WaitForExit()
-        End Using
+        UserInput(steps, Function() done() OrElse failure IsNot Nothing)
         RemoveHandler Application.ThreadException, onError
         If failure IsNot Nothing Then Throw failure
     End Sub

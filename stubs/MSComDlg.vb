@@ -40,6 +40,9 @@ Public Class MSComDlgCommonDialog
             Flags = (Flags And Not 3) Or If(ps.PrintRange = System.Drawing.Printing.PrintRange.SomePages, 2, If(ps.PrintRange = System.Drawing.Printing.PrintRange.Selection, 1, 0))
             If PrinterDefault AndAlso ps.PrinterName <> New System.Drawing.Printing.PrinterSettings().PrinterName Then
                 Process.Start("lpoptions", "-d " & ps.PrinterName).WaitForExit()
+                ' Mono's System.Drawing keeps the printer list and default it loaded first, and loads
+                ' them again when InstalledPrinters is read: so the next PrinterSettings sees the new default.
+                Dim reloaded = System.Drawing.Printing.PrinterSettings.InstalledPrinters
             End If
         End Using
     End Sub

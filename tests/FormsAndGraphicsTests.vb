@@ -335,26 +335,34 @@ Public Class FormsAndGraphicsTests
         End Try
     End Sub
 
-    ' Job 24: the common dialog shows the printer dialog, where a person (xdotool) picks pages 2-4 and
-    ' 3 copies, and reads the choice back; Escape cancels. Escape also ends a dialog the keys missed.
+    ' Job 24: the common dialog shows the printer dialog, where a person (xdotool) picks the other printer,
+    ' pages 2-4 and 3 copies, and reads the choice back; with PrinterDefault the program's Printer follows
+    ' the new default. Escape cancels, and also ends a dialog the keys missed.
     <Fact>
     Public Sub CommonDialogShowPrinterHandsBackTheChoice()
         Dim keys = Sub(k As String) Process.Start("sh", "-c ""timeout 20 xdotool search --sync --onlyvisible --name '^Print$' windowactivate --sync key --delay 100 " & k & "; xdotool search --onlyvisible --name '^Print$' key Escape""")
-        RunInMessageLoop(
-            Sub()
-                Dim cd As New VB6CommonDialog With {.Min = 1, .Max = 9, .FromPage = 1, .ToPage = 9, .Copies = 1}
-                keys("alt+g alt+f End BackSpace 2 alt+t End BackSpace 4 Tab End BackSpace 3 Return")
-                cd.ShowPrinter() ' PrinterDefault: the program's printer is the default printer
-                Assert.Equal(3, cd.Copies)
-                Assert.Equal(2, cd.FromPage)
-                Assert.Equal(4, cd.ToPage)
-                Assert.Equal(MSComDlg.PrinterConstants.cdlPDPageNums, cd.Flags And 3)
-                Assert.Equal("VBLibraryTest", VB6Helpers.Printer.DeviceName)
-                cd.CancelError = True
-                keys("Escape")
-                Assert.Equal(32755, ErrNumber(Sub() cd.ShowPrinter()))
-                Assert.ThrowsAny(Of Exception)(Sub() cd.Action = 9)
-            End Sub)
+        Try
+            RunInMessageLoop(
+                Sub()
+                    Dim cd As New VB6CommonDialog With {.Min = 1, .Max = 9, .FromPage = 1, .ToPage = 9, .Copies = 1, .PrinterDefault = True}
+                    keys("Down alt+g alt+f End BackSpace 2 alt+t End BackSpace 4 Tab End BackSpace 3 Return")
+                    cd.ShowPrinter()
+                    Assert.Equal(3, cd.Copies)
+                    Assert.Equal(2, cd.FromPage)
+                    Assert.Equal(4, cd.ToPage)
+                    Assert.Equal(MSComDlg.PrinterConstants.cdlPDPageNums, cd.Flags And 3)
+                    Assert.Equal("VBLibraryFile", VB6Helpers.Printer.DeviceName)
+                    cd.CancelError = True
+                    keys("Escape")
+                    Assert.Equal(32755, ErrNumber(Sub() cd.ShowPrinter()))
+                    Assert.ThrowsAny(Of Exception)(Sub() cd.Action = 9)
+                End Sub)
+        Finally
+            ' The other tests print to VBLibraryTest, CUPS's default (see .ci/run).
+            Process.Start("lpoptions", "-d VBLibraryTest").WaitForExit()
+            Dim reloaded = Drawing.Printing.PrinterSettings.InstalledPrinters
+            VB6Helpers.Printer.SetPrinterByName("VBLibraryTest")
+        End Try
     End Sub
 
     ' Cancelling a dialog raises error 32755 only with CancelError set.

@@ -259,6 +259,7 @@ Friend Module APIWrappers
    Private Const ACM_PLAY As Integer = WM_USER + 101
    Private Const ACM_STOP As Integer = WM_USER + 102
    Private _lastCallTime As DateTime = DateTime.MinValue
+   Private _waveHandle As GCHandle
 
    Sub New()
       ' ACM_OPEN has an ANSI and a Unicode message number. This picks WM_USER + 100 when the
@@ -331,10 +332,9 @@ Friend Module APIWrappers
    ''' One should be aware that accelerators may also be show pressing parent shortcuts.
    ''' </remarks>
    Public Function AcceleratorsAreVisible(ByVal handle As IntPtr) As Boolean
-      ' The reply is a set of UISF flags. A result of 0, or of UISF_HIDEFOCUS alone, counts as
-      ' visible. Any value of 2 or more counts as hidden, including flag sets that lack
-      ' UISF_HIDEACCEL.
-      Return SendMessage(handle, WM_QUERYUISTATE, 0, 0) < UISF_HIDEACCEL
+      ' The reply is a set of UISF flags. Accelerators count as visible whenever the
+      ' UISF_HIDEACCEL bit is not set, whatever the other flags are.
+      Return (SendMessage(handle, WM_QUERYUISTATE, 0, 0) And UISF_HIDEACCEL) = 0
    End Function
 
    Friend Function ControlFromPoint(ByVal x As Integer, ByVal y As Integer) As Control
@@ -456,7 +456,9 @@ Friend Module APIWrappers
    ''' </summary>
    Public Sub DrawLine(ByVal handle As IntPtr, ByVal p1 As Point, ByVal p2 As Point, ByVal netColor As Color, ByVal drawMode As Integer, ByVal penStyle As Integer, ByVal options As VBRUN.GraphicsOptions, Optional ByVal penSize As Integer = 1)
       ' Draws on the window's client area through a Graphics created from the handle.
-      DrawLine(Graphics.FromHwnd(handle), p1, p2, netColor, drawMode, penStyle, options, penSize)
+      Using grp As Graphics = Graphics.FromHwnd(handle)
+         DrawLine(grp, p1, p2, netColor, drawMode, penStyle, options, penSize)
+      End Using
    End Sub
 
    ''' <summary>
@@ -692,7 +694,11 @@ Friend Module APIWrappers
          ' The extra byte stays zero.
          Dim bytes(mystream.Length) As Byte
          mystream.Read(bytes, 0, CInt(mystream.Length))
+         mystream.Close()
+         Dim previous As GCHandle = _waveHandle
+         _waveHandle = GCHandle.Alloc(bytes, GCHandleType.Pinned)
          PlaySound(bytes, 0, SND_MEMORY Or SND_ASYNC)
+         If previous.IsAllocated Then previous.Free()
       End If
 
    End Sub

@@ -83,6 +83,7 @@ Friend NotInheritable Class SafeNativeMethods
             Case 3
                 Dim dpi As NativeMethods.PICTDESCicon = CType(objPictDesc, NativeMethods.PICTDESCicon)
                 Dim spi As New NativeMethods.structPICTDESCicon()
+                spi.cbSizeOfStruct = Marshal.SizeOf(spi)
                 spi.picType = dpi.picType
                 spi.hicon = dpi.hicon
                 SafeNativeMethods.API_OleCreateIPictureIndirect_Icon(spi, iid, fOwn, ipict)

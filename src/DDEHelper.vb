@@ -318,8 +318,10 @@ Friend Class DDEHelper
             ' Send is synchronous, so the server has added this client to its table by the time
             ' Send returns.
             Dim dde As New DDEData(DDECommand.Register, ControlHandle, CType(linkMode_, Int16), linkItem_, Nothing)
-            dde.Send(_ddeServer, ControlHandle)
+            Dim result As Integer = dde.Send(_ddeServer, ControlHandle)
             dde.Dispose()
+
+            If result = Integer.MinValue Then Err.Raise(282, , "No foreign application responded to DDE Initiate")
 
             ' The handle is hooked and the link marked active before LinkRequest. The server
             ' answers the Request with a SetValue sent straight back to this window, and
@@ -527,7 +529,7 @@ Friend Class DDEHelper
         For Each client As DDEClient In _ddeClients.Values
             VB6Utils.DispatchEvent(VB6Form, "LinkClose")
 
-            Dim dde As DDEData = client.GetDDEData(DDECommand.SourceClosed, False)
+            Dim dde As New DDEData(DDECommand.SourceClosed, Nothing, 0, "", Nothing)
 
             If dde IsNot Nothing Then
                 dde.Send(client.Handle, Handle)

@@ -17,6 +17,7 @@ Public Class DataSourceEditor
         Dim bound As IVB6BoundControl = DirectCast(context.Instance, IVB6BoundControl)
 
         ' A new list for each edit. Assigning the WithEvents field hooks ValueChanged to it.
+        If _list IsNot Nothing Then _list.Dispose()
         _list = New ListBox()
         _candidates = New Hashtable()
         Dim counter As Integer = 0

@@ -8,7 +8,11 @@ Public Class VB6DocumentCompleteEventDispatcher : Inherits VB6EventDispatcherBas
 	''' </summary>
 	Public Delegate Sub ArrayEventHandler(ByRef index As Int16, ByVal pDisp As Object, ByRef url As Object)
 	Public Sub EventHandler(ByVal pDisp As Object, ByRef url As Object)
-		Interceptor.DispatchEvent(pDisp, url)
+		Dim args() As Object = New Object() {pDisp, url}
+
+		Interceptor.DispatchEvent(args)
+
+		url = args(1)
 	End Sub
 	Public Overrides Sub Dispatch(ByVal handler As [Delegate], ByVal index As Int16, ByVal ParamArray args() As Object)
 		Dim pDisp As Object = args(0)

@@ -69,6 +69,9 @@ Public Class VB6DragOverEventDispatcher : Inherits VB6EventDispatcherBase
 
 		Interceptor.DispatchEvent(args)
 
+		source = CType(args(0), Forms.Control)
+		x = CSng(args(1))
+		y = CSng(args(2))
 		state = CShort(args(3))
 	End Sub
 	Public Overrides Sub Dispatch(ByVal handler As [Delegate], ByVal index As Int16, ByVal ParamArray args() As Object)

@@ -17,7 +17,7 @@ Public Class VB6ByrefBooleanEventDispatcher
         Dim value As Boolean = CType(args(0), Boolean)
 
         If index < 0 Then
-            CType(handler, VB6BooleanEventHandler).Invoke(value)
+            CType(handler, VB6ByrefBooleanEventHandler).Invoke(value)
         Else
             CType(handler, ArrayEventHandler).Invoke(index, value)
         End If

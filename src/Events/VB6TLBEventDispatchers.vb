@@ -61,7 +61,7 @@ Public Class VB6KeyEventDispatcher : Inherits VB6EventDispatcherBase
 
 		' Slot 0 takes the handler's keyCode, so the value read from args(0) afterwards reflects
 		' the handler's change.
-		args(0) = keyCode
+		args(0) = keyCode : args(1) = shift
 	End Sub
 	Public Shared Sub Raise(ByVal sender As IVB6Component, ByVal eventName As String, ByRef keyCode As Int16, ByRef shift As Int16)
 		Dim args() As Object = New Object() {keyCode, shift}

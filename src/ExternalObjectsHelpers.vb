@@ -55,6 +55,12 @@ Module ExternalObjectsHelpers
     ' special code for objects implementing a Parent property (subclasses of Control)
     Public Function GetControlParentProperty(ByVal ctrl As Control) As Object
         Dim realParent As Object = ctrl.Parent
+        ' A control on a tab page of a migrated tab control reports the owning tab control.
+        Dim page As TabPage = TryCast(realParent, TabPage)
+        If page IsNot Nothing Then
+            Dim owner As Object = GetControlParentProperty(page)
+            If TypeOf owner Is VB6SSTab Then realParent = owner
+        End If
         ' A TabPage with no parent is redirected only when Parent is Nothing, so an attached page
         ' keeps its real parent.
         If realParent Is Nothing AndAlso TypeOf ctrl Is TabPage Then

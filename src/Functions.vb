@@ -167,7 +167,7 @@ Friend Module Functions
     ' When the substring is not found, the text is returned unchanged.
     Dim index As Integer = text.IndexOf(substring, StringComparison.CurrentCulture)
     If (index >= 0) Then
-      text = text.Substring(index + 1)
+      text = text.Substring(index + substring.Length)
     End If
     Return text
   End Function

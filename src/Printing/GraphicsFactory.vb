@@ -124,8 +124,9 @@ Namespace Printing
             Dim fontStyle = MakeFontStyle(_font.Style, fontStyleBit, value)
 
             If _font.FontFamily.IsStyleAvailable(fontStyle) Then
+                Dim newFont As New Font(FontName, FontSize, fontStyle)
                 _font.Dispose()
-                _font = New Font(FontName, FontSize, fontStyle)
+                _font = newFont
             End If
         End Sub
 
@@ -169,8 +170,8 @@ Namespace Printing
                 ' Nothing raises error 380 and leaves the current font in place.
                 If value Is Nothing Then Err.Raise(Number:=380)
                 ' The assigned font becomes owned here and is disposed on a later change. The
-                ' previous font is disposed unless it equals the new one.
-                If Not _font.Equals(value) Then _font.Dispose()
+                ' previous font is disposed unless it is the same object as the new one.
+                If _font IsNot value Then _font.Dispose()
                 _font = value
             End Set
         End Property
@@ -224,8 +225,9 @@ Namespace Printing
                         style = MakeFontStyle(style, FontStyle.Strikeout, FontStrikethru)
                         If Not family.IsStyleAvailable(style) Then style = MakeFontStyle(style, FontStyle.Strikeout, Not FontStrikethru)
 
+                        Dim newFont As New Font(family, FontSize, style)
                         _font.Dispose()
-                        _font = New Font(family, FontSize, style)
+                        _font = newFont
                     End Using
                 Catch ex As ArgumentException
                     _font.Dispose()
@@ -248,8 +250,9 @@ Namespace Printing
             Set(ByVal value As Single)
                 ' Sizes of 0.0001 or less raise error 380.
                 If value <= 0.0001 Then Err.Raise(Number:=380)
+                Dim newFont As New Font(_font.Name, value, _font.Style)
                 _font.Dispose()
-                _font = New Font(_font.Name, value, _font.Style)
+                _font = newFont
             End Set
         End Property
 

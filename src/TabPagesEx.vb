@@ -139,7 +139,9 @@ Public Class VB6Tab
             Return Collection.ParentControl.SelectedItem Is CType(Me, VB6Tab)
         End Get
         Set(ByVal value As Boolean)
-            Collection.ParentControl.SelectedItem = Me
+            If value Then
+                Collection.ParentControl.SelectedItem = Me
+            End If
         End Set
     End Property
 

@@ -79,7 +79,7 @@ Public Class VB6App
         Try
             Dim eventSource As String = _clientAssembly.GetName.Name
             Dim msgBufer As String = String.Format("The VB Application identified by the event source logged this Application {0}: Thread ID: {1} ,Logged: {2}", eventSource, Me.ThreadID.ToString, logBuffer)
-            Dim MyLog As New EventLog()
+            Using MyLog As New EventLog()
 
             ' Creating the source needs rights the process may lack. Every failure in this
             ' method is swallowed by the empty Catch, so LogEvent never raises to its caller.
@@ -92,6 +92,7 @@ Public Class VB6App
             ' eventType is cast straight to EventLogEntryType, so the default 4 is
             ' Information. The event ID is always 1.
             MyLog.WriteEntry(msgBufer, CType(eventType, EventLogEntryType), 1)
+            End Using
 
         Catch
         End Try

@@ -816,7 +816,7 @@ Public Class VB6CheckBox
         End If
     End Sub
     Public Sub SetTextAlignment(align As ContentAlignment, Optional force As Boolean = True)
-        MyBase.TextAlign = align
+        _textAlign = align
         Me.UseTextAlignment = force
     End Sub
     <EditorBrowsable(EditorBrowsableState.Never)>

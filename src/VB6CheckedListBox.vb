@@ -204,6 +204,7 @@ Public Class VB6CheckedListBox
 
         If Not _itemCheckHandlerIsRunning Then
             _itemCheckHandlerIsRunning = True
+            Try
             ' Applies the new state before the handlers run, so GetItemChecked and Selected
             ' already report it inside an ItemCheck handler.
             SetItemChecked(e.Index, e.NewValue = CheckState.Checked)
@@ -216,7 +217,9 @@ Public Class VB6CheckedListBox
             ' therefore wins, because the base applies e.NewValue after this method returns.
             e.NewValue = If(GetItemChecked(e.Index), CheckState.Checked, CheckState.Unchecked)
 
-            _itemCheckHandlerIsRunning = False
+            Finally
+                _itemCheckHandlerIsRunning = False
+            End Try
         End If
     End Sub
 

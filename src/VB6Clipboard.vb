@@ -50,9 +50,12 @@ Public Class VB6Clipboard
     Public Sub SetData(ByVal data As Object, Optional ByVal format As ClipBoardConstants = ClipBoardConstants.vbCFBitmap)
         My.Computer.Clipboard.SetData(ClipboardConstant2DataFormat(format), data)
         ' vbCFDIB has just been written under the Bitmap name (see ClipboardConstant2DataFormat).
-        ' It is then written again under the Dib name.
+        ' It is then written again under both the Bitmap and the Dib names in a single data object.
         If format = ClipBoardConstants.vbCFDIB Then
-            My.Computer.Clipboard.SetData(System.Windows.Forms.DataFormats.Dib, data)
+            Dim dataObj As New System.Windows.Forms.DataObject()
+            dataObj.SetData(System.Windows.Forms.DataFormats.Bitmap, data)
+            dataObj.SetData(System.Windows.Forms.DataFormats.Dib, data)
+            My.Computer.Clipboard.SetDataObject(dataObj)
         End If
     End Sub
 

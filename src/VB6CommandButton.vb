@@ -29,6 +29,7 @@ Public Class VB6CommandButton
     ''' ShouldSerializeMaskColor.
     ''' </summary>
     Private _maskColor As Color = VB6Utils.Transparent_Color
+    Private _maskedImage As Image
     Private _mouseIcon As Icon
     Private _mousePointer As VBRUN.MousePointerConstants
     Private _oleDropMode As VBRUN.OLEDropConstants
@@ -299,6 +300,8 @@ Public Class VB6CommandButton
 #Enable Warning BC42106 ' Function doesn't return a value on all code paths. Are you missing a 'Return' statement?
 
     Private Sub SetMaskColor()
+        Dim oldMasked As Image = _maskedImage
+        _maskedImage = Nothing
         ' VB6Utils.Transparent_Color means "no mask colour", so nothing is made transparent while
         ' it is set, even if UseMaskColor is True.
         If UseMaskColor AndAlso Not MaskColor.Equals(VB6Utils.Transparent_Color) AndAlso Me.Image IsNot Nothing Then
@@ -307,11 +310,15 @@ Public Class VB6CommandButton
             Dim b As New Bitmap(Me.Image)
             b.MakeTransparent(MaskColor)
             Me.Image = b
+            _maskedImage = b
+        End If
+        If oldMasked IsNot Nothing AndAlso oldMasked IsNot Me.Image Then
+            oldMasked.Dispose()
         End If
     End Sub
 
     Public Sub SetTextAlignment(align As ContentAlignment, Optional force As Boolean = True)
-        MyBase.TextAlign = align
+        _textAlign = align
         UseTextAlignment = force
     End Sub
 
@@ -574,7 +581,7 @@ Public Class VB6CommandButton
         End Get
         Set(value As Color)
             _maskColor = value
-            SetMaskColor()
+            SetControlImage()
         End Set
     End Property
 
@@ -719,7 +726,7 @@ Public Class VB6CommandButton
         End Get
         Set(value As Boolean)
             _useMaskColor = value
-            SetMaskColor()
+            SetControlImage()
         End Set
     End Property
 

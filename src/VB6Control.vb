@@ -180,6 +180,7 @@ Public Class VB6Control
         End Get
         Set(value As Drawing.Color)
             _ForeColor = value
+            MyBase.ForeColor = value
         End Set
     End Property
     Private _ForeColor As Drawing.Color

@@ -290,13 +290,14 @@ Public Class VB6ControlArray(Of T As IVB6Component)
 
         If TypeOf ctl Is Control Then
             Dim con As Control = TryCast(ctl, Control)
+            Dim frm As Form = con.FindForm
             con.Parent.Controls.Remove(con)
             ' Refresh the form if necessary
             If con.HasChildren Then
                 ' The form is refreshed only when the removed control had children.
-                Dim frm As Form = con.FindForm
                 If frm IsNot Nothing Then frm.Refresh()
             End If
+            con.Dispose()
         ElseIf TypeOf ctl Is VB6Menu Then
             Dim menu As VB6Menu = TryCast(ctl, VB6Menu)
             ' A menu shown through a separator is removed by removing that separator from its

@@ -53,10 +53,14 @@ Public Class VB6ControlCollection
         End If
 
         ' The False argument limits creation to a public parameterless constructor.
-        Dim obj As IVB6Component = TryCast(Activator.CreateInstance(netType, False), IVB6Component)
+        Dim obj As Object = Activator.CreateInstance(netType, False)
         Dim ctl As Control = TryCast(obj, Control)
         If TypeOf obj Is ISupportInitialize Then CType(obj, ISupportInitialize).BeginInit()
-        obj.Name = name
+        If TypeOf obj Is IVB6Component Then
+            CType(obj, IVB6Component).Name = name
+        ElseIf ctl IsNot Nothing Then
+            ctl.Name = name
+        End If
         If ctl Is Nothing Then
             If TypeOf obj Is IVB6HasParentForm Then _
                 CType(obj, IVB6HasParentForm).ParentForm = TryCast(Me.Parent, IVB6ComponentContainer)
@@ -102,8 +106,8 @@ Public Class VB6ControlCollection
     ''' </summary>
     ''' <returns>The list of controls collected in the form</returns>
     Friend Function GetControls() As List(Of Object)
-        ' The flattened list is built once and cached. Add clears the cache so the next access
-        ' rebuilds it.
+        ' The flattened list is built once and cached. Add and Remove clear the cache so the next
+        ' access rebuilds it.
         If Me._controls Is Nothing Then Me._controls = Me.GetControls(Me.Parent)
         Return Me._controls
     End Function
@@ -266,6 +270,7 @@ Public Class VB6ControlCollection
             frm.Components6.Remove(comp)
             If TypeOf comp Is VB6LightweightControl Then frm.Invalidate()
         End If
+        Me._controls = Nothing
     End Sub
 
     ''' <summary>

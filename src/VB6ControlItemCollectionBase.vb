@@ -41,6 +41,8 @@ Public Class VB6ControlItemCollectionBase(Of VB6Control, VB6Item As VB6ControlIt
         Dim key As String = item.Key
 
         If key <> newKey Then
+            If newKey.Length > 0 AndAlso ItemDict.ContainsKey(newKey) Then Err.Raise(35602, , "Key is not unique in the collection")
+
             If ItemDict.ContainsKey(key) Then
                 ItemDict.Remove(key)
             End If
@@ -128,9 +130,11 @@ Public Class VB6ControlItemCollectionBase(Of VB6Control, VB6Item As VB6ControlIt
             Dim dummy As Integer
             ' Numeric keys are rejected so a key can never be mistaken for a position.
             If Integer.TryParse(key, dummy) Then Err.Raise(35603, , "Invalid Key") : Exit Sub
-        ElseIf index <> -1 Then
-            ' An index equal to BaseIndex + Count is allowed and means append. When a key is
-            ' given, the index is not range-checked here.
+        End If
+
+        If index <> -1 Then
+            ' An index equal to BaseIndex + Count is allowed and means append. The index is
+            ' range-checked whether or not a key is given.
             If index < BaseIndex OrElse Collection IsNot Nothing AndAlso index > BaseIndex + Collection.Count Then Err.Raise(35600, , "Index out of bounds")
         End If
     End Sub

@@ -204,12 +204,17 @@ Public Class VB6DTPicker
                 ' stays.
                 Checked = False
             Else
-                Checked = True
-                ' The date goes in through Text, so it is formatted to a string and parsed
-                ' back in the current culture. The default format has no fractional seconds,
-                ' so milliseconds are lost. Unlike the Value setter, _ignoreChangeEvent is not
-                ' set on this path.
-                Me.Text = VB6Utils.ValueToBoundProperty(Of DateTime)(Value).ToString
+                ' The date is written to the base value directly. As in the Value setter,
+                ' _ignoreChangeEvent is set on this path, and DataChanged keeps its prior state.
+                Dim wasChanged As Boolean = DataChanged
+                Try
+                    _ignoreChangeEvent = True
+                    Checked = True
+                    MyBase.Value = VB6Utils.ValueToBoundProperty(Of DateTime)(Value)
+                Finally
+                    _ignoreChangeEvent = False
+                End Try
+                DataChanged = wasChanged
             End If
         End Set
     End Property
@@ -273,11 +278,11 @@ Public Class VB6DTPicker
     Protected Overrides Sub OnDropDown(ByVal e As System.EventArgs)
         MyBase.OnDropDown(e)
         ' With InvertMouseEventOrder on and a button held, MouseDown is raised ahead of
-        ' DropDown. It is built from the current buttons and the screen-coordinate cursor
-        ' position with a click count of 1. The args in OnMouseDown carry client coordinates
-        ' instead.
+        ' DropDown. It is built from the current buttons and the cursor position in client
+        ' coordinates with a click count of 1, matching the args in OnMouseDown.
         If InvertMouseEventOrder AndAlso Control.MouseButtons <> System.Windows.Forms.MouseButtons.None Then
-            Dim args As New System.Windows.Forms.MouseEventArgs(Control.MouseButtons, 1, Control.MousePosition.X, Control.MousePosition.Y, 0)
+            Dim pt As System.Drawing.Point = Me.PointToClient(Control.MousePosition)
+            Dim args As New System.Windows.Forms.MouseEventArgs(Control.MouseButtons, 1, pt.X, pt.Y, 0)
             VB6Utils.DispatchMouseEvent(Me, args, "MouseDown")
         End If
         VB6EventDispatcher.Raise(Me, "DropDown")

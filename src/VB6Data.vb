@@ -94,18 +94,17 @@ Public Class VB6Data
             Dim engine As New DAODBEngine
             If UserName.Length > 0 Then engine.DefaultUser = UserName
             If Password.Length > 0 Then engine.DefaultPassword = Password
-            ' Connect values "Access" and "Access 2000;" open through the engine directly. Any
-            ' other value goes through an ODBC workspace unless IgnoreConnect is set.
-            Dim requiresConnectionString = Not Functions.IsAnyOf(Connect, "Access", "Access 2000;") AndAlso Not IgnoreConnect
+            ' An empty Connect and the values "Access" and "Access 2000;" open through the engine
+            ' directly. Any other value goes through an ODBC workspace unless IgnoreConnect is set.
+            Dim requiresConnectionString = Not (String.IsNullOrEmpty(Connect) OrElse Functions.IsAnyOf(Connect, "Access", "Access 2000;")) AndAlso Not IgnoreConnect
 
             If IsOdbcDatabase() OrElse requiresConnectionString Then
                 'see this article for details: http://support.microsoft.com/kb/240895
                 Dim workspace = engine.CreateWorkspace("", "", "", DAOEnums.WorkspaceTypeEnum.dbUseODBC)
                 _database = workspace.OpenDatabase(DatabaseName, Nothing, [ReadOnly], Connect)
-                ' Xor flips bit 64 rather than setting it. When Options already had bit 64 (rsType
-                ' is then already a snapshot), it is cleared here. When Options lacked it, it is
-                ' set.
-                openOptions = openOptions Xor 64 'needs to be set ourselves
+                ' Bit 64 is set here whether or not Options already had it (rsType is then
+                ' already a snapshot).
+                openOptions = openOptions Or 64 'needs to be set ourselves
             Else
                 _database = engine.OpenDatabase(DatabaseName, Nothing, [ReadOnly], Nothing)
             End If
@@ -414,7 +413,7 @@ Public Class VB6Data
         End If
         ' A requery restarts at the first row.
         RecordPointer = 0
-        VB6EventDispatcher.Raise(Me, "Reposition")
+        UpdateControls(True)
     End Sub
     Public Sub Recordset_Seek(comparison As String, key1 As Object, Optional key2 As Object = Nothing, Optional key3 As Object = Nothing, Optional key4 As Object = Nothing, Optional key5 As Object = Nothing, Optional key6 As Object = Nothing, Optional key7 As Object = Nothing, Optional key8 As Object = Nothing, Optional key9 As Object = Nothing, Optional key10 As Object = Nothing, Optional key11 As Object = Nothing, Optional key12 As Object = Nothing, Optional key13 As Object = Nothing)
         ' Pending changes are saved without raising Validate.

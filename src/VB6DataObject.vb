@@ -151,6 +151,8 @@ Public Class VB6DataObject
                 Return 8
             Case DataFormats.Palette
                 Return 9
+            Case DataFormats.EnhancedMetafile
+                Return 14
             Case DataFormats.Rtf
                 Return -16639
             Case DataFormats.SymbolicLink

@@ -45,7 +45,7 @@ Friend Class VB6DataSourceWrapper
 
             result = New VB6DataSourceWrapper(recordset, dataSource)
 
-            s_Wrappers.Add(recordset, New WeakReference(result))
+            s_Wrappers(recordset) = New WeakReference(result)
 
             If (oldWrapper Is Nothing) Then
                 Return result

@@ -173,10 +173,11 @@ Public Class VB6Dictionary
             oldKey = GetKeyValue(oldKey)
             If Not Exists(oldKey) Then Err.Raise(32811)
             Dim it As Object = Me.Item(oldKey)
+            value = GetKeyValue(value)
+            If _dictionary.ContainsKey(value) AndAlso Not _comparer.Equals(oldKey, value) Then Err.Raise(457)  'Dictionary already contains key exception
             ' The old entry is removed first, so a key can be renamed to an equal key, for example
             ' a case change in text mode.
             _dictionary.Remove(oldKey)
-            value = GetKeyValue(value)
             _dictionary.Add(value, it)
         End Set
     End Property

@@ -749,6 +749,10 @@ Partial Public Class VB6DirListBox
                 ' call comes through EndInit, that caller is this class.
                 value = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetCallingAssembly().Location)
             End If
+            ' A relative folder name is taken from the current folder.
+            If value.Length > 0 AndAlso Not IO.Path.IsPathRooted(value) AndAlso Not (value.Length = 2 AndAlso value(1) = ":"c) Then
+                value = IO.Path.GetFullPath(value)
+            End If
             ' A bare drive such as "C:" gets a backslash so that it matches GetPathRoot in Refresh
             ' and the climbing loop can end. Other trailing backslashes are dropped, but only past
             ' three characters, so "C:\" keeps its own.

@@ -2,6 +2,7 @@ Partial Class VB6DriveListBox
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If Not (Me.ListBoxSubclasser Is Nothing) Then Me.ListBoxSubclasser.Dispose()
+        If disposing AndAlso components IsNot Nothing Then components.Dispose()
         MyBase.Dispose(disposing)
     End Sub
 

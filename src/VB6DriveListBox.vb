@@ -176,13 +176,17 @@ Partial Public Class VB6DriveListBox
         If _networkDriveDictionary Is Nothing Then
             _networkDriveDictionary = New StringDictionary(Of String)
 
-            For Each _logicalDisk As Management.ManagementBaseObject In New Management.ManagementClass("Win32_LogicalDisk").GetInstances
-                Dim _providerName As String = CStr(_logicalDisk("ProviderName"))
-                If Not String.IsNullOrEmpty(_providerName) Then
-                    Dim _name As String = CStr(_logicalDisk("Name")).Substring(0, 1)
-                    _networkDriveDictionary.Add(_name, _providerName.ToLower)
-                End If
-            Next
+            Using _managementClass As New Management.ManagementClass("Win32_LogicalDisk")
+                Using _instances As Management.ManagementObjectCollection = _managementClass.GetInstances
+                    For Each _logicalDisk As Management.ManagementBaseObject In _instances
+                        Dim _providerName As String = CStr(_logicalDisk("ProviderName"))
+                        If Not String.IsNullOrEmpty(_providerName) Then
+                            Dim _name As String = CStr(_logicalDisk("Name")).Substring(0, 1)
+                            _networkDriveDictionary.Add(_name, _providerName.ToLower)
+                        End If
+                    Next
+                End Using
+            End Using
         End If
 
         ' get local drive's provider name

@@ -39,7 +39,7 @@ Public Class VB6Drives
         Get
             Const VB6_COLLECTION_ERRNUM_WHEN_KEY_NOT_FOUND As Integer = 35601
 
-            key = FixNullString(key.ToLower)
+            key = FixNullString(key).ToLower
 
             If key.Length > 0 Then
                 ' Only the first two characters are compared, so "c:\windows" becomes "c:" and

@@ -24,7 +24,7 @@ Public Class VB6EventNotifier
     ''' <summary>
     ''' Contains whether notification is enabled on all threads.
     ''' </summary>
-    Private Shared s_notificationIsEnabled As Boolean
+    Private Shared s_notificationIsEnabled As Boolean = True
 
     ''' <summary>
     ''' Contains whether notification is active (in progress) on this thread to prevent 
@@ -65,7 +65,7 @@ Public Class VB6EventNotifier
     Private Shared Function EventHasListeners(ByVal deleg As [Delegate]) As Boolean
         ' The per-thread flag drops any notification raised while a listener is running on the
         ' same thread, so listeners are never re-entered. Other threads are not affected.
-        Return Not t_notificationIsActive AndAlso deleg IsNot Nothing AndAlso deleg.GetInvocationList IsNot Nothing
+        Return s_notificationIsEnabled AndAlso Not t_notificationIsActive AndAlso deleg IsNot Nothing AndAlso deleg.GetInvocationList IsNot Nothing
     End Function
 
     ''' <summary>

@@ -595,7 +595,7 @@ Public Class VB6FileListBox
 			If _fileName <> "" Then
 				Return _fileName
 			ElseIf MyBase.Text = "" AndAlso Me.MultiSelect <> VBRUN.MultiSelectConstants.vbMultiSelectNone AndAlso Me.ListCount <> 0 Then
-				Return Me.List(1)
+				Return Me.List(0)
 			Else
 				Return MyBase.Text
 			End If

@@ -18,12 +18,12 @@ Public Module VB6FileMethods
     ''' Numeric prefix used when a whole field fails to parse: optional sign, digits, an
     ''' optional fraction, and an exponent introduced by E or D. For "12.5kg" it matches "12.5".
     ''' </summary>
-    <ThreadStatic> Private ReadOnly t_numberRegex As New Regex("^\s*[+-]?\d+(\.\d+)?([EDed][+-]?\d+)?")
+    Private ReadOnly s_numberRegex As New Regex("^\s*[+-]?\d+(\.\d+)?([EDed][+-]?\d+)?")
     ''' <summary>
     ''' A fixed culture, so numbers in files always use a dot as decimal separator whatever the
     ''' current culture.
     ''' </summary>
-    <ThreadStatic> Private ReadOnly t_cultureEnUs As New CultureInfo("en-US")
+    Private ReadOnly s_cultureEnUs As New CultureInfo("en-US")
     ' greater than zero when executing code within a Structure, so to avoid considering EOF
     Private _structureNestLevel As Integer
     ''' <summary>
@@ -324,7 +324,7 @@ Public Module VB6FileMethods
             value = temp
 
         ElseIf t Is GetType(Object) Then
-            FilePutObject(fileNumber, value, recordNumber)
+            FileGetObject(fileNumber, value, recordNumber)
 
         ElseIf TypeOf value Is IVB6FixedString Then
             ' implement fixed-length string (no need to test attribute)
@@ -890,7 +890,7 @@ Public Module VB6FileMethods
         CheckFileNumber(fileNumber)
         FileInput6(fileNumber, value)
 
-        If dbcsSupport Then
+        If dbcsSupport AndAlso Not VB6Config.DBCSSupport Then
             ' manually adjust for DBCS characters
             FixSeekPosition(fileNumber, value)
         End If
@@ -1143,10 +1143,13 @@ Public Module VB6FileMethods
                     ' array of UDT or fixed-length strings
                     ' must manage writing the array item by item but without the header
                     _structureNestLevel += 1
-                    For i As Integer = arr.GetLowerBound(0) To arr.GetUpperBound(0)
-                        FilePut6(fileNumber, arr.GetValue(i), , False, isFixedString)
-                    Next
-                    _structureNestLevel -= 1
+                    Try
+                        For i As Integer = arr.GetLowerBound(0) To arr.GetUpperBound(0)
+                            FilePut6(fileNumber, arr.GetValue(i), , False, isFixedString)
+                        Next
+                    Finally
+                        _structureNestLevel -= 1
+                    End Try
                 Else
                     ' VB6 writes "as is" number and variable-length arrays
                     FilePut(fileNumber, arr, recordNumber, isDynamic, stringIsFixedLength)
@@ -1157,14 +1160,17 @@ Public Module VB6FileMethods
                 Dim isFixedString As Boolean = TypeOf firstElement Is IVB6FixedString
                 If TypeOf firstElement Is IVB6FileGetPut OrElse isFixedString Then
                     _structureNestLevel += 1
-                    ' Same order as the read side: the first index varies fastest.
-                    For x As Integer = arr.GetLowerBound(1) To arr.GetUpperBound(1)
-                        ' must manage writing the array item by item but without the header
-                        For i As Integer = arr.GetLowerBound(0) To arr.GetUpperBound(0)
-                            FilePut6(fileNumber, arr.GetValue(i, x), , False, isFixedString)
+                    Try
+                        ' Same order as the read side: the first index varies fastest.
+                        For x As Integer = arr.GetLowerBound(1) To arr.GetUpperBound(1)
+                            ' must manage writing the array item by item but without the header
+                            For i As Integer = arr.GetLowerBound(0) To arr.GetUpperBound(0)
+                                FilePut6(fileNumber, arr.GetValue(i, x), , False, isFixedString)
+                            Next
                         Next
-                    Next
-                    _structureNestLevel -= 1
+                    Finally
+                        _structureNestLevel -= 1
+                    End Try
                 ElseIf FileAttr(fileNumber) = OpenMode.Binary OrElse Not isDynamic Then
                     FilePut(fileNumber, arr, recordNumber, False, stringIsFixedLength)
                 Else
@@ -1509,15 +1515,15 @@ Public Module VB6FileMethods
         ' get as string, extract the floating-point portion, then parse it
         Dim temp As String = Nothing
         ' The field is read as text and parsed with en-US rules. If the whole text fails, the
-        ' leading number matched by t_numberRegex is used; if that also fails, the result is
+        ' leading number matched by s_numberRegex is used; if that also fails, the result is
         ' 0. "12.5kg" gives 12.5, and "1,234" gives 1 because thousands separators are not
         ' allowed.
         Input(fileNumber, temp)
         Dim result As Decimal
-        If Not Decimal.TryParse(temp, NumberStyles.Float, t_cultureEnUs, result) Then
-            Dim m As Match = t_numberRegex.Match(temp)
+        If Not Decimal.TryParse(temp, NumberStyles.Float, s_cultureEnUs, result) Then
+            Dim m As Match = s_numberRegex.Match(temp)
             If m.Success Then
-                Decimal.TryParse(m.Value, NumberStyles.Float, t_cultureEnUs, result)
+                Decimal.TryParse(m.Value, NumberStyles.Float, s_cultureEnUs, result)
             End If
         End If
         Return result
@@ -1531,10 +1537,10 @@ Public Module VB6FileMethods
         ' Same parsing rules as GetFileDecimalValue, into a Double.
         Input(fileNumber, temp)
         Dim result As Double
-        If Not Double.TryParse(temp, NumberStyles.Float, t_cultureEnUs, result) Then
-            Dim m As Match = t_numberRegex.Match(temp)
+        If Not Double.TryParse(temp, NumberStyles.Float, s_cultureEnUs, result) Then
+            Dim m As Match = s_numberRegex.Match(temp)
             If m.Success Then
-                Double.TryParse(m.Value, NumberStyles.Float, t_cultureEnUs, result)
+                Double.TryParse(m.Value, NumberStyles.Float, s_cultureEnUs, result)
             End If
         End If
         Return result
@@ -1746,7 +1752,7 @@ Public Module VB6FileMethods
             ' fixed length string (this doesn't prepend the length even in Binary access mode)
             Dim temp As IVB6FixedString = DirectCast(obj, IVB6FixedString)
             bw.Write(temp.Value.ToCharArray())
-        ElseIf TypeOf obj Is Object Then
+        ElseIf TypeOf obj Is Object AndAlso GetType(T) IsNot GetType(Object) Then
             ' variant
             ' (write a 4-bytes Integer holding the subtype, followed by its byte representation)
             ' this works only for simple datatypes
@@ -1837,7 +1843,7 @@ Public Module VB6FileMethods
         End If
 
         If TypeOf obj Is Boolean Then
-            obj = br.ReadInt16() > 0
+            obj = br.ReadInt16() <> 0
         ElseIf TypeOf obj Is Byte Then
             obj = br.ReadByte()
         ElseIf TypeOf obj Is Char Then

@@ -415,8 +415,10 @@ Public Class VB6FileSystemObject
     ''' <returns>Uma string gerada com um nome de pasta ou arquivo.</returns>
     Public Function GetTempName() As String
         ' GetTempFileName creates an empty file in the temp folder to reserve the name. Only the
-        ' name is returned, and that file stays on disk.
-        Return System.IO.Path.GetFileName(System.IO.Path.GetTempFileName())
+        ' name is returned, and that file is deleted before returning.
+        Dim tempFile As String = System.IO.Path.GetTempFileName()
+        System.IO.File.Delete(tempFile)
+        Return System.IO.Path.GetFileName(tempFile)
     End Function
 
     ''' <summary>

@@ -83,6 +83,7 @@ Public Partial Class VB6FlatScrollBar
 
         ' Set the control's value, raising the change event.
         Dim newValue As Integer = e.NewValue
+        If _minMaxInverted Then newValue = HScrollBar.Minimum + HScrollBar.Maximum - newValue
         ' Assigning Value fires ValueChanged on the visible bar, so Change is raised before
         ' Scroll. Neither is raised when the value is unchanged.
         If Me.Value <> newValue Then

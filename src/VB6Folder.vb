@@ -88,9 +88,11 @@ Public Class VB6Folder
 
         Dim fso As New VB6FileSystemObject()
 
+        Dim destinationExisted As Boolean = IO.Directory.Exists(destination)
+
         fso.MoveFolder(_folderInfo.FullName, destination)
 
-        If IO.Directory.Exists(destination) Then
+        If destinationExisted Then
             destination = IO.Path.Combine(destination, _folderInfo.Name)
         End If
 
@@ -230,7 +232,13 @@ Public Class VB6Folder
         Get
             EnsureFolderIsValid()
 
-            Return New VB6Folder(_folderInfo.Parent.FullName)
+            Dim parent As IO.DirectoryInfo = _folderInfo.Parent
+
+            If parent Is Nothing Then
+                Return Nothing
+            End If
+
+            Return New VB6Folder(parent.FullName)
         End Get
     End Property
 

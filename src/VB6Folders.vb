@@ -22,7 +22,9 @@ Public Class VB6Folders
 
         IO.Directory.CreateDirectory(dirPath)
 
-        Return New VB6Folder(dirPath)
+        Dim newFolder As New VB6Folder(dirPath)
+        MyBase.Add(folderName, newFolder)
+        Return newFolder
     End Function
 
     ''' <summary>

@@ -168,7 +168,7 @@ Public Class VB6HScrollBar
             Try
                 ' This speeds up updating the Value and also ignores the ValueChanged event
                 _isScrolling = True
-                Value = e.NewValue
+                MyBase.Value = e.NewValue
 
                 VBLibrary.Events.VB6EventDispatcher.Raise(Me, NameOf(Scroll))
             Finally

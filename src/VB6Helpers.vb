@@ -110,12 +110,21 @@ Partial Public Class VB6Helpers
 
 #Region " On Error "
 
+  <ThreadStatic()>
+  Private Shared t_onErrorResumeNext As Boolean?
+
   ''' <summary>
   ''' Defines the error level. This is "On Error Resume Next", "On Error Goto", "On Error Go To -1". "On Error Goto label" is not supported,
   ''' since it requires a generalized GOTO statement.
   ''' </summary>
-  <ThreadStatic()>
-  Public Shared OnErrorResumeNext As Boolean = True
+  Public Shared Property OnErrorResumeNext() As Boolean
+    Get
+      Return t_onErrorResumeNext.GetValueOrDefault(True)
+    End Get
+    Set(ByVal value As Boolean)
+      t_onErrorResumeNext = value
+    End Set
+  End Property
 
 #End Region
 

@@ -13,10 +13,17 @@ Partial Public Class VB6Helpers
     Public Shared Function DateConst(ByVal dateText As String) As Date
       Dim result As Date
       ' If only time parts is provided, add the invariant date information
-      If Not dateText.Contains("/") Then dateText = "12/30/1899 " & dateText
+      If Not dateText.Contains("/") Then
+        If Date.TryParse(dateText, s_cultureEnUs, Globalization.DateTimeStyles.NoCurrentDateDefault, result) AndAlso
+           result.Date <> Date.MinValue Then
+          Return result
+        End If
+        dateText = "12/30/1899 " & dateText
+      End If
 
-      ' Text without "/" was taken as time-only and given the 12/30/1899 base date above, so "2:45
-      ' PM" becomes 12/30/1899 14:45. Parsing is month/day/year through en-US.
+      ' Text without "/" and without a date part was taken as time-only and given the 12/30/1899
+      ' base date above, so "2:45 PM" becomes 12/30/1899 14:45. Parsing is month/day/year through
+      ' en-US.
       If Date.TryParse(dateText, s_cultureEnUs, Globalization.DateTimeStyles.None, result) Then
         Return result
       End If

@@ -154,6 +154,16 @@ Partial Public Class VB6Helpers
     End Sub
 
     ''' <summary>
+    ''' Unloads an object and release it's resources.
+    ''' </summary>
+    <Obsolete("As funções Load e Unload não são suportados para DataEnvironment. As funções Load6/Unload6 disparam exceções para este caso."),
+    VB6Annotation(WarningID:=VB6WarningID.DataEnvironmentLoadUnload)>
+    Public Shared Sub Unload(ByVal dataEnv As IVB6DataEnvironment)
+      ' Always reported through VB6Errors.UnsupportedMember, like Load for a DataEnvironment.
+      VB6Errors.UnsupportedMember("As funções Load e Unload não são suportados para DataEnvironment. As funções Load6/Unload6 disparam exceções para este caso.")
+    End Sub
+
+    ''' <summary>
     ''' Unloads an object and releases it's resources.
     ''' </summary>
     Public Shared Sub Unload(ByVal form As VB6Form)

@@ -265,7 +265,7 @@ Partial Public Class VB6Helpers
 
 #Region " Financial "
 
-    Public Shared Function DDB(ByVal cost As Double, ByVal salvage As Double, ByVal life As Double, ByVal period As Double, Optional ByVal factor As Double = 0) As Double
+    Public Shared Function DDB(ByVal cost As Double, ByVal salvage As Double, ByVal life As Double, ByVal period As Double, Optional ByVal factor As Double = 2) As Double
       Return Financial.DDB(cost, salvage, life, period, factor)
     End Function
 

@@ -156,7 +156,7 @@ Public Class VB6ImageList
             ' Shares the source's ImageList object rather than copying its images.
             Me.ImageList = src.ImageList
             VB6Utils.CopyProperties(src, Me)
-            For Each itm As VBLibrary.VB6ListImage In ListImages
+            For Each itm As VBLibrary.VB6ListImage In src.ListImages
                 Dim newimage As New VBLibrary.VB6ListImage(itm.Picture, Me.ListImages, itm.Key)
                 newimage.Tag = itm.Tag
                 Me.ListImages.Add(newimage)
@@ -264,8 +264,10 @@ Public Class VB6ImageList
             ' MakeTransparent works on the copy bmp2, so the stored picture is not changed. Pixels
             ' equal to MaskColor let the first image show through.
             If Me.UseMaskColor Then bmp2.MakeTransparent(MaskColor)
-            gr.DrawImage(bmp1, New Point(0, 0))
             gr.DrawImage(bmp2, New Point(0, 0))
+            bmp1.Dispose()
+            bmp2.Dispose()
+            recolor.Dispose()
 
             Return bm
         End Using

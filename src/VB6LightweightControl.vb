@@ -107,12 +107,12 @@ Public Class VB6LightweightControl
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Obsolete("A propriedade DrawMode é parcialmente suportada e apenas funciona com o método Line."), VB6Annotation(WarningID:=VB6WarningID.DrawMode)> _
     Public Property DrawMode() As VBRUN.DrawModeConstants
         Get
-            ' Always reports vbBlackness; any other assigned value goes to UnsupportedMember and
+            ' Always reports vbCopyPen; any other assigned value goes to UnsupportedMember and
             ' is not stored.
-            Return VBRUN.DrawModeConstants.vbBlackness
+            Return VBRUN.DrawModeConstants.vbCopyPen
         End Get
         Set(ByVal Value As VBRUN.DrawModeConstants)
-            If Value <> VBRUN.DrawModeConstants.vbBlackness Then
+            If Value <> VBRUN.DrawModeConstants.vbCopyPen Then
                 VB6Errors.UnsupportedMember(Me, "A propriedade DrawMode é parcialmente suportada e apenas funciona com o método Line.")
             End If
         End Set

@@ -53,8 +53,10 @@ Public Class VB6Line
                 Dim borderPenWidth As Single = CSng(Me.BorderWidth / 2)
 
                 'Draw circles at both endpoints of the thick line
-                gr.FillEllipse(New SolidBrush(BorderColor), X1 - borderPenWidth, Y1 - borderPenWidth, CSng(BorderWidth), CSng(BorderWidth))
-                gr.FillEllipse(New SolidBrush(BorderColor), X2 - borderPenWidth, Y2 - borderPenWidth, CSng(BorderWidth), CSng(BorderWidth))
+                Using endBrush As New SolidBrush(BorderColor)
+                    gr.FillEllipse(endBrush, X1 - borderPenWidth, Y1 - borderPenWidth, CSng(BorderWidth), CSng(BorderWidth))
+                    gr.FillEllipse(endBrush, X2 - borderPenWidth, Y2 - borderPenWidth, CSng(BorderWidth), CSng(BorderWidth))
+                End Using
             End If
         End Using
     End Sub

@@ -275,8 +275,10 @@ Public Class VB6ListBox
     ''' </summary>
     Protected Overrides Sub OnSelectedIndexChanged(ByVal e As System.EventArgs)
         MyBase.OnSelectedIndexChanged(e)
-        Me.DataChanged = True
-        VB6EventDispatcher.Raise(Me, "Click")
+        If Not _ignoreChangeEvent Then
+            Me.DataChanged = True
+            VB6EventDispatcher.Raise(Me, "Click")
+        End If
         CheckScroll()
 
         'dodge an exception with the data binding

@@ -63,6 +63,7 @@ Public Class VB6ListImage
                     imageGraphics.DrawImage(Me.Picture, New Rectangle(0, 0, bmp.Width, bmp.Height), _
                                           0, 0, bmp.Width, bmp.Height, pageUnit, imageAttr)
                 End Using
+                imageAttr.Dispose()
 
             Else
                 VB6Errors.UnsupportedMember("O método Draw method não suporta os valores imlSelected e imlFocus para o parâmetro Style.")
@@ -81,6 +82,7 @@ Public Class VB6ListImage
         Using hdcGraphics As Graphics = Graphics.FromHdc(New IntPtr(hDC))
             hdcGraphics.DrawImage(bmp, X, Y)
         End Using
+        bmp.Dispose()
     End Sub
 
     Public Function ExtractIcon() As Image
@@ -197,6 +199,14 @@ Public Class VB6ListImages
             Me.ParentControl.ImageList.Images.Add(key, picture)
         Else
             Me.ParentControl.ImageList.Images.Add(picture)
+        End If
+        ' move the images from the insert position onwards behind the new one, so positions match
+        If index >= 1 AndAlso index < Me.ItemList.Count Then
+            For i As Integer = index - 1 To Me.ItemList.Count - 2
+                Dim movedKey As String = Me.ParentControl.ImageList.Images.Keys(index - 1)
+                Me.ParentControl.ImageList.Images.RemoveAt(index - 1)
+                Me.ParentControl.ImageList.Images.Add(movedKey, Me.ItemList(i + 1).Picture)
+            Next
         End If
 
         ' the item was successfully added to the underlying control, add it to the other tables

@@ -125,7 +125,7 @@ Partial Public Class VB6MSFlexGrid
             ElseIf (e.ColumnIndex < _obj.FixedCols) Then
                 'select cells in other fixed columns
                 Me.ClearSelection()
-                Me.CurrentCell = _obj(Math.Max(_obj.FixedCols, e.RowIndex), _obj.FixedCols)
+                Me.CurrentCell = _obj(Math.Max(_obj.FixedRows, e.RowIndex), _obj.FixedCols)
                 For i As Integer = _obj.FixedCols To _obj.Cols - 1
                     _obj(e.RowIndex, i).Selected = True
                 Next
@@ -336,8 +336,8 @@ Partial Public Class VB6MSFlexGrid
     ''' </summary>
     Private Sub SelectCells()
         _dataGridView.ClearSelection()
-        For i As Integer = Row To RowSel
-            For j As Integer = Col To ColSel
+        For i As Integer = Math.Min(Row, RowSel) To Math.Max(Row, RowSel)
+            For j As Integer = Math.Min(Col, ColSel) To Math.Max(Col, ColSel)
                 Me(i, j).Selected = True
             Next
         Next
@@ -649,7 +649,17 @@ Partial Public Class VB6MSFlexGrid
             Return _dataGridView.ColumnCount
         End Get
         Set(ByVal value As Integer)
+            ' New columns sort automatically, which a column-select grid refuses: the mode is
+            ' lifted while they are added and set again once they are not sortable.
+            Dim mode As DataGridViewSelectionMode = _dataGridView.SelectionMode
+            If mode = DataGridViewSelectionMode.FullColumnSelect Then _dataGridView.SelectionMode = DataGridViewSelectionMode.CellSelect
             _dataGridView.ColumnCount = value
+            If mode = DataGridViewSelectionMode.FullColumnSelect Then
+                For Each column As DataGridViewColumn In _dataGridView.Columns
+                    column.SortMode = DataGridViewColumnSortMode.NotSortable
+                Next
+                _dataGridView.SelectionMode = mode
+            End If
         End Set
     End Property
 
@@ -970,6 +980,9 @@ Partial Public Class VB6MSFlexGrid
                 Case MSFlexGridLib.SelectionModeSettings.flexSelectionByRow
                     _dataGridView.SelectionMode = DataGridViewSelectionMode.FullRowSelect
                 Case MSFlexGridLib.SelectionModeSettings.flexSelectionByColumn
+                    For Each column As DataGridViewColumn In _dataGridView.Columns
+                        column.SortMode = DataGridViewColumnSortMode.NotSortable
+                    Next
                     _dataGridView.SelectionMode = DataGridViewSelectionMode.FullColumnSelect
             End Select
         End Set

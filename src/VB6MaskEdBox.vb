@@ -658,9 +658,9 @@ Public Class VB6MaskEdBox
     Private Property BoundValue() As Object Implements IVB6BoundControl.BoundValue
         Get
             If PromptInclude = True Then
-                Return ClipText
-            Else
                 Return GetTextWithPromptAndLiterals()
+            Else
+                Return ClipText
             End If
         End Get
         Set(ByVal value As Object)
@@ -1021,10 +1021,11 @@ Public Class VB6MaskEdBox
             Return _maxLength
         End Get
         Set(ByVal value As Short)
-            _maxLength = value
+            ' Kept only past the check: where UnsupportedMember raises, MaxLength stays as it was.
             If value <> 0 Then
                 VB6Errors.UnsupportedMember("A propriedade MaxLength não é suportada e sempre retorna 0; Atribuir um valor diferente de zero dispara uma exceção.")
             End If
+            _maxLength = value
         End Set
     End Property
 

@@ -359,6 +359,7 @@ Public Class VB6MonthView
         End If
 
         ' update the bolded dates
+        Dim hadBolds As Boolean = Me.BoldedDates.Length > 0
         RemoveAllBoldedDates()
         Dim boldsNumber As Integer = 0
         For i As Integer = 0 To daCount - 1
@@ -369,7 +370,7 @@ Public Class VB6MonthView
         Next
 
         ' apply the bolded dates
-        If boldsNumber > 0 Then
+        If boldsNumber > 0 OrElse hadBolds Then
             UpdateBoldedDates()
         End If
     End Sub

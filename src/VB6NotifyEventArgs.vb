@@ -31,6 +31,7 @@ Public Class VB6NotifyEventArgs
     ''' <param name="cancel">Used to assign the <see cref="P:CancelEventArgs.Cancel"/> property.</param>
     Public Sub DispatchEvent(ByVal cancel As Boolean)
         ' Source must implement IVB6Control, or the cast throws InvalidCastException.
+        Me.Cancel = cancel
         DispatchEvent(CType(Me.Source, IVB6Control), Me.EventName, Me.Arguments)
     End Sub
 

@@ -63,7 +63,11 @@ Public Class VB6ComboItem
       Return Collection.ParentControl.SelectedItem Is Me
     End Get
     Set(ByVal value As Boolean)
-      Collection.ParentControl.SelectedItem = Me
+      If value Then
+        Collection.ParentControl.SelectedItem = Me
+      ElseIf Collection.ParentControl.SelectedItem Is Me Then
+        Collection.ParentControl.SelectedItem = Nothing
+      End If
     End Set
   End Property
   Private _selImage As Object

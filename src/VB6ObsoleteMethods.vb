@@ -102,6 +102,7 @@ Public Module VB6ObsoleteMethods
 		End If
 		Dim source() As Byte = Encoding.Unicode.GetBytes(text)
 		Dim sea() As Byte = Encoding.Unicode.GetBytes(search)
+		If start - 1 > source.Length Then Return 0
 		' The scan is byte by byte, so a match may start at an odd offset and straddle two
 		' characters. For example, "AB" is 41 00 42 00, and searching for "B" (42 00) finds
 		' index 2 and returns 3.

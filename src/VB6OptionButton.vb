@@ -293,10 +293,10 @@ Imports System.Windows.Forms
         ' The flag stays set across both assignments, so OnCheckedChanged skips SetControlImage
         ' and never raises Click. EnsureTabStop still runs each time.
         _ignoreClickEvents = True
-        ' Assigning the opposite value first means at least one CheckedChanged fires even when
-        ' Checked already equals newValue. With newValue False, this line briefly checks this
-        ' button.
-        Checked = Not newValue 'Use checked property to avoid Value property handling for buttons
+        ' With newValue True, assigning the opposite value first means at least one CheckedChanged
+        ' fires even when Checked already equals newValue. With newValue False, this line is
+        ' skipped so that no sibling is unchecked.
+        If newValue Then Checked = Not newValue 'Use checked property to avoid Value property handling for buttons
 
         ' If Checked already held Not newValue, only this assignment changes anything.
         Checked = newValue
@@ -378,8 +378,9 @@ Imports System.Windows.Forms
     End Sub
 
     Sub SetTextAlignment(ByVal align As ContentAlignment, Optional ByVal force As Boolean = True)
-        MyBase.TextAlign = align
+        If force Then _textAlign = align
         UseTextAlignment = force
+        MyBase.TextAlign = align
     End Sub
 
     <EditorBrowsable(EditorBrowsableState.Never)> _

@@ -69,10 +69,10 @@ Public Class VB6PictureClip
             ' Without a picture the cell size is 0. Rows is at least 1, so the division never sees
             ' zero.
             If (Picture IsNot Nothing AndAlso Rows > 0) Then
-                ' "/" divides in floating point and CShort rounds half to even. Height 100 with 3
-                ' rows gives 33, and 70 with 4 rows gives 18, so the last cell can reach past the
-                ' image edge. A height above 32767 overflows Short.
-                Return CShort(Picture.Height / Rows)
+                ' "\" divides as integers and drops the remainder. Height 100 with 3 rows gives
+                ' 33, and 70 with 4 rows gives 17, so every cell stays inside the image. A height
+                ' above 32767 overflows Short.
+                Return CShort(Picture.Height \ Rows)
             Else
                 Return 0
             End If
@@ -83,7 +83,7 @@ Public Class VB6PictureClip
     Public ReadOnly Property CellWidth As Short
         Get
             If (Picture IsNot Nothing AndAlso Cols > 0) Then
-                Return CShort(Picture.Width / Cols)
+                Return CShort(Picture.Width \ Cols)
             Else
                 Return 0
             End If

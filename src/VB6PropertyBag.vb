@@ -37,7 +37,7 @@ Public Class VB6PropertyBag
             Dim ms As New MemoryStream()
             Dim fmt As New BinaryFormatter()
             fmt.Serialize(ms, Properties)
-            Return ms.GetBuffer()
+            Return ms.ToArray()
         End Get
         Set(ByVal value As Object)
             Dim bytes As Byte() = TryCast(value, Byte())

@@ -67,14 +67,33 @@ Imports VBLibrary.Threed
     End Sub
 
     ''' <summary>
-    ''' Runs the base handler first, then enforces the group rule only when this button becomes
-    ''' pressed. Releasing a button never touches its neighbours. Every other pressed VB6SSRibbon on
+    ''' With GroupAllowAllUp False, the only pressed button of a group is pressed again before the
+    ''' base handler runs, so its release raises nothing. Otherwise runs the base handler first,
+    ''' then enforces the group rule only when this button becomes pressed. Releasing a button
+    ''' never touches its neighbours. Every other pressed VB6SSRibbon on
     ''' the same parent with the same GroupNumber is released, so at most one button per group stays
     ''' down.
     ''' </summary>
     Protected Overrides Sub OnCheckedChanged(ByVal e As System.EventArgs)
-        MyBase.OnCheckedChanged(e)
         Dim controls As VB6ControlCollection
+        If Not Value AndAlso Not GroupAllowAllUp AndAlso GroupNumber <> 0 Then
+            Dim anyDown As Boolean = False
+            controls = VB6Utils.GetControlsOnSameParent(Me)
+            If controls IsNot Nothing Then
+                For Each ctrl As Object In controls
+                    Dim ribbon As VB6SSRibbon = TryCast(ctrl, VB6SSRibbon)
+                    If ribbon IsNot Nothing AndAlso ribbon IsNot Me AndAlso ribbon.GroupNumber = GroupNumber AndAlso ribbon.Value Then
+                        anyDown = True
+                        Exit For
+                    End If
+                Next
+            End If
+            If Not anyDown Then
+                Value = True
+                Return
+            End If
+        End If
+        MyBase.OnCheckedChanged(e)
         If Value Then
             controls = VB6Utils.GetControlsOnSameParent(Me)
             If controls IsNot Nothing Then
@@ -86,7 +105,7 @@ Imports VBLibrary.Threed
                     ' so released siblings get no redundant assignment.
                     If ribbon IsNot Nothing AndAlso ribbon.GroupNumber = GroupNumber AndAlso ribbon.Value AndAlso ribbon IsNot Me AndAlso GroupNumber <> 0 Then
                         ' This assignment re-enters OnCheckedChanged on the sibling, but there
-                        ' Value is False, so the check at the top stops it at once and nothing
+                        ' Value is False and this button is already down, so nothing
                         ' cascades.
                         ribbon.Value = False
                     End If

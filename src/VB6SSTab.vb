@@ -219,17 +219,17 @@ Public Class VB6SSTab
         ' touch all the pages except the selected one
         For i As Integer = 0 To Me.TabPages.Count - 1
             ' The pages are visited in TabPages order, which at this point is still design order.
-            If i <> Me.SelectedIndex Then
-                ' move the control definitively completely outside the SSTab
-                ' (this could pose problems with very large forms, though)
-                AdjustLeftProperty(i, -75000)
-            End If
             Dim page As TabPage = Me.TabPages(i)
             ' register page events and save in our collection
             RegisterPageEvents(page, True)
             ' Pages that exist at initialization become the master list. CreateTabPage adds later
             ' pages itself.
             OriginalTabPages.Add(page)
+            If i <> Me.SelectedIndex Then
+                ' move the control definitively completely outside the SSTab
+                ' (this could pose problems with very large forms, though)
+                AdjustLeftProperty(i, -75000)
+            End If
         Next
 
         ' this is used to correctly process ssTabBehaviorOnFocusOnly=False
@@ -678,13 +678,14 @@ Public Class VB6SSTab
     <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Property Caption() As String
         Get
-            ' The caption goes through the default TabCaption property, using SelectedIndex as the
+            ' The caption goes through the default TabCaption property, using Tab as the
             ' index.
-            Return Me(CShort(Me.SelectedIndex))
+            Return Me(Me.Tab)
         End Get
 
         Set(ByVal value As String)
-            Me(CShort(Me.SelectedIndex)) = Functions.FilterAmpersands(value)
+            ' TabCaption filters the ampersands.
+            Me(Me.Tab) = value
         End Set
     End Property
 
@@ -1017,13 +1018,12 @@ Public Class VB6SSTab
         Set(ByVal value As String)
             ' WinForms doesn't distinguish between & and && caption
             GetPage(index).Text = Functions.FilterAmpersands(value)
-            GetPage(index).Text = value
             ' The refresh is skipped while DisableRefresh is set.
             PerformRefresh()
         End Set
     End Property
 
-    <Category("Appearance"), DefaultValue(StringAlignment.Near)> _
+    <Category("Appearance"), DefaultValue(StringAlignment.Center)> _
     Public Property TabCaptionAlignment() As StringAlignment
         Get
             Return _tabCaptionAlignment
@@ -1153,7 +1153,7 @@ Public Class VB6SSTab
         Set(ByVal value As Short)
             ' true is more likely to give better user experience
             _tabsPerRow = value
-            Me.Multiline = (value > Me.Tabs)
+            Me.Multiline = (value < Me.Tabs)
         End Set
     End Property
 

@@ -204,8 +204,10 @@ Public Class VB6SSTransition
     End Sub
 
     Private Sub UncoverControl()
+        Dim snapshot As Image = _pictureBox.Image
         Me.Controls.Remove(_pictureBox)
         Call Functions.DisposeClear(_pictureBox)
+        If snapshot IsNot Nothing Then snapshot.Dispose()
     End Sub
 
 #End Region

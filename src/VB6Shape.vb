@@ -141,7 +141,9 @@ Public Class VB6Shape
 						gr.FillEllipse(backBrush, l, t, w, h)
 					Case VBRUN.ShapeConstants.vbShapeRoundedSquare, VBRUN.ShapeConstants.vbShapeRoundedRectangle
 						Dim rect As New Rectangle(l, t, w, h)
-						gr.FillPath(backBrush, Me.GetPathForRoundedRectangle(rect, Me.CornerRadius))
+						Using path As System.Drawing.Drawing2D.GraphicsPath = Me.GetPathForRoundedRectangle(rect, Me.CornerRadius)
+							gr.FillPath(backBrush, path)
+						End Using
 				End Select
 				' The brush is created on each paint and disposed here once filling is done.
 				backBrush.Dispose()
@@ -158,7 +160,9 @@ Public Class VB6Shape
 							gr.DrawEllipse(borderPen, l, t, w, h)
 						Case VBRUN.ShapeConstants.vbShapeRoundedSquare, VBRUN.ShapeConstants.vbShapeRoundedRectangle
 							Dim rect As New Rectangle(l, t, w, h)
-							gr.DrawPath(borderPen, Me.GetPathForRoundedRectangle(rect, Me.CornerRadius))
+							Using path As System.Drawing.Drawing2D.GraphicsPath = Me.GetPathForRoundedRectangle(rect, Me.CornerRadius)
+								gr.DrawPath(borderPen, path)
+							End Using
 					End Select
 				End Using
 			End If

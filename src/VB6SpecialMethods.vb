@@ -457,7 +457,7 @@ Public Module VB6SpecialMethods
             If IsPrimitiveType(variantObj.Value) Then
                 obj = New VB6Variant(value)
             Else
-                ReDim Preserve args(args.Length)
+                ReDim Preserve args(If(args Is Nothing, 0, args.Length))
                 args(args.Length - 1) = value
                 Dim variantValue As Object = variantObj.Value
                 SetDefaultMember6(variantValue, args)
@@ -527,7 +527,7 @@ Public Module VB6SpecialMethods
                 ' A non-indexed default property that receives indices is read, and the
                 ' assignment is forwarded to its value. An indexed property with the wrong
                 ' number of indices throws.
-                If indexParameterCount <> args.Length Then
+                If indexParameterCount <> If(args Is Nothing, 0, args.Length) Then
                     If indexParameterCount = 0 Then
 
                         ' Default property is not an indexed property but array indices have been passed.

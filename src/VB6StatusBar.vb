@@ -42,6 +42,10 @@ Public Class VB6StatusBar
         If (Not hasTextOrProgress) Then
             ' Because _timer is WithEvents, clearing it also detaches InnerTimer_Tick from the
             ' old timer.
+            If (_timer IsNot Nothing) Then
+                _timer.Stop()
+                _timer.Dispose()
+            End If
             _timer = Nothing
         Else
             If (_timer Is Nothing) Then

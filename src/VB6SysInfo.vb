@@ -61,12 +61,14 @@ Public Class VB6SysInfo
     ''' These three fields match the start of every broadcast structure, so this class can be read
     ''' from any device message before the real type is known.
     ''' </summary>
+    <StructLayout(LayoutKind.Sequential)> _
     Private Class DEV_BROADCAST_HDR
         Public dbcc_size As Integer
         Public dbcc_devicetype As Integer
         Public dbcc_reserved As Integer
     End Class
 
+    <StructLayout(LayoutKind.Sequential)> _
     Private Class DEV_BROADCAST_VOLUME
         Public dbcv_size As Integer
         Public dbcv_devicetype As Integer
@@ -216,14 +218,22 @@ Public Class VB6SysInfo
                         VB6ConfigChangedEventDispatcher.Raise(Me, "ConfigChanged", 0, 0)
                     Case DBT_QUERYCHANGECONFIG
                         'Permission is requested to change the current configuration (dock or undock).
-                        VB6Utils.DispatchCancelableEvent(Of Boolean)(Me, "QueryChangeConfig", False)
+                        Dim Cancel As Boolean = False
+                        VB6Utils.DispatchCancelableEvent(Of Boolean)(Me, "QueryChangeConfig", Cancel)
+                        If Cancel = True Then
+                            m.Result = CType(&H424D5144, IntPtr) 'Deny query
+                        End If
                     Case DBT_DEVICEARRIVAL
                         VB6DeviceEventDispatcher.Raise(Me, "DeviceArrival", DBHEADER.dbcc_devicetype, DriveLetter, DeviceData, 0)
-                    ' Both codes are reported as the same removal event.
-                    Case DBT_DEVICEREMOVECOMPLETE, &H8005
+                    ' Only the removal-complete code is reported as the removal event.
+                    Case DBT_DEVICEREMOVECOMPLETE
                         VB6DeviceEventDispatcher.Raise(Me, "DeviceRemoveComplete", DBHEADER.dbcc_devicetype, DriveLetter, DeviceData, 0)
                     Case DBT_DEVICEQUERYREMOVE
-                        VB6DeviceCancelEventDispatcher.Raise(Me, "DeviceQueryRemove", CType(DBHEADER.dbcc_devicetype, Integer), DriveLetter, CType(DeviceData, String), CType(0, Integer), CType(False, Boolean))
+                        Dim CancelRemove As Boolean = False
+                        VB6DeviceCancelEventDispatcher.Raise(Me, "DeviceQueryRemove", CType(DBHEADER.dbcc_devicetype, Integer), DriveLetter, CType(DeviceData, String), CType(0, Integer), CancelRemove)
+                        If CancelRemove = True Then
+                            m.Result = CType(&H424D5144, IntPtr) 'Deny query
+                        End If
                     Case DBT_DEVICEQUERYREMOVEFAILED
                         VB6DeviceEventDispatcher.Raise(Me, "DeviceQueryRemoveFailed", DBHEADER.dbcc_devicetype, DriveLetter, DeviceData, 0)
                     Case DBT_DEVICEREMOVEPENDING

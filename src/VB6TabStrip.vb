@@ -687,7 +687,9 @@ Public Class VB6TabStrip
                 ' Click follows whatever BeforeClick writes into nofireclick.
                 Dim nofireclick As Short = 0
                 VB6ByrefShortEventDispatcher.Raise(Me, "BeforeClick", nofireclick)
-                VB6EventDispatcher.Raise(Me, "Click")
+                If nofireclick = 0 Then
+                    VB6EventDispatcher.Raise(Me, "Click")
+                End If
             End If
         End Set
     End Property

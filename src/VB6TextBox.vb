@@ -627,10 +627,10 @@ Public Class VB6TextBox
                 Case VBRUN.ScrollBarConstants.vbBoth : MyBase.ScrollBars = Windows.Forms.ScrollBars.Both
                 Case Else : VB6Errors.InvalidPropertyValue(Nothing)
             End Select
-            ' Word wrap stays on only for a vertical scroll bar alone. None, horizontal or both
-            ' turn it off, so a horizontal bar has long lines to scroll. The value is read back
+            ' Word wrap stays on with no scroll bars or a vertical scroll bar alone. Horizontal or
+            ' both turn it off, so a horizontal bar has long lines to scroll. The value is read back
             ' from the base property after the switch, not taken from Value.
-            WordWrap = (MyBase.ScrollBars = Windows.Forms.ScrollBars.Vertical)
+            WordWrap = (MyBase.ScrollBars = Windows.Forms.ScrollBars.None OrElse MyBase.ScrollBars = Windows.Forms.ScrollBars.Vertical)
         End Set
     End Property
 

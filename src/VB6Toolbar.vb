@@ -51,9 +51,9 @@ Public Class VB6Toolbar
 			Dim vb6item As VB6Button = Me.Buttons.FindVB6Item(CType(sender, ToolStripItem))
 
 			'Atualiza o estado dos botões.
-			If vb6item.Style = ButtonStyleConstants.tbrCheck Then
+			If vb6item IsNot Nothing AndAlso vb6item.Style = ButtonStyleConstants.tbrCheck Then
 				vb6item.Value = If(vb6item.Value = ValueConstants.tbrPressed, ValueConstants.tbrUnpressed, ValueConstants.tbrPressed)
-			ElseIf vb6item.Style = ButtonStyleConstants.tbrButtonGroup Then
+			ElseIf vb6item IsNot Nothing AndAlso vb6item.Style = ButtonStyleConstants.tbrButtonGroup Then
 				vb6item.Value = ValueConstants.tbrPressed
 			End If
 
@@ -171,8 +171,9 @@ Public Class VB6Toolbar
 					Dim vb6Item As VB6Button = Me.Buttons.Add(item)
 					Dim vb6DropDown As ToolStripDropDownButton = TryCast(item, ToolStripDropDownButton)
 					If vb6DropDown IsNot Nothing Then
-						For Each subItem As ToolStripMenuItem In vb6DropDown.DropDownItems
-							vb6Item.ButtonMenus.Add(subItem)
+						For Each dropItem As ToolStripItem In vb6DropDown.DropDownItems
+							Dim subItem As ToolStripMenuItem = TryCast(dropItem, ToolStripMenuItem)
+							If subItem IsNot Nothing Then vb6Item.ButtonMenus.Add(subItem)
 						Next
 					End If
 				Next

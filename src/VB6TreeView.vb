@@ -284,6 +284,11 @@ Public Class VB6TreeView
 
     End Sub
 
+    Protected Overrides Sub OnAfterCollapse(e As TreeViewEventArgs)
+        MyBase.OnAfterCollapse(e)
+        SetNodeImage(Nodes.FindVB6Item(e.Node))
+    End Sub
+
     ''' <summary>
     ''' Uses the same Short bridge as AfterLabelEdit. A handler that sets a nonzero value keeps the
     ''' editor from opening.

@@ -93,7 +93,7 @@ Public Class VB6UpDown
             ElseIf _realIncrement < 0 AndAlso newV >= _realMax Then
                 newV = _realMax
             Else
-                Dim mod1 As Integer = newV Mod Me.Increment
+                Dim mod1 As Integer = If(Me.Increment = 0, 0, newV Mod Me.Increment)
 
                 If mod1 <> 0 Then
                     If _realIncrement > 0 Then
@@ -194,7 +194,7 @@ Public Class VB6UpDown
             ElseIf _realIncrement < 0 AndAlso newV <= _realMin Then
                 newV = _realMin
             Else
-                Dim mod1 As Integer = newV Mod Me.Increment
+                Dim mod1 As Integer = If(Me.Increment = 0, 0, newV Mod Me.Increment)
                 If mod1 <> 0 Then
                     If _realIncrement > 0 Then
                         newV += mod1

@@ -760,10 +760,11 @@ Partial Public Class VB6UserControl
                 ' to DisplayRectangle.
                 Case ImageLayout.Tile
                     ' We handle this case ourselves because we must take into account DisplayRectangle
-                    Dim ia As New ImageAttributes
-                    ia.SetWrapMode(System.Drawing.Drawing2D.WrapMode.Tile)
-                    gr.DrawImage(Picture, DisplayRectangle, 0, 0, DisplayRectangle.Width, _
-                        DisplayRectangle.Height, GraphicsUnit.Pixel, ia)
+                    Using ia As New ImageAttributes
+                        ia.SetWrapMode(System.Drawing.Drawing2D.WrapMode.Tile)
+                        gr.DrawImage(Picture, DisplayRectangle, 0, 0, DisplayRectangle.Width, _
+                            DisplayRectangle.Height, GraphicsUnit.Pixel, ia)
+                    End Using
                 ' When the picture is larger than DisplayRectangle, the offsets are negative
                 ' and it is cropped evenly on both sides. A 300-pixel picture in 200 pixels
                 ' starts at -50.
@@ -1019,7 +1020,7 @@ Partial Public Class VB6UserControl
             parentCtrl.GetChildAtPoint(pt, GetChildAtPointSkip.Invisible Or GetChildAtPointSkip.Disabled)
         ' if childCtrl is a container, drill down to its children
         If Not childCtrl Is Nothing AndAlso Not childCtrl Is parentCtrl AndAlso childCtrl.HasChildren Then
-            Dim realChild As Control = GetChildControlAtPoint(childCtrl, pt)
+            Dim realChild As Control = GetChildControlAtPoint(childCtrl, childCtrl.PointToClient(parentCtrl.PointToScreen(pt)))
             If Not realChild Is Nothing Then Return realChild
         End If
         Return childCtrl

@@ -567,7 +567,7 @@ Public Class VB6Utils
 
    ''' <summary>
    ''' Width 0 or less becomes 1. Dash styles apply only at width 1, where the pattern lengths are
-   ''' in pixels, so wider pens are always solid.
+   ''' in pixels, so wider pens are solid unless invisible.
    ''' </summary>
    Friend Shared Function CreatePen(ByVal color As Object, ByVal width As Integer,
          ByVal drawStyle As VBRUN.DrawStyleConstants,
@@ -577,7 +577,7 @@ Public Class VB6Utils
          Optional ByVal startEndCap As Drawing2D.LineCap = Drawing2D.LineCap.Flat) As Pen
       If width <= 0 Then width = 1
       Dim result As New Pen(VB6Support.FromOleColor6(color), width)
-      If width = 1 Then
+      If width = 1 OrElse drawStyle = VBRUN.DrawStyleConstants.vbInvisible Then
          Select Case drawStyle
             Case VBRUN.DrawStyleConstants.vbDash
                result.DashPattern = New Single() {20.0F, 5.0F}
@@ -807,6 +807,7 @@ Public Class VB6Utils
       Try
          eventHandler.DynamicInvoke(args)
       Catch ex As Exception
+         If ex.InnerException Is Nothing Then Throw
          Throw ex.InnerException
       End Try
    End Sub
@@ -1290,7 +1291,7 @@ ByVal isSize As Boolean, Optional ByVal ignoreMenu As Boolean = False) As Single
                                      ByVal isSize As Boolean,
                                      Optional ByVal ignoreMenu As Boolean = False) As Single
       If VB6Utils.IsDesignMode Then Return value
-      Return ctrl.FromPixelsY(value, isSize, False)
+      Return ctrl.FromPixelsY(value, isSize, ignoreMenu)
    End Function
 
    Public Shared Function GetAdoRecordset(ByVal source As IVB6DataSource) As Object
@@ -1681,7 +1682,7 @@ ByVal isSize As Boolean, Optional ByVal ignoreMenu As Boolean = False) As Single
          Dim dt As DateTime = VB6Methods.CDate6(result)
          ' 12/30/1899 is day zero of OLE dates, so such a value prints as a time only. A value at
          ' midnight prints as a date only.
-         If dt = #12/30/1899# Then
+         If dt.Date = #12/30/1899# Then
             result = dt.ToLongTimeString()
          ElseIf dt.TimeOfDay.TotalMilliseconds = 0 Then
             result = dt.ToShortDateString()
@@ -2439,7 +2440,7 @@ ByVal eventName As String, ByVal args As Object()) As Boolean
                If Not String.IsNullOrEmpty(oldProgId) AndAlso ty.IsClass AndAlso oldProgId.IndexOf("*"c) < 0 AndAlso
                   Not Functions.IsAnyOf(oldProgId.Split("."c)(0), "VB", "VBRUN", "VBA") Then
                   If TypesWithProgID.ContainsKey(oldProgId) Then TypesWithProgID.Remove(oldProgId)
-                  oldProgId = attr.AlternateName.ToLower()
+                  oldProgId = existingAttr.AlternateName.ToLower()
                   If TypesWithProgID.ContainsKey(oldProgId) Then TypesWithProgID.Remove(oldProgId)
                End If
             Else
@@ -2878,7 +2879,7 @@ ByVal gr As Graphics)
    Public Shared Function ShowHelp(ByVal form As VB6Form, ByVal helpFile As String, _
          ByVal handle As IntPtr, ByVal helpContextId As Integer, _
          ByVal whatsThisHelpId As Integer) As Boolean
-      If String.IsNullOrEmpty(VB6Methods.App6.HelpFile) Then Return False
+      If String.IsNullOrEmpty(helpFile) Then Return False
       Dim showWhatsThisHelp As Boolean = False
       If Not form Is Nothing Then showWhatsThisHelp = form.WhatsThisHelp
       VB6Utils.ShowHelp(handle, helpFile, helpContextId, whatsThisHelpId, _
@@ -3078,7 +3079,7 @@ ByVal gr As Graphics)
                      s_dragDropAction = 1 Then
                      Dim state As VBRUN.DragOverConstants
                      ' The same target as last time gets vbOver; a new target gets vbEnter.
-                     If ctrl3 Is previousCtrl Then
+                     If ctrl1 Is previousCtrl Then
                         state = VBRUN.DragOverConstants.vbOver
                      Else
                         state = VBRUN.DragOverConstants.vbEnter
@@ -3482,6 +3483,7 @@ ByVal gr As Graphics)
             value = Image.FromStream(ms)
          Catch
             Trace.WriteLine("Error reading the bound image")
+            value = Nothing
          End Try
       End If
       Return CType(value, T)

@@ -24,6 +24,7 @@ Public Class VB6VBControlExtender
     ''' [Object].
     ''' </summary>
     Public Shared Widening Operator CType(ByVal extender As VB6VBControlExtender) As System.ComponentModel.Component
+        If extender Is Nothing Then Return Nothing
         Return extender.InnerControl
     End Operator
 
@@ -166,7 +167,7 @@ Public Class VB6VBControlExtender
     End Sub
 
     Public Sub ZOrder(Optional ByVal position As Integer = 0)
-        InvokeExtenderSub("ZOrder")
+        InvokeExtenderSub("ZOrder", New Object() {position})
     End Sub
 #End Region
 

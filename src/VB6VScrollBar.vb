@@ -126,7 +126,7 @@ Public Class VB6VScrollBar
         If e.OldValue <> e.NewValue Then
             Try
                 _isScrolling = True
-                Me.Value = e.NewValue
+                MyBase.Value = e.NewValue
                 VBLibrary.Events.VB6EventDispatcher.Raise(Me, "Scroll")
             Finally
                 _isScrolling = False

@@ -253,7 +253,7 @@ Partial Public Structure VB6Variant
     Public Shared Operator *(ByVal var As VB6Variant, ByVal num As Byte) As VB6Variant
         Select Case var.VarType
             Case VariantType.Empty
-                Return var
+                Return 0 * num
             Case VariantType.Null
                 Return var
             Case VariantType.Short, VariantType.Boolean

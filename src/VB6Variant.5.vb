@@ -14,7 +14,7 @@ Partial Public Structure VB6Variant
         ' CheckTrueFalseString.
         If num Then
             CheckTrueFalseString(var)
-            Return 1
+            Return True
         End If
         If var.IsNull Then Return var
         If Not num Then
@@ -75,7 +75,7 @@ Partial Public Structure VB6Variant
         ' Null test, so -1 Or Null is not Null.
         If num = -1 Then
             CheckTrueFalseString(var)
-            Return 1
+            Return -1
         End If
         If var.IsNull Then Return var
         ' 0 is the identity for Or, so var is returned unchanged and keeps its own type.
@@ -133,11 +133,11 @@ Partial Public Structure VB6Variant
         ' is not Null.
         If var.VarType = Microsoft.VisualBasic.VariantType.Boolean AndAlso CBool(var.Value) Then
             CheckTrueFalseString(var2)
-            Return 1
+            Return True
         End If
         If var2.VarType = Microsoft.VisualBasic.VariantType.Boolean AndAlso CBool(var2.Value) Then
             CheckTrueFalseString(var)
-            Return 1
+            Return True
         End If
         ' Numeric -1 has every bit set, so it decides the result on either side, even against
         ' Null. For example, Null Or -1 gives -1, but Null Or 3 gives Null.
@@ -343,7 +343,7 @@ Partial Public Structure VB6Variant
     Public Shared Operator Mod(ByVal var As VBLibrary.VB6Variant, ByVal num As Short) As VBLibrary.VB6Variant
         If var.IsNull Then Return CType(var, VBLibrary.VB6Variant)
         If var.VarType <> Microsoft.VisualBasic.VariantType.Byte AndAlso var.VarType <> Microsoft.VisualBasic.VariantType.Short Then
-            Return CShort(CShort(var) Mod num)
+            Return var Mod CInt(num)
         End If
         Return CShort(CShort(var) Mod num)
     End Operator
@@ -351,7 +351,7 @@ Partial Public Structure VB6Variant
     Public Shared Operator Mod(ByVal num As Short, ByVal var As VBLibrary.VB6Variant) As VBLibrary.VB6Variant
         If var.IsNull Then Return CType(var, VBLibrary.VB6Variant)
         If var.VarType <> Microsoft.VisualBasic.VariantType.Byte AndAlso var.VarType <> Microsoft.VisualBasic.VariantType.Short Then
-            Return CShort(num Mod CShort(var))
+            Return CInt(num) Mod var
         End If
         Return CShort(CShort(num) Mod CShort(CType(var, VBLibrary.VB6Variant)))
     End Operator
@@ -762,6 +762,7 @@ Partial Public Structure VB6Variant
             Value = "(Missing Value)" & ChrW(11) & ChrW(12)
         ElseIf IsError6(vl) Then
             Type = VariantType.Error
+            Value = vl
         ElseIf TypeOf vl Is Array Then
             Type = GetVarType(vl.GetType)
             Value = CType(vl, Array).Clone() 'This assigns both Byte() and VB6Array statements. For constructors see vb6array.new(valVariant, type).

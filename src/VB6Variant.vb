@@ -70,10 +70,10 @@ Partial Public Structure VB6Variant
     'Not ////////////////////////////////////////////////////
     Public Overloads Shared Operator Not(ByVal var As VB6Variant) As VB6Variant
         Select Case var.VarType
-            Case VariantType.Empty : Return 1
+            Case VariantType.Empty : Return -1
             Case VariantType.Null : Return var
-            ' The complement is taken on 16 bits, for example Not 5 gives -6.
-            Case VariantType.Integer : Return CShort(Not CShort(var.Value))
+            ' The complement is taken on 32 bits, for example Not 5 gives -6.
+            Case VariantType.Integer : Return Not CInt(var.Value)
             Case VariantType.Single, VariantType.Double, VariantType.Currency, VariantType.Decimal
                 ' The floating and decimal types are first rounded to Int32 and then complemented,
                 ' so 2.0 gives -3.
@@ -84,7 +84,7 @@ Partial Public Structure VB6Variant
             ' Subtracting from &HFF gives the 8-bit complement and keeps the Byte type, for
             ' example 5 gives 250 and 0 gives 255.
             Case VariantType.Byte : Return CByte(&HFF - CByte(var.Value))
-            Case VariantType.Long : Return Not CInt(var.Value)
+            Case VariantType.Long : Return Not CLng(var.Value)
             Case Else : Return Not CInt(var.Value)
         End Select
     End Operator
@@ -362,11 +362,9 @@ Partial Public Structure VB6Variant
 
             Case VariantType.Date
                 If IsNumeric6(str) Then
-                    ' A numeric string is added as a day count after its "." and "," are removed,
-                    ' so "1,000" adds 1000 days. Non-numeric text leaves the Select and ends at
-                    ' the type mismatch below.
-                    str = str.Replace(".", "")
-                    str = str.Replace(",", "")
+                    ' A numeric string is added as a day count, read by CDbl in the current
+                    ' culture. Non-numeric text leaves the Select and ends at the type mismatch
+                    ' below.
                     Return CDate(var.Value).AddDays(CDbl(str))
                 End If
             ' Only text variants concatenate. Every other numeric type needs a numeric string.
@@ -385,7 +383,7 @@ Partial Public Structure VB6Variant
         str = FixNullString(str)
         ' Text is joined in the written order here. Every other case goes to the var + str
         ' overload, where operand order does not affect numeric sums.
-        If var.VarType = VariantType.String Then
+        If var.VarType = VariantType.String OrElse var.VarType = VariantType.Char Then
             Return str + CStr(var.Value)
         Else
             Return var + str

@@ -265,10 +265,10 @@ Partial Public Structure VB6Variant
                         Return Me.CompareTo(VB6Methods.CDbl6(var.GetNumericValue()))
 
                     Case VariantType.Single
-                        Return Me.CompareTo(CSng(var.Value))
+                        Return Me.CompareTo(CSng(var.GetNumericValue()))
 
                     Case VariantType.Decimal, VariantType.Currency
-                        Return Me.CompareTo(CDec(var.Value))
+                        Return Me.CompareTo(var.GetNumericValue())
 
                     Case VariantType.String, VariantType.Char
                         Return Me.CompareTo(VB6Methods.CStr6(var.GetStringValue()))
@@ -278,7 +278,7 @@ Partial Public Structure VB6Variant
                         ' other pairing ends in the type mismatch below.
                         Dim icmp = TryCast(Value, IComparable)
                         If icmp IsNot Nothing Then
-                            Return icmp.CompareTo(var)
+                            Return icmp.CompareTo(var.Value)
                         End If
                 End Select
         End Select

@@ -48,6 +48,7 @@ Public Class VB6Winsock
     End Sub
 
     Public Sub GetData(ByRef data As Object, Optional typ As Short = -1, Optional maxLen As Integer = -1)
+        If data Is Nothing Then data = DefaultBuffer(typ)
         If TypeOf data Is Byte Then
             Dim d As Byte = data
 
@@ -107,6 +108,19 @@ Public Class VB6Winsock
         _control.Listen()
     End Sub
 
+    Private Shared Function DefaultBuffer(typ As Short) As Object
+        Select Case typ
+            Case VariantType.Byte : Return CByte(0)
+            Case VariantType.Array Or VariantType.Byte : Return New Byte() {}
+            Case VariantType.Short : Return CShort(0)
+            Case VariantType.Integer : Return 0
+            Case VariantType.Single : Return 0.0F
+            Case VariantType.Double : Return 0.0R
+            Case VariantType.Date : Return Date.MinValue
+            Case Else : Return ""
+        End Select
+    End Function
+
     Public Shared Widening Operator CType(ByVal var As VB6Variant) As VB6Winsock
         Return VB6Variant.ConvertToType(Of VB6Winsock)(var)
     End Operator
@@ -116,6 +130,7 @@ Public Class VB6Winsock
     End Operator
 
     Public Sub PeekData(ByRef data As Object, Optional typ As Short = -1, Optional maxLen As Integer = -1)
+        If data Is Nothing Then data = DefaultBuffer(typ)
         If TypeOf data Is Byte Then
             Dim d As Byte = data
 

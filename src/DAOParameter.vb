@@ -53,6 +53,9 @@ Public Class DAOParameter
             Return _obj.Value
         End Get
         Set(ByVal value As Object)
+            If Object.ReferenceEquals(value, DAONull.Text) OrElse Object.ReferenceEquals(value, DAONull.Numeric) Then
+                value = DBNull.Value
+            End If
             _obj.Value = value
         End Set
     End Property

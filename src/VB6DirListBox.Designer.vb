@@ -3,6 +3,11 @@ Partial Class VB6DirListBox
     Private WithEvents ImageList1 As System.Windows.Forms.ImageList
     Private components As System.ComponentModel.IContainer
 
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then components.Dispose()
+        MyBase.Dispose(disposing)
+    End Sub
+
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(VB6DirListBox))

@@ -1531,9 +1531,10 @@ Public Class VB6Form
                 Case ImageLayout.None
                     gr.DrawImage(Me.Picture, 0, 0, Me.Picture.Width, Me.Picture.Height)
                 Case ImageLayout.Tile
-                    Dim imageAttr As New ImageAttributes
-                    imageAttr.SetWrapMode(WrapMode.Tile)
-                    gr.DrawImage(Me.Picture, Me.DisplayRectangle, 0, 0, Me.DisplayRectangle.Width, Me.DisplayRectangle.Height, GraphicsUnit.Pixel, imageAttr)
+                    Using imageAttr As New ImageAttributes
+                        imageAttr.SetWrapMode(WrapMode.Tile)
+                        gr.DrawImage(Me.Picture, Me.DisplayRectangle, 0, 0, Me.DisplayRectangle.Width, Me.DisplayRectangle.Height, GraphicsUnit.Pixel, imageAttr)
+                    End Using
                 Case ImageLayout.Center
                     ' Offsets go negative when the picture is larger than the area, so it is
                     ' cropped evenly on both sides.

@@ -426,10 +426,11 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
                 gr.DrawImage(Picture, 0, 0, Picture.Width, Picture.Height)
 
             Case ImageLayout.Tile
-                Dim imageAttr As New ImageAttributes()
-                imageAttr.SetWrapMode(Drawing2D.WrapMode.Tile)
-                gr.DrawImage(Picture, DisplayRectangle, 0, 0, DisplayRectangle.Width, DisplayRectangle.Height, _
-                    GraphicsUnit.Pixel, imageAttr)
+                Using imageAttr As New ImageAttributes()
+                    imageAttr.SetWrapMode(Drawing2D.WrapMode.Tile)
+                    gr.DrawImage(Picture, DisplayRectangle, 0, 0, DisplayRectangle.Width, DisplayRectangle.Height, _
+                        GraphicsUnit.Pixel, imageAttr)
+                End Using
 
             Case ImageLayout.Center
                 ' The offsets go negative when the picture is larger than the area, cropping it

@@ -112,6 +112,8 @@ Public Class ActiveXControlsTests
             Assert.Equal(Color.Magenta.ToArgb(), clip.GetPixel(5, 8).ToArgb())
             pc.ClipWidth = 0
             Assert.Equal(380, ErrNumber(Sub() pc.Clip.Dispose()))
+            pc.Picture = New Bitmap(70, 40) : pc.Cols = 4
+            Assert.Equal(17S, pc.CellWidth)
         End Using
     End Sub
 
@@ -147,6 +149,11 @@ Public Class ActiveXControlsTests
                 Assert.False(r1.Value)
                 Assert.True(r3.Value)
                 Assert.Equal({"r1:-1", "r1:0"}, log)
+                ' Without GroupAllowAllUp the group's only pressed button cannot be released.
+                r1.GroupAllowAllUp = False : r2.GroupAllowAllUp = False
+                r2.Value = False
+                Assert.True(r2.Value)
+                Assert.False(r1.Value)
 
                 ph.Move(1500, 750, 3000, 1500)
                 Assert.Equal(New Rectangle(CInt(f.ScaleX(1500, 1, 3)), CInt(f.ScaleY(750, 1, 3)), CInt(f.ScaleX(3000, 1, 3)), CInt(f.ScaleY(1500, 1, 3))), ph.Bounds)

@@ -44,9 +44,23 @@ Public Class ControlsTests
                 ts.Tabs.Add(, "two", "Two")
                 ts.SelectedItem = ts.Tabs("two")
                 Assert.Equal(2, ts.SelectedItem.Index)
+                ts.Tabs("one").Selected = False
+                Assert.Equal(2, ts.SelectedItem.Index)
+                ' Reselecting the selected tab raises Click unless BeforeClick cancels it.
+                Dim tabClicks As Integer, noClick As Short = -1
+                AddHandler ts.BeforeClick, Sub(ByRef cancel As Short) cancel = noClick
+                AddHandler ts.Click, Sub() tabClicks += 1
+                ts.SelectedItem = ts.SelectedItem
+                noClick = 0
+                ts.SelectedItem = ts.SelectedItem
+                Assert.Equal(1, tabClicks)
 
                 ic.ComboItems.Add(, "x", "Ex")
                 Assert.Equal("Ex", ic.ComboItems("x").Text)
+                ic.ComboItems("x").Selected = True
+                ic.ComboItems("x").Selected = False
+                Assert.False(ic.ComboItems("x").Selected)
+                Assert.Null(ic.SelectedItem)
             End Sub, lv, tv, tb, sb, slider, pb, ts, ic)
     End Sub
 
@@ -60,6 +74,14 @@ Public Class ControlsTests
         il.ListImages.Add(, "blue", New Bitmap(16, 16))
         Assert.Equal(2, il.ListImages("blue").Index)
         Assert.Equal(35602, ErrNumber(Sub() il.ListImages.Add(, "red", New Bitmap(16, 16))))
+        il.ListImages.Add(1, "green", New Bitmap(16, 16))
+        Assert.Equal("green", il.ImageList.Images.Keys(0))
+        Assert.Equal(1, il.ImageList.Images.IndexOfKey("red"))
+        ' BackColor pixels of the first image come out as MaskColor under a blank second image.
+        Dim back As New Bitmap(16, 16)
+        Graphics.FromImage(back).Clear(il.BackColor)
+        il.ListImages.Add(, "back", back)
+        Assert.Equal(il.MaskColor.ToArgb(), CType(il.Overlay("back", "blue"), Bitmap).GetPixel(0, 0).ToArgb())
     End Sub
 
     <Fact>
@@ -105,6 +127,13 @@ Public Class ControlsTests
                 grid.AddItem("a" & vbTab & "b")
                 Assert.Equal(4, grid.Rows)
                 Assert.Equal("b", grid.TextMatrix(3, 1))
+                ' A selection may run up and left from the current cell.
+                grid.Row = 3 : grid.Col = 3
+                grid.RowSel = 1 : grid.ColSel = 1
+                Assert.Equal(9, grid.DataGridView.SelectedCells.Count)
+                grid.SelectionMode = MSFlexGridLib.SelectionModeSettings.flexSelectionByColumn
+                grid.Cols = 5
+                Assert.Equal(5, grid.Cols)
 
                 mask.Text = "12-34"
                 Assert.Equal("12-34", mask.Text)
@@ -117,6 +146,15 @@ Public Class ControlsTests
                 tab.Tab = 2
                 Assert.Equal(2S, tab.Tab)
                 Assert.Equal(1, clicks)
+                tab.TabCaption(2) = "Third"
+                tab.TabVisible(0) = False
+                Assert.Equal("Third", tab.Caption)
+                tab.Caption = "R&&D"
+                Assert.Equal("R&D", tab.TabCaption(2))
+#Disable Warning BC40000
+                tab.TabsPerRow = 2
+#Enable Warning BC40000
+                Assert.True(tab.Multiline)
 
                 panel.Caption = "Panel"
                 Assert.Equal("Panel", panel.Caption)
@@ -174,6 +212,11 @@ Public Class ControlsTests
                 UserInput(String.Format("mousemove {0} {1} sleep 0.2 mousemove {2} {3}", p1.X, p1.Y, p2.X, p2.Y), Function() grid.MouseRow = 3)
                 Assert.Equal(3, grid.MouseRow)
                 Assert.Equal(2, grid.MouseCol)
+                ' A click on a fixed column's cell moves to that row, in the first scrollable column.
+                grid.FixedCols = 2
+                Dim p3 = cellPoint(1, 0)
+                UserInput(String.Format("mousemove {0} {1} click 1", p3.X, p3.Y), Function() grid.Col = 2)
+                Assert.Equal(1, grid.Row)
             End Sub, grid)
     End Sub
 
@@ -214,6 +257,9 @@ Public Class ControlsTests
                 Assert.Equal(3, lv.ListItems.Count)
                 Assert.Equal(3, lv.ListItems("c").Index)
                 Assert.Equal(35600, ErrNumber(Sub() lv.ListItems.Item(9).Text = ""))
+                Assert.Equal(35602, ErrNumber(Sub() lv.ListItems("a").Key = "c"))
+                Assert.Equal("A", lv.ListItems("a").Text)
+                Assert.Equal(35600, ErrNumber(Sub() lv.ListItems.Add(99, "far", "Far")))
 
                 tv.Nodes.Add(, , "r", "Root")
                 tv.Nodes.Add("r", MSComctlLib.TreeRelationshipConstants.tvwChild, "k1", "Kid")
@@ -235,6 +281,16 @@ Public Class ControlsTests
                 AddHandler mask.ValidationError, Sub(ByRef text As String, ByRef pos As Short) rejected = text
                 Assert.Equal(380, ErrNumber(Sub() mask.Text = "abc"))
                 Assert.Equal("abc", rejected)
+                Dim throwing As Boolean = VB6Config.ThrowOnUnsupportedMembers
+                VB6Config.ThrowOnUnsupportedMembers = True
+#Disable Warning BC40000
+                Try
+                    Assert.Equal(999, ErrNumber(Sub() mask.MaxLength = 5))
+                Finally
+                    VB6Config.ThrowOnUnsupportedMembers = throwing
+                End Try
+                Assert.Equal(0S, mask.MaxLength)
+#Enable Warning BC40000
 
                 tab.Tabs = 3
                 tab.TabVisible(1) = False
@@ -478,14 +534,21 @@ Public Class ControlsTests
 
     <Fact>
     Public Sub TreeViewKeysRaiseNodeClickAndCollapse()
-        Dim tv As New VB6TreeView
+        Dim tv As New VB6TreeView, il As New VB6ImageList
         tv.SetBounds(10, 10, 200, 150)
+        il.BeginInit()
+        il.ImageList = New ImageList
+        il.EndInit()
+        il.ListImages.Add(, "closed", New Bitmap(16, 16))
+        il.ListImages.Add(, "open", New Bitmap(16, 16))
         OnForm(
             Sub(f)
-                tv.Nodes.Add(, , "af", "Africa")
+                tv.ImageList = il
+                tv.Nodes.Add(, , "af", "Africa", 1).ExpandedImage = 2
                 tv.Nodes.Add("af", MSComctlLib.TreeRelationshipConstants.tvwChild, "gh", "Ghana")
                 tv.Nodes.Add(, , "eu", "Europe")
                 tv.Nodes("af").Expanded = True
+                Assert.Equal(1, tv.Nodes("af").Object.ImageIndex)
                 Dim clicked As New List(Of String)
                 AddHandler tv.NodeClick, Sub(n) clicked.Add(n.Key)
                 Pump()
@@ -496,12 +559,17 @@ Public Class ControlsTests
                 Assert.Equal({"af", "gh"}, clicked)
                 UserInput("key Up Left")
                 Assert.False(tv.Nodes("af").Expanded)
+                Assert.Equal(0, tv.Nodes("af").Object.ImageIndex)
             End Sub, tv)
     End Sub
 
     <Fact>
     Public Sub ToolbarButtonWithAnImageNotInTheListIsNotAdded()
         Dim tb As New VB6Toolbar, il As New VB6ImageList
+        ' A designer strip whose drop-down holds a separator between its menu items.
+        Dim menu As New ToolStripDropDownButton("Open")
+        menu.DropDownItems.AddRange({New ToolStripMenuItem("File"), New ToolStripSeparator, New ToolStripMenuItem("Url")})
+        Dim strip As New ToolStrip(menu), designed As New VB6Toolbar With {.ToolStrip = strip}
         il.BeginInit()
         il.ImageList = New ImageList
         il.EndInit()
@@ -513,7 +581,8 @@ Public Class ControlsTests
                 Assert.Equal(0, tb.ToolStrip.Items.Count)
                 tb.Buttons.Add(, "save", "Save", , 1)
                 Assert.Equal(1, tb.Buttons.Count)
-            End Sub, tb)
+                Assert.Equal(2, designed.Buttons(1).ButtonMenus.Count)
+            End Sub, tb, designed)
     End Sub
 
     <Fact>
@@ -533,6 +602,11 @@ Public Class ControlsTests
                 Assert.NotEqual(0, ud.Value)
                 Assert.Contains("Change", log)
                 Assert.Contains("UpClick", log)
+                ' A zero Increment leaves the value where it is.
+                ud.Value = 3 : ud.Increment = 0
+                UserInput("mousedown 1")
+                UserInput("mouseup 1")
+                Assert.Equal(3, ud.Value)
             End Sub, ud)
     End Sub
 

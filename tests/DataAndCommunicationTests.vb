@@ -35,11 +35,15 @@ Public Class DataAndCommunicationTests
         Dim rs As New ADODB.Recordset
         rs.Fields.Append("Name", 200)
         rs.Fields.Append("Price", 5)
+        rs.Fields.Append("When", 7)
+        rs.Fields.Append("Code", 200)
         rs.Open()
-        For Each row In {New Object() {"Pen", 1.5}, New Object() {"Ink", 2.25}}
+        For Each row In {New Object() {"Pen", 1.5, New Date(2021, 3, 15, 8, 30, 5, 250), "1234"}, New Object() {"Ink", 2.25, New Date(2022, 7, 4, 17, 45, 30, 750), "5678"}}
             rs.AddNew()
             rs.Fields("Name").Value = row(0)
             rs.Fields("Price").Value = row(1)
+            rs.Fields("When").Value = row(2)
+            rs.Fields("Code").Value = row(3)
             rs.Update()
         Next
         rs.MoveFirst()
@@ -51,11 +55,20 @@ Public Class DataAndCommunicationTests
         RunInMessageLoop(
             Sub()
                 Using form As New VB6Form
-                    Dim name As New VB6TextBox, price As New VB6TextBox
+                    Dim name As New VB6TextBox, price As New VB6TextBox, dtp As New VB6DTPicker, changes As Integer
+                    Dim mask As New VB6MaskEdBox With {.Mask = "##-##", .PromptInclude = False}
                     form.Controls.Add(name)
                     form.Controls.Add(price)
+                    form.Controls.Add(dtp)
+                    form.Controls.Add(mask)
                     form.Show()
                     Dim rs As ADODB.Recordset = NewRecordset()
+                    AddHandler dtp.Change, Sub() changes += 1
+                    dtp.DataField = "When"
+                    dtp.DataSource = rs
+                    mask.DataField = "Code"
+                    mask.DataSource = rs
+                    Assert.Equal(New Date(2021, 3, 15, 8, 30, 5, 250), CDate(dtp.Value))
                     name.DataField = "Name"
                     name.DataSource = rs
                     price.DataFormat = New VB6StdDataFormat With {.Type = StdFormat.FormatType.fmtCustom, .Format = "0.00"}
@@ -66,12 +79,17 @@ Public Class DataAndCommunicationTests
                     rs.MoveNext()
                     Assert.Equal("Ink", name.Text)
                     Assert.Equal("2.25", price.Text)
+                    Assert.Equal(New Date(2022, 7, 4, 17, 45, 30, 750), CDate(dtp.Value))
+                    Assert.Equal(0, changes)
                     name.Text = "Ink2"
+                    mask.Text = "43-21"
                     rs.MovePrevious()
                     Assert.Equal("Pen", name.Text)
                     rs.MoveNext()
                     Assert.Equal("Ink2", rs.Fields("Name").Value)
                     Assert.Equal("Ink2", name.Text)
+                    ' Without prompts included, the field gets the text without the mask's literals.
+                    Assert.Equal("4321", rs.Fields("Code").Value)
                     form.Close()
                 End Using
             End Sub)
@@ -129,6 +147,8 @@ Public Class DataAndCommunicationTests
                 Assert.Equal("A2", text1.Text)
                 ClickNext(data1)
                 Assert.True(WaitFor(Function() text1.Text = "B"))
+                data1.Recordset_Requery()
+                Assert.Equal("A2", text1.Text)
             End Sub, data1, text1)
     End Sub
 
@@ -249,7 +269,7 @@ Public Class DataAndCommunicationTests
                     AddHandler client.ConnectEvent6, Sub() connected = True
                     AddHandler client.DataArrival,
                         Sub(bytes)
-                            Dim s As Object = ""
+                            Dim s As String
                             client.GetData(s)
                             reply &= CStr(s)
                         End Sub

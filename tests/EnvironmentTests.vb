@@ -44,6 +44,15 @@ Public Class EnvironmentTests
             Assert.True(fso.FileExists(name))
             Assert.False(fso.FileExists(fso.BuildPath(dir, "missing.txt")))
             Assert.True(fso.FolderExists(dir))
+
+            ' Folders.Add puts the new folder in the collection; Move to a new name follows it there.
+            Dim subs As VB6Folders = fso.GetFolder(dir).SubFolders
+            Dim added As VB6Folder = subs.Add("s1")
+            Assert.Equal(1, subs.Count)
+            Assert.Equal(added.Path, subs("s1").Path)
+            added.Move(Path.Combine(dir, "s2"))
+            Assert.Equal(Path.Combine(dir, "s2"), added.Path)
+            Assert.Null(fso.GetFolder("/").ParentFolder)
         Finally
             Directory.Delete(dir, True)
         End Try
@@ -259,6 +268,8 @@ Public Class EnvironmentTests
                 cb.SetText("tenv clip")
                 Assert.Equal("tenv clip", cb.GetText())
                 Assert.True(cb.GetFormat(VBRUN.ClipBoardConstants.vbCFText))
+                cb.SetData(New Bitmap(4, 4), VBRUN.ClipBoardConstants.vbCFDIB)
+                Assert.True(cb.GetFormat(VBRUN.ClipBoardConstants.vbCFDIB))
             End Sub)
     End Sub
 

@@ -175,6 +175,10 @@ Public Class FormsAndGraphicsTests
                     pic.Print("x", "y")
                     pic.Cls()
                     Assert.Equal(0, pic.CurrentX, 1)
+                    ' An invisible DrawStyle draws nothing, whatever the DrawWidth.
+                    pic.DrawWidth = 3 : pic.DrawStyle = VBRUN.DrawStyleConstants.vbInvisible
+                    pic.Line(0, 10, 0, 10, 40, VBRUN.ColorConstants.vbRed)
+                    Assert.NotEqual(&HFF0000, pixel(pic, 10, 30))
                     form.Close()
                 End Using
             End Sub)
@@ -201,12 +205,36 @@ Public Class FormsAndGraphicsTests
                     Assert.Equal(2, list.ListCount)
                     Assert.Equal("fig", list.List(0))
                     Assert.Equal("", list.List(5))
+                    ' Only the program's own selection raises Click, not RemoveItem or Clear.
+                    Dim clicks As Integer = 0
+                    AddHandler list.Click, Sub() clicks += 1
+                    list.ListIndex = 0
+                    list.RemoveItem(0)
+                    list.Clear()
+                    Assert.Equal(1, clicks)
                     check.Value = VBRUN.CheckBoxConstants.vbGrayed
                     Assert.Equal(VBRUN.CheckBoxConstants.vbGrayed, check.Value)
                     Assert.ThrowsAny(Of Exception)(Sub() check.Value = CType(7, VBRUN.CheckBoxConstants))
                     opt1.Value = True
                     opt2.Value = True
                     Assert.False(opt1.Value)
+                    opt1.ResetValue(False)
+                    Assert.True(opt2.Value)
+                    opt1.SetTextAlignment(ContentAlignment.TopRight)
+                    check.SetTextAlignment(ContentAlignment.TopRight)
+                    Dim cmd As New VB6CommandButton
+                    cmd.SetTextAlignment(ContentAlignment.TopRight)
+                    Assert.Equal({ContentAlignment.TopRight, ContentAlignment.TopRight, ContentAlignment.TopRight}, {opt1.TextAlign, check.TextAlign, cmd.TextAlign})
+                    ' A new MaskColor masks the picture, not the picture masked before; no mask shows the picture.
+                    Dim pic As New Bitmap(2, 1)
+                    pic.SetPixel(0, 0, Color.Red) : pic.SetPixel(1, 0, Color.Blue)
+                    cmd.Style = VBRUN.ButtonConstants.vbButtonGraphical
+                    cmd.Picture = pic : cmd.UseMaskColor = True
+                    cmd.MaskColor = Color.Red : cmd.MaskColor = Color.Blue
+                    Dim shown As Bitmap = cmd.Image
+                    Assert.Equal({255, 0}, {CInt(shown.GetPixel(0, 0).A), CInt(shown.GetPixel(1, 0).A)})
+                    cmd.UseMaskColor = False
+                    Assert.Same(pic, cmd.Image)
                     combo.AddItem("a") : combo.AddItem("b")
                     combo.Style = VBRUN.ComboBoxConstants.vbComboDropdownList
                     Assert.Equal(ComboBoxStyle.DropDownList, combo.DropDownStyle)
@@ -263,6 +291,11 @@ Public Class FormsAndGraphicsTests
                     Assert.Equal(0, arr.UBound)
                     Assert.ThrowsAny(Of Exception)(Sub() arr.Unload(0))
                     Assert.ThrowsAny(Of Exception)(Sub() arr.Item(2))
+                    Dim cc As VB6ControlCollection = form.Controls6, n As Integer = cc.Count
+                    cc.Add("VB.Label", "lblTmp")
+                    Assert.Equal(n + 1, cc.Count)
+                    cc.Remove("lblTmp")
+                    Assert.Equal(n, cc.Count)
                 End Using
             End Sub)
     End Sub
@@ -324,8 +357,12 @@ Public Class FormsAndGraphicsTests
                         Assert.Equal(1, files.ListCount)
                         Assert.Equal("a.txt", files.List(0))
                         Assert.Equal(1, changes)
+                        files.MultiSelect = VBRUN.MultiSelectConstants.vbMultiSelectExtended
+                        Assert.Equal("a.txt", files.FileName)
                         dirs.Path = dir
                         Assert.Equal(dir, dirs.Path)
+                        dirs.Path = "."
+                        Assert.Equal(Directory.GetCurrentDirectory(), dirs.Path)
                         Assert.True(dirs.ListCount >= 1)
                         form.Close()
                     End Using
@@ -423,9 +460,19 @@ Public Class FormsAndGraphicsTests
         Dim v As New VB6VScrollBar With {.Max = 100, .SmallChange = 5, .LargeChange = 20}
         CType(h, Control).SetBounds(10, 10, 200, 20)
         CType(v, Control).SetBounds(230, 10, 20, 200)
+        Dim flat As New VB6FlatScrollBar With {.Max = 100}
+        CType(flat, Control).SetBounds(10, 50, 200, 20)
+        Dim seen As New List(Of Integer), changes As Integer
+        AddHandler h.Scroll, Sub() seen.Add(h.Value)
+        AddHandler v.Scroll, Sub() seen.Add(v.Value)
+        AddHandler flat.Scroll, Sub() seen.Add(flat.Value)
+        AddHandler h.Change, Sub() changes += 1
+        AddHandler v.Change, Sub() changes += 1
+        AddHandler flat.Change, Sub() changes += 1
         ' A real click at a point along the bar (0 its left or top end, 1 its right or bottom end).
-        Dim click = Sub(bar As ScrollBar, along As Double)
-                        Dim at As Point = bar.PointToScreen(If(TypeOf bar Is HScrollBar, New Point(CInt((bar.Width - 1) * along), bar.Height \ 2), New Point(bar.Width \ 2, CInt((bar.Height - 1) * along))))
+        Dim click = Sub(bar As Object, along As Double)
+                        Dim c As Control = bar
+                        Dim at As Point = c.PointToScreen(If(c.Width > c.Height, New Point(CInt((c.Width - 1) * along), c.Height \ 2), New Point(c.Width \ 2, CInt((c.Height - 1) * along))))
                         Dim before As Integer = bar.Value, limit As Date = Now.AddSeconds(3)
                         RunX("xdotool", "mousemove --sync " & at.X & " " & at.Y & " click 1")
                         While bar.Value = before AndAlso Now < limit
@@ -447,7 +494,18 @@ Public Class FormsAndGraphicsTests
                     click(bar, 0.98)
                     Assert.Equal(100, CInt(bar.Value))
                 Next
-            End Sub, h, v)
+                ' With Min above Max, Scroll sees the Value the click leaves, and Change fires once
+                ' (after the pointer moves on).
+                For Each bar As Object In New Object() {h, v, flat}
+                    bar.Min = 100 : bar.Max = 0 : bar.Value = 50
+                    seen.Clear() : changes = 0
+                    click(bar, 0.98)
+                    RunX("xdotool", "mousemove_relative --sync 0 1")
+                    Dim limit As Date = Now.AddMilliseconds(300)
+                    While Now < limit : Application.DoEvents() : End While
+                    Assert.Equal({CInt(bar.Value), 1}, {seen(0), changes})
+                Next
+            End Sub, h, v, flat)
     End Sub
 
     ' Issue 14, 5: FileListBox and DirListBox list names sorted, whatever order the file system keeps.

@@ -34,6 +34,7 @@ Public Class LanguageTests
         Assert.Equal(3, VB6Helpers.Instr("Hello", "LL", CompareMethod.Text))
         Assert.Equal(5, VB6Helpers.Instr(3, "abcabc", "bc"))
         Assert.Equal(1, VB6Helpers.InstrRev("abcabc", "a", 3))
+        Assert.Equal(0, VB6Helpers.InstrB(10, "AB", "B"))
         ' Replace returns the string from start on, with count limiting the replacements.
         Assert.Equal("cxbca", VB6Helpers.Replace("abcabca", "a", "x", 3, 1))
         Assert.Equal("xBxB", VB6Helpers.Replace("aBAB", "a", "x", , , CompareMethod.Text))
@@ -76,6 +77,31 @@ Public Class LanguageTests
         Assert.True(VB6Helpers.IsNull(VB6Variant.Null))
         Assert.True(VB6Helpers.IsEmpty(New VB6Variant()))
         Assert.False(VB6Helpers.IsEmpty(a))
+        ' Assigning to an object sets its default member, also when the object is in a variant.
+        Dim txt As New VB6TextBox
+        VB6SpecialMethods.SetDefaultMember6(txt, "hello")
+        Assert.Equal("hello", txt.Text)
+        VB6SpecialMethods.SetDefaultMember6(New VB6Variant(txt), "again")
+        Assert.Equal("again", txt.Text)
+    End Sub
+
+    <Fact>
+    Public Sub VariantOperatorsWidenAndKeepClassicResults()
+        ' Not of Empty is -1; Not widens with the value instead of overflowing.
+        Assert.Equal(-1, CInt((Not New VB6Variant()).Value))
+        Assert.Equal(-100001, CInt((Not New VB6Variant(100000)).Value))
+        Assert.Equal(-5000000001L, CLng((Not New VB6Variant(5000000000L)).Value))
+        ' A numeric string added to a date is a day count with its fraction.
+        Assert.Equal(#3/2/2024 12:00:00 PM#, CDate((New VB6Variant(#3/1/2024#) + "1.5").Value))
+        Assert.Equal("ab", CStr(("a" + New VB6Variant("b"c)).Value))
+        ' Or with True sets all bits.
+        Assert.Equal(-1, CInt((New VB6Variant(5) Or True).Value))
+        Assert.Equal(-1, CInt((New VB6Variant(5) Or New VB6Variant(True)).Value))
+        Assert.Equal(1, CInt((New VB6Variant(100001) Mod 2S).Value))
+        ' Empty times a number is the number 0, not Empty.
+        Dim r As VB6Variant = New VB6Variant() * CByte(3)
+        Assert.False(VB6Helpers.IsEmpty(r))
+        Assert.Equal(0, CInt(r.Value))
     End Sub
 
     <Fact>
@@ -226,6 +252,12 @@ Public Class LanguageTests
         Assert.Equal(457, ErrNumber(Sub() dict.Add("key", 2)))
         Assert.Equal(5, ErrNumber(Sub() dict.CompareMode = Scripting.CompareMethod.BinaryCompare))
         Assert.Equal(32811, ErrNumber(Sub() dict.Remove("none")))
+        ' Renaming a key to one in use fails and keeps the entry.
+        dict.Add("a", 1)
+        dict.Add("b", 2)
+        Assert.Equal(457, ErrNumber(Sub() dict.Key("a") = "b"))
+        Assert.Equal(3, dict.Count)
+        Assert.Equal(1, CInt(dict("a")))
         ' Numbers of different types are the same key; reading a missing key adds it.
         dict.Add(1, "n")
         Assert.True(dict.Exists(1.0))

@@ -16,6 +16,7 @@ Public Class RuntimeTests
         Assert.Equal(2, CInt(VB6Helpers.Weekday(#1/4/2021#)))
         Assert.Equal(1, CInt(VB6Helpers.Weekday(#1/4/2021#, FirstDayOfWeek.Monday)))
         Assert.Equal(1, VB6Helpers.DatePart("q", #3/31/2021#))
+        Assert.Equal(New Date(2021, 3, 15), VB6Helpers.DateConst("2021-03-15"))
     End Sub
 
     <Fact>
@@ -50,6 +51,7 @@ Public Class RuntimeTests
         Assert.Equal("FF", VB6Helpers.Hex(255))
         Assert.Equal("FFFFFFFF", VB6Helpers.Hex(-1))
         Assert.Equal("10", VB6Helpers.Oct(8))
+        Assert.Equal(400.0, VB6Helpers.DDB(1000, 100, 5, 1), 6)
     End Sub
 
     <Fact>
@@ -146,6 +148,17 @@ Public Class RuntimeTests
         VB6Helpers.ClearError()
     End Sub
 
+    <Fact>
+    Public Sub OnErrorResumeNextIsOnByDefaultOnEveryThread()
+        ' Read here first, then on a thread that has not used it yet.
+        Dim mine As Boolean = VB6Helpers.OnErrorResumeNext
+        Dim other As Boolean
+        Dim t As New Threading.Thread(Sub() other = VB6Helpers.OnErrorResumeNext)
+        t.Start()
+        t.Join()
+        Assert.True(other)
+    End Sub
+
     ' --- Classic file I/O ---
 
     Private Shared Function NewTempFolder() As String
@@ -202,6 +215,33 @@ Public Class RuntimeTests
         Finally
             VB6Helpers.FileClose()
             VB6Helpers.ClearError()
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub InputOfANumberWorksOnAnotherThread()
+        Dim dir As String = NewTempFolder()
+        Try
+            Dim file As String = Path.Combine(dir, "num.txt")
+            IO.File.WriteAllText(file, "12.5kg" & vbCrLf)
+            VB6Helpers.FreeFile()
+            Dim d As Double, failure As Exception = Nothing
+            Dim t As New Threading.Thread(Sub()
+                                              Try
+                                                  Dim n As Integer = VB6Helpers.FreeFile()
+                                                  VB6Helpers.FileOpen(n, file, OpenMode.Input)
+                                                  VB6Helpers.FileInput(n, d)
+                                                  VB6Helpers.FileClose(n)
+                                              Catch ex As Exception
+                                                  failure = ex
+                                              End Try
+                                          End Sub)
+            t.Start()
+            t.Join()
+            Assert.Null(failure)
+            Assert.Equal(12.5, d)
+        Finally
             Directory.Delete(dir, True)
         End Try
     End Sub

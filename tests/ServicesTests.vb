@@ -16,6 +16,8 @@ Public Class ServicesTests
         Assert.Equal("Hello", copy.ReadProperty("caption", "x"))
         Assert.Equal(255, copy.ReadProperty("BackColor", 0))
         Assert.Equal("dflt", copy.ReadProperty("Missing", "dflt"))
+        Dim bytes As Byte() = bag.Contents
+        Assert.Equal(CByte(11), bytes(bytes.Length - 1))  ' ends with the stream's end record, no padding
     End Sub
 
     <Fact>
@@ -208,6 +210,83 @@ Public Class ServicesTests
         Assert.ThrowsAny(Of Exception)(Function() VB6MtsMethods.GetObjectContext("Response"))
         Assert.ThrowsAny(Of Exception)(Function() New VB6SecurityProperty().GetDirectCallerName())
         Assert.ThrowsAny(Of Exception)(Function() New VB6ContextInfo().IsInTransaction())
+    End Sub
+
+    ' ---- 30. Events ----
+
+    ' Disable stops after-event notifications until Enable; a before-event listener that runs the
+    ' event itself and cancels the original makes the handler run once.
+    <Fact>
+    Public Sub EventNotifierDisableEnableAndDispatchFromBeforeListener()
+        Dim seen As New List(Of String)
+        Dim after As NotifyEventHandler = Sub(e) seen.Add(e.EventName)
+        Dim before As NotifyEventHandler = Sub(e) If e.EventName = "Click" Then e.DispatchEvent(True)
+        Dim bar As New VB6HScrollBar With {.Max = 10}
+        Dim btn As New VB6CommandButton
+        Dim clicks As Integer = 0
+        AddHandler btn.Click, Sub() clicks += 1
+        AddHandler VB6EventNotifier.AfterControlEvent, after
+        Try
+            OnForm(Sub(f)
+                       bar.Value = 1
+                       Assert.Contains("Change", seen)
+                       seen.Clear()
+                       VB6EventNotifier.Disable()
+                       bar.Value = 2
+                       Assert.Empty(seen)
+                       VB6EventNotifier.Enable()
+                       bar.Value = 3
+                       Assert.Contains("Change", seen)
+                       AddHandler VB6EventNotifier.BeforeControlEvent, before
+                       btn.PerformClick()
+                       Assert.Equal(1, clicks)
+                   End Sub, bar, btn)
+        Finally
+            VB6EventNotifier.Enable()
+            RemoveHandler VB6EventNotifier.AfterControlEvent, after
+            RemoveHandler VB6EventNotifier.BeforeControlEvent, before
+        End Try
+    End Sub
+
+    Public Class ProbeBox
+        Inherits VB6TextBox
+        Public Event Probe As Events.VB6ByrefBooleanEventHandler
+    End Class
+
+    Public Class FakeBrowser
+        Inherits ComponentModel.Component
+        Public Event DocumentComplete As Events.VB6DocumentCompleteEventHandler
+        Public Event Hover As Events.VB6DragOverEventHandler
+        Public Function Complete(ByVal url As Object) As Object
+            RaiseEvent DocumentComplete(Nothing, url)
+            Return url
+        End Function
+        Public Function HoverAt(ByVal x As Single) As Single
+            RaiseEvent Hover(Nothing, x, 0, 0)
+            Return x
+        End Function
+    End Class
+
+    ' A handler's change to a by-reference argument gets back to the code that raised the event.
+    <Fact>
+    Public Sub EventHandlersHandByReferenceValuesBackToTheRaiser()
+        Dim box As New ProbeBox
+        OnForm(Sub(f)
+                   AddHandler box.Probe, Sub(ByRef value As Boolean) value = True
+                   Dim flag As Boolean = False
+                   Events.VB6ByrefBooleanEventDispatcher.Raise(box, "Probe", flag)
+                   Assert.True(flag)
+               End Sub, box)
+
+        Dim browser As New FakeBrowser
+        Dim ext As VB6VBControlExtender = CType(browser, ComponentModel.Component)
+        AddHandler ext.ObjectEvent,
+            Sub(ByRef info As VB6EventInfo)
+                If info.Name = "DocumentComplete" Then info.EventParameters("url").Value = "about:blank"
+                If info.Name = "Hover" Then info.EventParameters("x").Value = 7.0F
+            End Sub
+        Assert.Equal("about:blank", browser.Complete("http://example.com/"))
+        Assert.Equal(7.0F, browser.HoverAt(1))
     End Sub
 
 End Class

@@ -462,7 +462,7 @@ Public Class ControlsTests
             End Sub, t1, t2, btn)
     End Sub
 
-    ' Issue 15, items 1-7: common controls on a shown form, used through real input (xdotool).
+    ' Common controls on a shown form, used through real input (xdotool).
 
     ''' <summary>Lets the shown form handle what is pending (drawing, placing, input) for a moment.</summary>
     Private Shared Sub Pump()

@@ -129,7 +129,7 @@ Public Class FormsAndGraphicsTests
     End Sub
 
     ' Job 22: Print/PrintLine move CurrentX/CurrentY, Line and PSet leave them at the end point,
-    ' Cls resets them; the same on a PictureBox. Issue 14, 3: the drawn pixels, read back from the
+    ' Cls resets them; the same on a PictureBox. The drawn pixels, read back from the
     ' AutoRedraw surface, have the colours given (the short Line form too), the filled box and
     ' the circle included. (Point reads pixels through gdi32 GetPixel: not on Mono.)
     <Fact>
@@ -425,7 +425,7 @@ Public Class FormsAndGraphicsTests
         End Function
     End Class
 
-    ' Issue 14, 1: a scale left out of ScaleX/ScaleY is the form's own ScaleMode (twips here).
+    ' A scale left out of ScaleX/ScaleY is the form's own ScaleMode (twips here).
     <Fact>
     Public Sub ScaleXYWithOneScaleOmitted()
         Using form As New VB6Form
@@ -434,7 +434,7 @@ Public Class FormsAndGraphicsTests
         End Using
     End Sub
 
-    ' Issue 14, 2: after a modal dialog (the message box that shows the example's command line,
+    ' After a modal dialog (the message box that shows the example's command line,
     ' closed with Return), the main form's modeless Show runs in the library's loop, so the
     ' program ends when that form is closed.
     <Fact>
@@ -452,7 +452,7 @@ Public Class FormsAndGraphicsTests
         End Using
     End Sub
 
-    ' Issue 14, 4: with IgnoreLargeChange (the default), a click on a scroll bar's arrow moves it by
+    ' With IgnoreLargeChange (the default), a click on a scroll bar's arrow moves it by
     ' SmallChange, a click in its trough by LargeChange, and an arrow click near Max reaches Max.
     <Fact>
     Public Sub ScrollBarsStepBySmallAndLargeChange()
@@ -508,7 +508,7 @@ Public Class FormsAndGraphicsTests
             End Sub, h, v, flat)
     End Sub
 
-    ' Issue 14, 5: FileListBox and DirListBox list names sorted, whatever order the file system keeps.
+    ' FileListBox and DirListBox list names sorted, whatever order the file system keeps.
     <Fact>
     Public Sub FileAndDirListBoxesAreSorted()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "tsorted_" & Guid.NewGuid().ToString("N"))

@@ -70,15 +70,25 @@ Friend Module TestHelpers
             End Sub)
     End Sub
 
-    ''' <summary>Runs an X tool (xdotool: a person's keyboard; wmctrl: the window manager) with a time limit.</summary>
+    ''' <summary>
+    ''' Runs an X tool (xdotool: a person's keyboard; wmctrl: the window manager) with a time limit.
+    ''' xdotool's search walks the window tree and stops with BadWindow when a window goes away
+    ''' meanwhile (a program's start-up form does): a search is then run again.
+    ''' </summary>
     Function RunX(ByVal tool As String, ByVal arguments As String) As String
-        Dim info As New ProcessStartInfo("timeout", "20 " & tool & " " & arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p As Process = Process.Start(info)
-            Dim output As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Assert.Equal(0, p.ExitCode)
-            Return output.Trim()
-        End Using
+        Dim info As New ProcessStartInfo("timeout", "20 " & tool & " " & arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        For attempt As Integer = 1 To 5
+            Using p As Process = Process.Start(info)
+                Dim errors = p.StandardError.ReadToEndAsync()
+                Dim output As String = p.StandardOutput.ReadToEnd()
+                p.WaitForExit()
+                If p.ExitCode = 0 OrElse attempt = 5 OrElse Not arguments.StartsWith("search") OrElse Not errors.Result.Contains("BadWindow") Then
+                    Assert.Equal(0, p.ExitCode)
+                    Return output.Trim()
+                End If
+            End Using
+        Next
+        Return Nothing
     End Function
 
     ''' <summary>Starts examples/Example (built with the tests) under mono with the given command line.</summary>

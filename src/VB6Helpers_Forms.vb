@@ -149,8 +149,7 @@ Partial Public Class VB6Helpers
     <Obsolete("As funções Load e Unload não são suportados para DataEnvironment. As funções Load6/Unload6 disparam exceções para este caso."),
     VB6Annotation(WarningID:=VB6WarningID.DataEnvironmentLoadUnload)>
     Public Shared Sub Uunload(ByVal dataEnv As IVB6DataEnvironment)
-      ' Always reported through VB6Errors.UnsupportedMember, like Load for a DataEnvironment.
-      VB6Errors.UnsupportedMember("As funções Load e Unload não são suportados para DataEnvironment. As funções Load6/Unload6 disparam exceções para este caso.")
+      Unload(dataEnv)
     End Sub
 
     ''' <summary>

@@ -457,6 +457,11 @@ Public Class ControlsTests
                                            k = Asc("B"c)
                                        End Sub
                 AddHandler t2.KeyPress, Sub(ByRef k As Short) order.Add("text:" & Chr(k))
+                ' The keys go to the active form: the window manager activates the shown form in its own time.
+                Dim limit As Date = Now.AddSeconds(5)
+                Do Until Form.ActiveForm Is f OrElse Now > limit
+                    Application.DoEvents()
+                Loop
                 SendKeys.SendWait("a")
                 Assert.Equal({"form", "text:B"}, order)
             End Sub, t1, t2, btn)

@@ -378,9 +378,8 @@ Imports System.Windows.Forms
     End Sub
 
     Sub SetTextAlignment(ByVal align As ContentAlignment, Optional ByVal force As Boolean = True)
-        If force Then _textAlign = align
+        _textAlign = align
         UseTextAlignment = force
-        MyBase.TextAlign = align
     End Sub
 
     <EditorBrowsable(EditorBrowsableState.Never)> _

@@ -112,9 +112,9 @@ Public Class VB6Array(Of T)
 
     ' implements the IDisposable interface
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' Elements are only released when T implements IDisposable. Otherwise Dispose does
-        ' nothing.
-        If GetType(IDisposable).IsAssignableFrom(GetType(T)) Then
+        ' Elements are only released when T implements IDisposable and the array is initialized.
+        ' Otherwise Dispose does nothing.
+        If Items IsNot Nothing AndAlso GetType(IDisposable).IsAssignableFrom(GetType(T)) Then
             For Each item As T In Items
                 VB6SpecialMethods.SetNothing6(Of T)(item)
             Next

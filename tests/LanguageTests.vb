@@ -158,6 +158,8 @@ Public Class LanguageTests
         Assert.Equal(4, pts(1).X)
         Assert.Equal("b", pts(1).Name)
         Assert.Equal(4, VB6Helpers.UBound(pts))
+        ' An array of disposable elements that was never dimensioned disposes without error.
+        Call New VB6Array(Of IDisposable)().Dispose()
     End Sub
 
     <Fact>

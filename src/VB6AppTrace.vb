@@ -220,12 +220,12 @@ Public Class VB6AppTrace : Implements IDisposable
             OutputDebugString(text)
             If (_options And AppTraceOptions.OmitFile) = 0 Then
                 If Len(_traceFileName) > 0 Then
-                    If _writer Is Nothing Then
-                        ' The writer is created on the first line and stays open until
-                        ' Dispose. Without FastWrite, each line is flushed.
-                        _writer = New System.IO.StreamWriter(_traceFileName)
-                    End If
                     Try
+                        If _writer Is Nothing Then
+                            ' The writer is created on the first line and stays open until
+                            ' Dispose. Without FastWrite, each line is flushed.
+                            _writer = New System.IO.StreamWriter(_traceFileName)
+                        End If
                         _writer.WriteLine(text)
                         If (_options And AppTraceOptions.FastWrite) = 0 Then
                             _writer.Flush()

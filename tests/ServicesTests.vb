@@ -108,6 +108,11 @@ Public Class ServicesTests
                 "  Exit  Mod.Next 2",
                 "Exit  Mod.Outer ",
                 "--- END   -------------------------"}, lines)
+            ' A trace file that cannot be made costs the traced program nothing.
+            Dim lost As New VB6AppTrace
+            lost.Init(AppTraceOptions.None, "", Path.Combine(dir, "missing", "t.txt"))
+            TracedOuter(lost)
+            lost.Dispose()
         Finally
             Directory.Delete(dir, True)
         End Try

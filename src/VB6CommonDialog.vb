@@ -450,7 +450,7 @@ Public Class VB6CommonDialog
         InitializeFileDialog(dlg)
 
         ' special properties used in Open and Save dialogs
-        dlg.CheckFileExists = ((Flags And MSComDlg.FileOpenConstants.cdlOFNCreatePrompt) <> 0)
+        dlg.CreatePrompt = ((Flags And MSComDlg.FileOpenConstants.cdlOFNCreatePrompt) <> 0)
         dlg.OverwritePrompt = ((Flags And MSComDlg.FileOpenConstants.cdlOFNOverwritePrompt) <> 0)
 
         If ShowCommonDialog(dlg) Then

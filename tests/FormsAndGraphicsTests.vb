@@ -417,6 +417,19 @@ Public Class FormsAndGraphicsTests
             End Sub)
     End Sub
 
+    ' With the create prompt, the save dialog takes the name of a file that does not exist yet.
+    <Fact>
+    Public Sub CommonDialogShowSaveTakesANewFileWithTheCreatePrompt()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "new" & Guid.NewGuid().ToString("N") & ".txt")
+        RunInMessageLoop(
+            Sub()
+                Dim cd As New VB6CommonDialog With {.Flags = MSComDlg.FileOpenConstants.cdlOFNCreatePrompt}
+                Process.Start("sh", "-c ""timeout 20 xdotool search --sync --onlyvisible --name '^Save As$' windowactivate --sync type --delay 50 '" & file & "'; sleep 1; xdotool key Return; sleep 2; xdotool key Return; sleep 2; xdotool search --onlyvisible --name '^Save As$' key Escape""")
+                cd.ShowSave()
+                Assert.Equal(file, cd.FileName)
+            End Sub)
+    End Sub
+
     ' A colour dialog the user cancels at once (no window is shown).
     Private Class CancelledColorDialog
         Inherits ColorDialog

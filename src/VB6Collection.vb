@@ -488,7 +488,7 @@ Public Class VB6Collection(Of T)
 
     ' insert new item at specified index
     Private Sub Insert(ByVal index As Integer, ByVal value As Object) Implements System.Collections.IList.Insert
-        _values.Insert(index, CType(value, T))
+        Add(CType(value, T), Nothing, index + 1)
     End Sub
 
     ' get or set the value of the index-th item in the collection

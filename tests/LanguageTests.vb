@@ -299,6 +299,12 @@ Public Class LanguageTests
         Assert.Equal("east", c2("e"))
         c2.Remove("s")
         Assert.Equal(New Object() {"north", "east"}, {c2(1), c2(2)})
+        ' An insert through IList keeps keyed lookups on their elements.
+        Dim c3 As New VB6Collection
+        c3.Add("a", "a")
+        c3.Add("b", "b")
+        DirectCast(c3, IList).Insert(0, "x")
+        Assert.Equal(New Object() {"a", "b"}, {c3("a"), c3("b")})
     End Sub
 
 End Class

@@ -504,7 +504,7 @@ Public Class VB6Collection(Of T)
 
     ' remove item at specified index
     Private Sub RemoveAt(ByVal index As Integer) Implements System.Collections.IList.RemoveAt
-        _values.RemoveAt(index)
+        Remove(index + 1)
     End Sub
 End Class
 

@@ -238,6 +238,8 @@ Public Class LanguageTests
         c2.Remove(3)
         Assert.Equal("b", c2("b"))
         Assert.Equal("c", c2("c"))
+        DirectCast(c2, IList).RemoveAt(0)
+        Assert.Equal("c", c2("c"))
         Dim c6 As New Collection6
         c6.Add("x", "kx")
         c6.Add("w", , "kx")

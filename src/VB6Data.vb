@@ -202,7 +202,9 @@ Public Class VB6Data
                 ' assignment leaves it set.
                 If boundCtrl.DataField.Length > 0 Then boundCtrl.DataChanged = False
             Catch
-                'ignore errors
+                ' A value the field refuses raises the Error event, and the row is not written without it.
+                CheckErrorEvent()
+                Exit Sub
             End Try
         Next
 

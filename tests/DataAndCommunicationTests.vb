@@ -123,6 +123,7 @@ Public Class DataAndCommunicationTests
         Dim db As DAODatabase = VB6Helpers.DBEngine.CreateDatabase(file, ";LANGID=0x0409")
         Dim td As DAOTableDef = db.CreateTableDef("Items")
         td.Fields.Append(td.CreateField("Name", DAOEnums.DataTypeEnum.dbText, 20))
+        td.Fields.Append(td.CreateField("Qty", DAOEnums.DataTypeEnum.dbLong))
         db.TableDefs.Append(td)
         Dim rs As DAORecordset = db.OpenRecordset("Items", DAOEnums.RecordsetTypeEnum.dbOpenDynaset)
         For Each n In {"A", "B", "C"}
@@ -132,9 +133,11 @@ Public Class DataAndCommunicationTests
         Next
         Dim data1 As New VB6Data With {.DatabaseName = file, .RecordSource = "Items"}
         Dim text1 As New VB6TextBox With {.DataField = "Name", .Location = New Point(0, 50)}
+        Dim text2 As New VB6TextBox With {.DataField = "Qty", .Location = New Point(0, 80)}
         OnForm(
             Sub(form)
                 text1.DataSource = data1
+                text2.DataSource = data1
                 data1.Refresh()
                 Assert.Equal("A", text1.Text)
                 text1.Text = "A2"
@@ -149,7 +152,16 @@ Public Class DataAndCommunicationTests
                 Assert.True(WaitFor(Function() text1.Text = "B"))
                 data1.Recordset_Requery()
                 Assert.Equal("A2", text1.Text)
-            End Sub, data1, text1)
+                ' A value the field refuses is reported through the Error event.
+                Dim refused As Short
+                AddHandler data1.Error, Sub(ByRef dataErr As Short, ByRef response As Short)
+                                            refused = dataErr
+                                            response = 0
+                                        End Sub
+                text2.Text = "many"
+                ClickNext(data1)
+                Assert.True(WaitFor(Function() refused <> 0))
+            End Sub, data1, text1, text2)
     End Sub
 
     ' A ported class with DataSourceBehavior vbDataSource: one ADO recordset per data member.

@@ -869,7 +869,7 @@ Public Class VB6Utils
       CheckKeyEventHandled(args, e)
    End Sub
 
-   Public Shared Sub DispatchKeyPressEvent(ByVal ctrl As IVB6Component, ByVal keyAscii As Short)
+   Public Shared Sub DispatchKeyPressEvent(ByVal ctrl As IVB6Component, ByRef keyAscii As Short)
       Dim args As Object() = New Object() {keyAscii}
       DispatchEvent(ctrl, "KeyPress", args)
       keyAscii = CShort(args(0))

@@ -464,6 +464,11 @@ Public Class ControlsTests
                 Loop
                 SendKeys.SendWait("a")
                 Assert.Equal({"form", "text:B"}, order)
+                ' A KeyPress handler that cancels the key is seen by the caller that dispatched it.
+                Dim key As Short = Asc("a"c)
+                AddHandler t1.KeyPress, Sub(ByRef k As Short) k = 0
+                VB6Utils.DispatchKeyPressEvent(t1, key)
+                Assert.Equal(0S, key)
             End Sub, t1, t2, btn)
     End Sub
 

@@ -7,6 +7,7 @@ Public Class VB6VBControlExtender
     ' see http://msdn.microsoft.com/en-us/library/aa262339(VS.60).aspx
 
     Private ReadOnly _interceptors As New List(Of EventInterceptor)
+    Private Shared ReadOnly s_extenders As New System.Runtime.CompilerServices.ConditionalWeakTable(Of System.ComponentModel.Component, VB6VBControlExtender)
 
 #End Region
 
@@ -29,15 +30,15 @@ Public Class VB6VBControlExtender
     End Operator
 
     ''' <summary>
-    ''' Each conversion builds a new extender, and that wires a further set of handlers to the same
-    ''' control. Converting one control twice makes its events fire on both extenders. Nothing
-    ''' converts to Nothing.
+    ''' The first conversion of a control builds its extender, which wires the handlers to the
+    ''' control; later conversions of the same control return that extender. Nothing converts to
+    ''' Nothing.
     ''' </summary>
     Public Shared Widening Operator CType(ByVal control As System.ComponentModel.Component) As VB6VBControlExtender
         If control Is Nothing Then
             Return Nothing
         Else
-            Return New VB6VBControlExtender(control)
+            Return s_extenders.GetValue(control, Function(c) New VB6VBControlExtender(c))
         End If
     End Operator
 #End Region

@@ -292,6 +292,8 @@ Public Class ServicesTests
             End Sub
         Assert.Equal("about:blank", browser.Complete("http://example.com/"))
         Assert.Equal(7.0F, browser.HoverAt(1))
+        ' Converting the control again gives its extender, not one more set of handlers on the control.
+        Assert.Same(ext, CType(browser, VB6VBControlExtender))
     End Sub
 
 End Class

@@ -59,9 +59,9 @@ Partial Public Class VB6Helpers
 
     Public Shared Function CreateVBExtender(ByVal control As Object) As VB6VBControlExtender
       ' DirectCast throws InvalidCastException unless control is a
-      ' System.ComponentModel.Component; Nothing passes through and reaches the extender's
-      ' constructor as Nothing.
-      Return New VB6VBControlExtender(DirectCast(control, System.ComponentModel.Component))
+      ' System.ComponentModel.Component. The widening conversion hands back the control's own
+      ' extender, so asking again attaches no further handlers; Nothing gives Nothing.
+      Return DirectCast(control, System.ComponentModel.Component)
     End Function
 
     Public Shared Function FromStdDataFormat(ByVal comFormat As Object) As VB6StdDataFormat

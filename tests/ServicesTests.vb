@@ -294,6 +294,7 @@ Public Class ServicesTests
         Assert.Equal(7.0F, browser.HoverAt(1))
         ' Converting the control again gives its extender, not one more set of handlers on the control.
         Assert.Same(ext, CType(browser, VB6VBControlExtender))
+        Assert.Same(ext, VB6Helpers.CreateVBExtender(browser))
     End Sub
 
 End Class

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Runtime.Serialization
 Imports System.Runtime.Serialization.Formatters.Binary
 
 <VB6Object("VBRUN.PropertyBag")> _
@@ -45,8 +46,37 @@ Public Class VB6PropertyBag
                 VB6Errors.TypeMismatch(Nothing)
             End If
             Dim ms As New MemoryStream(bytes)
-            Dim fmt As New BinaryFormatter()
+            Dim fmt As New BinaryFormatter() With {.Binder = New ContentsBinder()}
             Properties = CType(fmt.Deserialize(ms), StringDictionary(Of Object))
         End Set
     End Property
+
+    ''' <summary>
+    ''' Lets Contents build only what a property bag holds: its dictionary and the values a program
+    ''' writes (numbers, text, dates, enums and arrays of them, fonts, colours and pictures). Any
+    ''' other type in the bytes is refused before it is made.
+    ''' </summary>
+    Private Class ContentsBinder
+        Inherits SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim t As Type = Type.GetType(typeName & ", " & assemblyName)
+            If t Is Nothing OrElse Not IsAllowed(t) Then
+                Throw New SerializationException("A property bag does not hold " & typeName)
+            End If
+            Return t
+        End Function
+
+        Private Shared Function IsAllowed(ByVal t As Type) As Boolean
+            If t.IsArray Then Return IsAllowed(t.GetElementType())
+            If t.IsGenericType Then
+                Dim def As Type = t.GetGenericTypeDefinition()
+                Return (def Is GetType(StringDictionary(Of )) OrElse def Is GetType(Dictionary(Of ,)) OrElse def Is GetType(KeyValuePair(Of ,))) _
+                    AndAlso t.GetGenericArguments().All(AddressOf IsAllowed)
+            End If
+            Return t.IsPrimitive OrElse t.IsEnum OrElse t Is GetType(Object) OrElse t Is GetType(String) OrElse t Is GetType(Decimal) _
+                OrElse t Is GetType(Date) OrElse t Is GetType(DBNull) OrElse GetType(StringComparer).IsAssignableFrom(t) _
+                OrElse t.Assembly Is GetType(Drawing.Font).Assembly
+        End Function
+    End Class
 End Class

@@ -18,6 +18,12 @@ Public Class ServicesTests
         Assert.Equal("dflt", copy.ReadProperty("Missing", "dflt"))
         Dim bytes As Byte() = bag.Contents
         Assert.Equal(CByte(11), bytes(bytes.Length - 1))  ' ends with the stream's end record, no padding
+        ' Fonts come back; bytes that hold a type no property bag holds are refused.
+        bag.WriteProperty("Font", New Font("Arial", 9))
+        copy.Contents = bag.Contents
+        Assert.Equal(New Font("Arial", 9), copy.ReadProperty("Font"))
+        bag.WriteProperty("Version", New Version(1, 0))
+        Assert.ThrowsAny(Of Exception)(Sub() copy.Contents = bag.Contents)
     End Sub
 
     <Fact>

@@ -103,7 +103,7 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
     Private _dataSource As Object
     Private _dragMode As VBRUN.DragModeConstants
     Private _drawWidth As Short = 1
-    Private _foreColor As Color = MyBase.BackColor
+    Private _foreColor As Color = MyBase.ForeColor
     ''' <summary>
     ''' Zero means no device context has been handed out. While it is nonzero, _hDCGraphics holds
     ''' the HDC.

@@ -175,6 +175,9 @@ Public Class FormsAndGraphicsTests
                     pic.Print("x", "y")
                     pic.Cls()
                     Assert.Equal(0, pic.CurrentX, 1)
+                    ' With no colour given, a new PictureBox draws in a ForeColor that shows on its BackColor.
+                    pic.Line(0, 20, 0, 20, 40)
+                    Assert.NotEqual(pixel(pic, 25, 30), pixel(pic, 20, 30))
                     ' An invisible DrawStyle draws nothing, whatever the DrawWidth.
                     pic.DrawWidth = 3 : pic.DrawStyle = VBRUN.DrawStyleConstants.vbInvisible
                     pic.Line(0, 10, 0, 10, 40, VBRUN.ColorConstants.vbRed)

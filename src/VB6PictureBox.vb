@@ -524,12 +524,12 @@ Public Class VB6PictureBox : Inherits UserControl : Implements IVB6Control, IVB6
         'calculate the backbuffer size. Can't use ClientSize 
         '   because that property is not updated until Resize event fires
         Dim borderWidth As Integer
-        If BorderStyle = VB6BorderStyleConstants.None Then
+        If MyBase.BorderStyle = System.Windows.Forms.BorderStyle.None Then
             borderWidth = 0
-        ElseIf Appearance = VB6AppearanceConstants.Flat Then
+        ElseIf MyBase.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle Then
             borderWidth = 2
         Else
-            borderWidth = 0
+            borderWidth = 4
         End If
         Return New Size(borderWidth, borderWidth)
     End Function

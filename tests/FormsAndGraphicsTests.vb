@@ -182,6 +182,10 @@ Public Class FormsAndGraphicsTests
                     pic.DrawWidth = 3 : pic.DrawStyle = VBRUN.DrawStyleConstants.vbInvisible
                     pic.Line(0, 10, 0, 10, 40, VBRUN.ColorConstants.vbRed)
                     Assert.NotEqual(&HFF0000, pixel(pic, 10, 30))
+                    ' AutoSize fits the whole picture inside the default 3D border.
+                    Dim bmp As New Bitmap(20, 10)
+                    pic.BorderStyle = VB6BorderStyleConstants.FixedSingle : pic.AutoSize = True : pic.Picture = bmp
+                    Assert.Equal(bmp.Size, pic.ClientSize)
                     form.Close()
                 End Using
             End Sub)

@@ -966,7 +966,7 @@ Public Class VB6Form
         Set(ByVal value As Single)
             If value <> Me.ScaleHeight Then
                 SetUserScaleMode()
-                _ratioY = value / Me.ClientRectangle.Height
+                _ratioY = value / (Me.ClientRectangle.Height - VB6Utils.GetMainMenuHeight(Me))
                 _saveScaleHeight = value
             End If
         End Set

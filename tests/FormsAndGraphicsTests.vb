@@ -76,12 +76,16 @@ Public Class FormsAndGraphicsTests
             End Sub)
     End Sub
 
-    ' Resize fires while the form is visible; ScaleMode converts between twips and pixels.
+    ' Resize fires while the form is visible; ScaleMode converts between twips and pixels; the
+    ' scale height is measured below the main menu.
     <Fact>
     Public Sub ResizeAndScaleModes()
         RunInMessageLoop(
             Sub()
                 Using form As New VB6Form
+                    Dim bar As New VB6MainMenu
+                    bar.Items.Add(New VB6Menu With {.Name = "mnuFile", .Caption = "&File"})
+                    form.Controls.Add(bar) : form.MainMenuStrip = bar
                     Dim resizes As Integer = 0
                     AddHandler form.Resize, Sub() resizes += 1
                     form.Show()

@@ -82,14 +82,14 @@ Public Class VB6SSScroll
     If pnlViewport.Width > usableRect.Width - vertSBWidth Then
       ' Enabled state depends only on overflow, not on visibility, so a bar can be visible but
       ' disabled.
-      hsbBottom.Maximum = CInt((pnlViewport.Width - (usableRect.Width - vertSBWidth)) * VB6Utils.UnitToPixelRatio(1, True))
+      hsbBottom.Maximum = CInt((pnlViewport.Width - (usableRect.Width - vertSBWidth)) * VB6Utils.UnitToPixelRatio(1, True)) + hsbBottom.LargeChange - 1
       hsbBottom.Enabled = True
     Else
       hsbBottom.Enabled = False
     End If
 
     If pnlViewport.Height > usableRect.Height - horzSBHeight Then
-      vsbRight.Maximum = CInt((pnlViewport.Height - (usableRect.Height - horzSBHeight)) * VB6Utils.UnitToPixelRatio(1, False))
+      vsbRight.Maximum = CInt((pnlViewport.Height - (usableRect.Height - horzSBHeight)) * VB6Utils.UnitToPixelRatio(1, False)) + vsbRight.LargeChange - 1
       vsbRight.Enabled = True
     Else
       vsbRight.Enabled = False
@@ -274,6 +274,7 @@ Public Class VB6SSScroll
       ' The value is stored only on the bar, and WinForms rejects negative values with
       ' ArgumentOutOfRangeException.
       hsbBottom.LargeChange = value
+      ArrangeControls()
     End Set
   End Property
 
@@ -438,6 +439,7 @@ Public Class VB6SSScroll
     End Get
     Set(value As Integer)
       vsbRight.LargeChange = value
+      ArrangeControls()
     End Set
   End Property
 

@@ -70,6 +70,13 @@ Public Class ActiveXControlsTests
                 last.SetBounds(0, CInt(sc.ScrollingHeight / tpp) - 10, 20, 10)
                 sc.VPosition = sc.ScrollingHeight - CInt(visible * tpp)
                 Assert.Equal(visible, sc.PointToClient(last.PointToScreen(New Point(0, 10))).Y)
+                ' So it can when the user drags the bar's thumb to the end (xdotool).
+                sc.VPosition = 0
+                Dim bar = CType(sc, Control).Controls.OfType(Of VScrollBar)().First()
+                Dim drag = Task.Run(Sub() RunX("xdotool", String.Format("mousemove --window {0} {1} {2} sleep 0.3 mousedown 1 sleep 0.3 mousemove --window {0} {1} 60 sleep 0.3 mousemove --window {0} {1} 600 sleep 0.3 mouseup 1", bar.Handle, bar.Width \ 2, SystemInformation.VerticalScrollBarArrowHeight + 3)))
+                While Not drag.IsCompleted : Application.DoEvents() : End While
+                Application.DoEvents()
+                Assert.Equal(visible, sc.PointToClient(last.PointToScreen(New Point(0, 10))).Y)
             End Sub, tr, sc, txt)
     End Sub
 

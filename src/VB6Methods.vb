@@ -1817,12 +1817,18 @@ Public Module VB6Methods
     '
     '******************************************************************************
     Friend Sub LSet6_Safe(Of TDest As Structure, TSource As Structure)(ByRef dest As TDest, ByVal source As TSource)
-        Dim destPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(Len(source))
-        System.Runtime.InteropServices.Marshal.StructureToPtr(source, destPtr, True)
-        ' The bytes written from source are read back as TDest, so fields are matched by memory
-        ' layout and not by name.
-        dest = CType((System.Runtime.InteropServices.Marshal.PtrToStructure(destPtr, GetType(TDest))), TDest)
-        System.Runtime.InteropServices.Marshal.FreeHGlobal(destPtr)
+        Dim destPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(System.Runtime.InteropServices.Marshal.SizeOf(source))
+        Try
+            ' The memory is fresh, so there are no old contents to free.
+            System.Runtime.InteropServices.Marshal.StructureToPtr(source, destPtr, False)
+            ' The bytes written from source are read back as TDest, so fields are matched by memory
+            ' layout and not by name.
+            dest = CType((System.Runtime.InteropServices.Marshal.PtrToStructure(destPtr, GetType(TDest))), TDest)
+            ' Frees the unmanaged copies (such as strings) that StructureToPtr made of source's fields.
+            System.Runtime.InteropServices.Marshal.DestroyStructure(destPtr, GetType(TSource))
+        Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(destPtr)
+        End Try
     End Sub
 
     '=============================================================================

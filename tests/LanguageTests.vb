@@ -57,6 +57,10 @@ Public Class LanguageTests
         Assert.Equal("bc", VB6VariantMethods.Mid6("abc", 2))
         ' A new fixed string holds null characters; assigned text is padded with spaces.
         Assert.Equal(New String(ChrW(0), 3), New VB6FixedString(3).Value)
+        ' LSet copies one structure into another, string fields included.
+        Dim p As New Point3 With {.X = 7, .Name = "seven"}, q As Point3
+        VB6Helpers.LSet(q, p)
+        Assert.Equal("seven", q.Name)
     End Sub
 
     <Fact>

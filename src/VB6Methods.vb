@@ -2512,9 +2512,9 @@ Public Module VB6Methods
             Next
             Return bytes
         ElseIf (convType And VBA.VbStrConv.vbFromUnicode) = 0 Then
-            ' Without either Unicode flag no byte conversion is done here, and Nothing is
-            ' returned.
-            Return bytes
+            ' Without either Unicode flag no byte conversion is done here, and the bytes are
+            ' returned as they are.
+            Return value
         Else
             Dim b As New List(Of Byte)
             ' Lets get the Conversion according to the type

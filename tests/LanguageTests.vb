@@ -12,6 +12,7 @@ Public Class LanguageTests
         Assert.Equal(2, UBound(parts))
         Assert.Equal("a-b-c", VB6Helpers.Join(parts, "-"))
         Assert.Equal("Hello World", VB6Helpers.StrConv("hELLO wORLD", VbStrConv.ProperCase))
+        Assert.Equal("AB", VB6Helpers.StrConv(New Byte() {97, 0, 98, 0}, VbStrConv.Uppercase))
         Assert.Equal("0012.50", VB6Helpers.Format(12.5, "0000.00"))
         Dim s As String = "xxxxx"
         VB6Helpers.LSet(s, "ab")

@@ -718,8 +718,8 @@ Public Module VB6Methods
         End If
 
         ' Other values go through Str6, which raises TypeMismatch when a value is neither numeric
-        ' nor a date. Str reserves a leading space for the sign, so CStr6(5) gives " 5".
-        Return Str6(value)
+        ' nor a date. The leading space Str reserves for the sign is dropped, so CStr6(5) gives "5".
+        Return LTrim(Str6(value))
     End Function
 
     '******************************************************************************

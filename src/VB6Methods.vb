@@ -940,11 +940,6 @@ Public Module VB6Methods
             ' time.
             Return FileDateTime(pathName)
         Else
-            ' A directory given by a rooted path raises FileNotFound first. Only a relative
-            ' directory path reaches the creation-time return.
-            If System.IO.Path.IsPathRooted(pathName) Then
-                VB6Errors.FileNotFound(Nothing)
-            End If
             Return System.IO.Directory.GetCreationTime(pathName)
         End If
 

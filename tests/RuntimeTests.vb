@@ -316,6 +316,7 @@ Public Class RuntimeTests
             Dim a As String = Path.Combine(dir, "a.txt")
             Assert.Equal(5L, VB6Helpers.FileLen(a))
             Assert.Equal(IO.File.GetLastWriteTime(a), VB6Helpers.FileDateTime(a))
+            Assert.Equal(Directory.GetCreationTime(dir), VB6Helpers.FileDateTime(dir))
             VB6Helpers.SetAttr(a, FileAttribute.ReadOnly)
             Assert.True((VB6Helpers.GetAttr(a) And FileAttribute.ReadOnly) <> 0)
             VB6Helpers.SetAttr(a, FileAttribute.Normal)

@@ -708,8 +708,8 @@ Public Module VB6Methods
         ElseIf TypeOf value Is VB6Variant Then
             Return CStr6(DirectCast(value, VB6Variant).Value)
 
-        ElseIf TypeOf value Is String Then
-            ' Strings are returned without trimming, unlike in the numeric conversions.
+        ElseIf TypeOf value Is String OrElse TypeOf value Is Char Then
+            ' Strings and characters are returned as text without trimming, unlike in the numeric conversions.
             Return value.ToString()
             'Check is given value is byte() array 
         ElseIf TypeOf value Is Byte() Then

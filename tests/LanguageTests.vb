@@ -80,6 +80,7 @@ Public Class LanguageTests
         Dim v As VB6Variant = VB6Helpers.CVar(7)
         Assert.Equal(7, CInt(v.Value))
         Assert.Equal("7", VB6Methods.CStr6(v))
+        Assert.True(CBool(New VB6Variant("b") = New VB6Variant("b"c)))
         Assert.True(VB6Helpers.IsNull(VB6Variant.Null))
         Assert.True(VB6Helpers.IsEmpty(New VB6Variant()))
         Assert.False(VB6Helpers.IsEmpty(a))

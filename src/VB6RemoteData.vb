@@ -170,8 +170,8 @@ ShowError:
         ' always reached.
         On Error Resume Next
 
-        If Not Resultset Is Nothing Then Resultset.Close()
-        Marshal.ReleaseComObject(Resultset)
+        If Not _resultset Is Nothing Then _resultset.Close()
+        Marshal.ReleaseComObject(_resultset)
         _resultset = Nothing
 
         If Not Environment Is Nothing Then Environment.Close()

@@ -256,9 +256,10 @@ Public Class DataAndCommunicationTests
                 rd.SQL = "SELECT nosuchcolumn FROM items"
                 rd.Refresh()
                 Assert.Contains("nosuchcolumn", errors.First())
-                ' Closing the form closes the resultset through the Resultset getter, which would
-                ' run the bad statement again with the events off (a message box): no SQL, no query.
+                ' A change of SQL while nothing is open closes without running the old statement.
+                Dim reported As Integer = errors.Count
                 rd.SQL = ""
+                Assert.Equal(reported, errors.Count)
             End Sub, rd, name, price)
     End Sub
 

@@ -221,6 +221,10 @@ ShowError:
             ctrl.DataChanged = False
         Next ctrl
 
+        ' What an earlier open left (a resultset, or a connection whose query failed) is closed
+        ' first, so a Refresh does not leave its server connection open.
+        CloseTheRecordset()
+
         Dim engine = New rdoEngine
         engine.rdoDefaultCursorDriver = CType(CursorDriver, RDO.CursorDriverConstants)
         engine.rdoDefaultErrorThreshold = ErrorThreshold

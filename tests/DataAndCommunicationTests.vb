@@ -234,6 +234,17 @@ Public Class DataAndCommunicationTests
                 price.DataSource = rd
                 rd.Refresh()
                 Assert.Equal({"Pen", "1.50"}, {name.Text, price.Text})
+                ' Refreshing again closes the replaced connection: the server keeps as many sessions.
+                Dim sessions As Func(Of Integer) =
+                    Function()
+                        Using db As New Odbc.OdbcConnection(connect), cmd As New Odbc.OdbcCommand("SELECT count(*) FROM pg_stat_activity WHERE usename = current_user", db)
+                            db.Open()
+                            Return CInt(cmd.ExecuteScalar())
+                        End Using
+                    End Function
+                Dim open As Integer = sessions()
+                rd.Refresh()
+                Assert.True(WaitFor(Function() sessions() = open), sessions().ToString())
                 rd.Resultset_MoveNext()
                 Assert.Equal({"Ink", "2.25"}, {name.Text, price.Text})
                 name.Focus()

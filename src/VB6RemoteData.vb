@@ -261,9 +261,9 @@ ShowError:
         VBLibrary.Events.VB6EventDispatcher.Raise(Me, "QueryCompleted")
 
         ' These are resultset properties, so the values stored before opening are applied here.
-        _resultset.BatchSize = BatchSize
-        _resultset.UpdateCriteria = UpdateCriteria
-        _resultset.UpdateOperation = UpdateOperation
+        _resultset.BatchSize = _batchSize
+        _resultset.UpdateCriteria = _updateCriteria
+        _resultset.UpdateOperation = _updateOperation
 
         ' If the set opens on BOF while rows exist, it moves onto the first row so bound controls
         ' show data.

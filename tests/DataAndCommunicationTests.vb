@@ -220,7 +220,7 @@ Public Class DataAndCommunicationTests
     Public Sub RemoteDataControlBrowsesAndWritesBackPostgresTableOverOdbc()
         Dim connect As String = String.Format("DRIVER={{PostgreSQL Unicode}};SERVER={0};PORT={1};DATABASE={2};UID={3};PWD={4}",
             PgSetting("SERVER", "localhost"), PgSetting("PORT", "5432"), PgSetting("DATABASE", "vblibtest"), PgSetting("USER", "vblibtest"), PgSetting("PASSWORD", "vblibtest"))
-        Dim rd As New VB6RemoteData With {.Connect = connect, .SQL = "SELECT id, name, price FROM items ORDER BY id"}
+        Dim rd As New VB6RemoteData With {.Connect = connect, .SQL = "SELECT id, name, price FROM items ORDER BY id", .BatchSize = 5, .UpdateCriteria = 2, .UpdateOperation = 1}
         Dim name As New VB6TextBox With {.DataField = "name"}, price As New VB6TextBox With {.DataField = "price"}
         Dim errors As New List(Of String)
         AddHandler rd.Error,
@@ -234,6 +234,8 @@ Public Class DataAndCommunicationTests
                 price.DataSource = rd
                 rd.Refresh()
                 Assert.Equal({"Pen", "1.50"}, {name.Text, price.Text})
+                ' Batch and update settings made before the open are applied to the resultset.
+                Assert.Equal({5, 2, 1}, {rd.Resultset.BatchSize, rd.Resultset.UpdateCriteria, rd.Resultset.UpdateOperation})
                 ' Refreshing again closes the replaced connection: the server keeps as many sessions.
                 Dim sessions As Func(Of Integer) =
                     Function()

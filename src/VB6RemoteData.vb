@@ -301,7 +301,7 @@ ShowError:
 
     Public Overrides Sub Refresh()
         MyBase.Refresh()
-        EnableMoveButtons(Resultset)
+        EnableMoveButtons(_resultset)
     End Sub
     Private Sub EnableMoveButtons(rs As rdoResultset)
         If rs Is Nothing OrElse (rs.BOF AndAlso rs.EOF) Then

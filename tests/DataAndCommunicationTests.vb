@@ -268,11 +268,10 @@ Public Class DataAndCommunicationTests
                 Assert.Equal("Quill", stored)
                 rd.SQL = "SELECT nosuchcolumn FROM items"
                 rd.Refresh()
-                Assert.Contains("nosuchcolumn", errors.First())
+                Assert.Contains("nosuchcolumn", Assert.Single(errors))
                 ' A change of SQL while nothing is open closes without running the old statement.
-                Dim reported As Integer = errors.Count
                 rd.SQL = ""
-                Assert.Equal(reported, errors.Count)
+                Assert.Single(errors)
             End Sub, rd, name, price)
     End Sub
 

@@ -174,14 +174,14 @@ ShowError:
         Marshal.ReleaseComObject(_resultset)
         _resultset = Nothing
 
-        If Not Environment Is Nothing Then Environment.Close()
-        Marshal.ReleaseComObject(Environment)
-        _environment = Nothing
-
         If Not Connection Is Nothing Then Connection.Close()
         Marshal.ReleaseComObject(Connection)
 
         Environment.rdoConnections.Remove(Connection)
+
+        If Not Environment Is Nothing Then Environment.Close()
+        Marshal.ReleaseComObject(Environment)
+        _environment = Nothing
 
         OnDataSourceClose()
 

@@ -57,18 +57,18 @@ Public Module VB6Methods
     '******************************************************************************
     Private ReadOnly _monthNames() As String _
          = {"jan", "feb", "mar", "apr", "may", "jun", _
-            "jul", "agu", "sep", "oct", "nov", "dec"}
+            "jul", "aug", "sep", "oct", "nov", "dec"}
     ''' <summary>
     ''' Month-first form, such as "Jan 31, 2012". Days have one or two digits and years two to four.
     ''' </summary>
     Private ReadOnly _reRepDate1 As New Regex( _
-        "^\s*(?<m>Jan|Feb|Mar|Apr|May|Jun|Jul|Agu|Sep|Oct|Nov|Dec)[ ,]+(?<d>\d{1,2})[ ,]+(?<y>\d{2,4})\s*$", _
+        "^\s*(?<m>Jan|Feb|Mar|Apr|May|Jun|Jul|Aug|Sep|Oct|Nov|Dec)[ ,]+(?<d>\d{1,2})[ ,]+(?<y>\d{2,4})\s*$", _
         RegexOptions.IgnoreCase)
     ''' <summary>
     ''' Day-first form, such as "31 Jan 2012", tried only when the month-first form fails.
     ''' </summary>
     Private ReadOnly _reRepDate2 As New Regex( _
-        "^\s*(?<d>\d{1,2})[ ,]+(?<m>Jan|Feb|Mar|Apr|May|Jun|Jul|Agu|Sep|Oct|Nov|Dec)[ ,]+(?<y>\d{2,4})\s*$", _
+        "^\s*(?<d>\d{1,2})[ ,]+(?<m>Jan|Feb|Mar|Apr|May|Jun|Jul|Aug|Sep|Oct|Nov|Dec)[ ,]+(?<y>\d{2,4})\s*$", _
         RegexOptions.IgnoreCase)
 
     '******************************************************************************
@@ -1168,9 +1168,10 @@ Public Module VB6Methods
         ElseIf y >= 30 AndAlso y <= 99 Then
             y += 1900
         End If
-        ' The day is not range-checked before this point. A day the month does not have, such as
-        ' 30 with Feb, makes the DateTime constructor throw ArgumentOutOfRangeException instead of
-        ' returning False.
+        ' A day the month does not have, such as 30 with Feb, is not a date.
+        If y < 1 OrElse d < 1 OrElse d > DateTime.DaysInMonth(y, m) Then
+            Return False
+        End If
         dateValue = New DateTime(y, m, d)
         Return True
     End Function

@@ -17,6 +17,8 @@ Public Class RuntimeTests
         Assert.Equal(1, CInt(VB6Helpers.Weekday(#1/4/2021#, FirstDayOfWeek.Monday)))
         Assert.Equal(1, VB6Helpers.DatePart("q", #3/31/2021#))
         Assert.Equal(New Date(2021, 3, 15), VB6Helpers.DateConst("2021-03-15"))
+        ' A month-name date whose day the month lacks is not a date.
+        Assert.False(VB6Helpers.IsDate("Feb 30, 2021"))
     End Sub
 
     <Fact>
